@@ -1,0 +1,35 @@
+Option Strict Off
+
+Imports Microsoft.Office.Core
+Imports Microsoft.Office.Interop
+
+
+Public Class Q1Base
+    Inherits clsPowerPointQuest
+
+    Public Overrides Sub AfterLoad(Optional ByVal isRestore As Boolean = False)
+
+        MyBase.AfterLoad(isRestore)
+
+    End Sub
+
+    ''' <summary>
+    ''' Q1_01 overrides this without calling MyBase, so for that quest these two bars are not
+    ''' hidden.
+    ''' </summary>
+    Public Overrides Sub BeforeProject(ByVal isTask As Boolean)
+
+        _PowerPoint.App.ActiveWindow.ViewType = Microsoft.Office.Interop.PowerPoint.PpViewType.ppViewNormal
+
+        _PowerPoint.App.CommandBars.Item("Format Object").Visible = False '[書式]メニュー
+        _PowerPoint.App.CommandBars.Item("Comments").Visible = False
+
+    End Sub
+
+    Public Overrides Sub AfterClose()
+
+        MyBase.AfterClose()
+
+    End Sub
+
+End Class

@@ -1,0 +1,408 @@
+Imports System.IO
+Imports System.Xml
+
+''' <summary>
+''' Practice task whose print settings (copies, output type, collate) are kept in settingBackup.xml
+''' under root/Exam1_Project4/Task5. The file sits in a backup folder under the history folder, and
+''' BeforeProject restores the settings from it into the presentation.
+''' </summary>
+Public Class Q1_22
+    Inherits Q1Base
+
+    Dim logger As log4net.ILog
+
+    ''' <summary>
+    ''' データを設定するファイル名
+    ''' </summary>
+    Const SETTING_FILE_NAME As String = "settingBackup.xml"
+
+    Public Sub New()
+        logger = log4net.LogManager.GetLogger("LQ122")
+    End Sub
+
+    ''' <summary>
+    ''' 問題前に行われる処理
+    ''' </summary>
+    ''' <param name="isTask">実行課題のみの場合、True</param>
+    Public Overrides Sub BeforeProject(isTask As Boolean)
+
+        ' Setup runs only in the single-task mode. Otherwise the presentation keeps its current
+        ' print settings.
+        If Not isTask Then Exit Sub
+
+        _PowerPoint.App.ActiveWindow.ViewType = Microsoft.Office.Interop.PowerPoint.PpViewType.ppViewNormal
+        _PowerPoint.App.CommandBars("Comments").Visible = False
+        _PowerPoint.App.CommandBars("Custom Animation").Visible = False
+
+        Dim xmlPath = Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
+        Dim sourcePath = Path.Combine(clsMosBase.GetHistoyFolderPath(), "backup")
+        Dim filename = SETTING_FILE_NAME
+        Dim pre = _PowerPoint.App.ActivePresentation
+        Dim xmlFilePath As String = ""
+        Dim formExam = My.Forms.velrovikExam
+        ' The backup folder is only created while the exam is running. After the exam ends nothing
+        ' here writes to it.
+        If Not formExam.ExamEnd AndAlso Not Directory.Exists(sourcePath) Then
+            Directory.CreateDirectory(sourcePath)
+        End If
+
+        Dim xmlPath_result As String = Path.Combine(xmlPath, filename)
+        Dim xmlPath_kirikae As String = Path.Combine(sourcePath, filename)
+        ' A settings file left in the study folder is moved into the backup folder. The old backup
+        ' is deleted first because File.Copy without overwrite throws when the target exists. The
+        ' source is then deleted, so the move happens only once.
+        If Not formExam.ExamEnd AndAlso File.Exists(xmlPath_result) Then
+            If File.Exists(xmlPath_kirikae) Then
+                File.Delete(xmlPath_kirikae)
+            End If
+            File.Copy(xmlPath_result, xmlPath_kirikae)
+            File.Delete(xmlPath_result)
+        End If
+        ' After the exam ends, the study-folder file is read directly. Before that, the backup
+        ' copy is read.
+        If formExam.ExamEnd Then
+            xmlFilePath = xmlPath_result
+        Else
+            xmlFilePath = xmlPath_kirikae
+        End If
+
+        Dim doc As New XmlDocument
+        Dim rootNode As XmlNode = Nothing
+        Dim clGroupNode As XmlNode = Nothing
+        ' The defaults 0, 0 and 1 match the values the writers leave out, so a missing element
+        ' restores its default. Example: a Task5 holding only NumberOfCopies 4 gives 4 copies,
+        ' output type 0 and collate 1.
+        Dim numberOfCopies As Integer = 0
+        Dim outputType As Integer = 0
+        Dim collate As Integer = 1
+
+        If File.Exists(xmlFilePath) Then
+            doc.LoadXml(My.Computer.FileSystem.ReadAllText(xmlFilePath))
+            ' The file must have a root element, or this chained lookup throws. A missing
+            ' Exam1_Project4 or Task5 leaves the print settings untouched.
+            rootNode = doc.SelectSingleNode("root").SelectSingleNode("Exam1_Project4")
+            If Not IsNothing(rootNode) Then
+                clGroupNode = rootNode.SelectSingleNode("Task5")
+            End If
+            If Not IsNothing(clGroupNode) Then
+                For Each clnode As XmlNode In clGroupNode
+                    Select Case clnode.LocalName
+                        Case "NumberOfCopies"
+                            ' InnerText is converted to Integer implicitly, so non-numeric text
+                            ' throws. A repeated element overwrites the earlier value.
+                            numberOfCopies = clnode.InnerText
+                        Case "OutputType"
+                            outputType = clnode.InnerText
+                        Case "Collate"
+                            collate = clnode.InnerText
+                    End Select
+                Next
+                ' Settings are applied only when Task5 exists. An empty Task5 applies all three
+                ' defaults.
+                pre.PrintOptions.NumberOfCopies = numberOfCopies
+                pre.PrintOptions.OutputType = outputType
+                pre.PrintOptions.Collate = collate
+            End If
+        End If
+
+    End Sub
+
+    ''' <summary>
+    ''' 問題後に行われる処理
+    ''' </summary>
+    ''' <param name="isTask">実行課題のみの場合、True</param>
+    Public Overrides Sub AfterProject(isTask As Boolean)
+
+        If Not isTask Then Exit Sub
+
+        Dim pre = _PowerPoint.App.ActivePresentation
+        Dim numberOfCopies As Integer = 0
+        Dim outputType As Integer = 0
+        Dim collate As Integer = 1
+        ' Current print settings are read before any file work, so what gets saved is the state
+        ' the learner left.
+        numberOfCopies = pre.PrintOptions.NumberOfCopies
+        outputType = pre.PrintOptions.OutputType
+        collate = pre.PrintOptions.Collate
+
+        Dim filename = SETTING_FILE_NAME
+        Dim xmlPath = Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
+        Dim sourcePath = Path.Combine(clsMosBase.GetHistoyFolderPath(), "backup")
+        Dim BackupxmlPath = Path.Combine(sourcePath, filename)
+        Dim doc As New XmlDocument
+        Dim petitionsNode As XmlNode
+        Dim flgCreateXml As Boolean = False
+        Dim rootNode As XmlNode = Nothing
+        Dim clGroupNode As XmlNode = Nothing
+        Dim formExam = My.Forms.velrovikExam
+        ' With no backup file yet, a new document is built with a Shift_JIS declaration. Neither
+        ' branch writes anything once the exam has ended.
+        If Not File.Exists(BackupxmlPath) AndAlso Not formExam.ExamEnd Then
+
+            doc.AppendChild(doc.CreateProcessingInstruction("xml", "version=""1.0"" encoding=""Shift_JIS"""))
+            petitionsNode = doc.CreateElement("root")
+            doc.AppendChild(petitionsNode)
+            rootNode = doc.CreateElement("Exam1_Project4")
+            petitionsNode.AppendChild(rootNode)
+            clGroupNode = doc.CreateElement("Task5")
+            rootNode.AppendChild(clGroupNode)
+            Dim clNode As XmlNode = Nothing
+            Dim cltextNode As XmlText = Nothing
+            ' Values equal to the defaults are not written, and the reader restores absent
+            ' elements to those defaults. Example: 2 copies, output type 0 and collate 1 store
+            ' only NumberOfCopies 2.
+            If numberOfCopies <> 0 Then
+                clNode = doc.CreateElement("NumberOfCopies")
+                cltextNode = doc.CreateTextNode(numberOfCopies)
+                clGroupNode.AppendChild(clNode)
+                clNode.AppendChild(cltextNode)
+            End If
+            If outputType <> 0 Then
+                clNode = doc.CreateElement("OutputType")
+                cltextNode = doc.CreateTextNode(outputType)
+                clGroupNode.AppendChild(clNode)
+                clNode.AppendChild(cltextNode)
+            End If
+            If collate <> 1 Then
+                clNode = doc.CreateElement("Collate")
+                cltextNode = doc.CreateTextNode(collate)
+                clGroupNode.AppendChild(clNode)
+                clNode.AppendChild(cltextNode)
+            End If
+            flgCreateXml = True
+        ElseIf Not formExam.ExamEnd Then
+
+            ' An existing backup is rewritten in place. Only Task5 is emptied and refilled, so
+            ' other groups under root are kept. The file must have a root element.
+            doc.LoadXml(My.Computer.FileSystem.ReadAllText(BackupxmlPath))
+            petitionsNode = doc.SelectSingleNode("root")
+            rootNode = petitionsNode.SelectSingleNode("Exam1_Project4")
+            If Not IsNothing(rootNode) Then
+                clGroupNode = rootNode.SelectSingleNode("Task5")
+            End If
+            Dim petitionsChildNode = petitionsNode.ChildNodes
+            Dim clNode As XmlNode = Nothing
+            Dim cltextNode As XmlText = Nothing
+            If Not IsNothing(clGroupNode) Then
+                ' RemoveAll also drops the attributes of Task5. The saves here and just below
+                ' write the emptied group before the new values are added. The save near the end
+                ' of the method stores the new values.
+                clGroupNode.RemoveAll()
+                doc.Save(BackupxmlPath)
+            Else
+                If IsNothing(rootNode) Then
+                    If IsNothing(petitionsNode) Then
+                        doc.AppendChild(petitionsNode)
+                    End If
+                    rootNode = doc.CreateElement("Exam1_Project4")
+                    petitionsNode.AppendChild(rootNode)
+                End If
+                clGroupNode = doc.CreateElement("Task5")
+                rootNode.AppendChild(clGroupNode)
+            End If
+            doc.Save(BackupxmlPath)
+            If numberOfCopies <> 0 Then
+                clNode = doc.CreateElement("NumberOfCopies")
+                cltextNode = doc.CreateTextNode(numberOfCopies)
+                clGroupNode.AppendChild(clNode)
+                clNode.AppendChild(cltextNode)
+            End If
+            If outputType <> 0 Then
+                clNode = doc.CreateElement("OutputType")
+                cltextNode = doc.CreateTextNode(outputType)
+                clGroupNode.AppendChild(clNode)
+                clNode.AppendChild(cltextNode)
+            End If
+            If collate <> 1 Then
+                clNode = doc.CreateElement("Collate")
+                cltextNode = doc.CreateTextNode(collate)
+                clGroupNode.AppendChild(clNode)
+                clNode.AppendChild(cltextNode)
+            End If
+            flgCreateXml = True
+        End If
+        ' The backup folder is recreated when missing, just before saving.
+        If flgCreateXml Then
+            If Not Directory.Exists(sourcePath) Then
+                Directory.CreateDirectory(sourcePath)
+            End If
+            doc.Save(BackupxmlPath)
+        End If
+
+        ' This path uses a Result folder, not the study folder read in BeforeProject. Its settings
+        ' file is deleted only after the exam has ended.
+        Dim xmlPath_result As String = Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, "Result")
+        Dim fileName_result = SETTING_FILE_NAME
+        Dim filePath_result As String = Path.Combine(xmlPath_result, fileName_result)
+        If formExam.ExamEnd Then
+            If File.Exists(filePath_result) Then
+                File.Delete(filePath_result)
+            End If
+        End If
+    End Sub
+    ''' <summary>
+    ''' 問題終了時処理
+    ''' </summary>
+    Public Overrides Sub AfterClose()
+        Dim filename = SETTING_FILE_NAME
+        Dim xmlPath = Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
+        Dim sourcePath = Path.Combine(clsMosBase.GetHistoyFolderPath(), "backup")
+        Dim BackupxmlPath = Path.Combine(sourcePath, filename)
+        Dim doc As New XmlDocument
+        Dim rootNode As XmlNode = Nothing
+        Dim clGroupNode As XmlNode = Nothing
+        Dim formExam = My.Forms.velrovikExam
+        ' Runs only for question 22 while the exam is running. Task5 in the backup is emptied, and
+        ' BeforeProject later reads that as all three defaults. Other groups in the file stay.
+        If File.Exists(BackupxmlPath) AndAlso _ExamQuest.QuestNo = 22 AndAlso Not formExam.ExamEnd Then
+            doc.LoadXml(My.Computer.FileSystem.ReadAllText(BackupxmlPath))
+            Dim petitionsNode = doc.SelectSingleNode("root")
+            rootNode = petitionsNode.SelectSingleNode("Exam1_Project4")
+            If Not IsNothing(rootNode) Then
+                clGroupNode = rootNode.SelectSingleNode("Task5")
+            End If
+            Dim petitionsChildNode = petitionsNode.ChildNodes
+            If Not IsNothing(clGroupNode) Then
+                clGroupNode.RemoveAll()
+                doc.Save(BackupxmlPath)
+            End If
+            doc.Save(BackupxmlPath)
+        End If
+
+        If Not Directory.Exists(sourcePath) Then
+            Directory.CreateDirectory(sourcePath)
+        End If
+        doc.Save(BackupxmlPath)
+
+        ' Base close handling runs last, after the backup file is written.
+        MyBase.AfterClose()
+    End Sub
+    ''' <summary>
+    ''' Grades the print settings, then saves them to the backup file the same way AfterProject
+    ''' does.
+    ''' </summary>
+    Protected Overrides Function Mark() As Boolean
+        Dim result As New clsResult
+
+        logger.Info("QE01")
+        Try
+            Dim pre = _PowerPoint.App.ActivePresentation
+            ' Expected values are 4 copies, output type 2 and collate 0 (msoFalse, not collated).
+            result.AddResult(pre.PrintOptions.NumberOfCopies = 4)
+            result.AddResult(pre.PrintOptions.OutputType = 2)
+            result.AddResult(pre.PrintOptions.Collate = 0)
+
+            ' Values are read again for saving. The checks above are already recorded.
+            Dim numberOfCopies As Integer = 0
+            Dim outputType As Integer = 0
+            Dim collate As Integer = 1
+            numberOfCopies = pre.PrintOptions.NumberOfCopies
+            outputType = pre.PrintOptions.OutputType
+            collate = pre.PrintOptions.Collate
+
+            Dim filename = SETTING_FILE_NAME
+            Dim xmlPath = Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
+            Dim sourcePath = Path.Combine(clsMosBase.GetHistoyFolderPath(), "backup")
+            Dim BackupxmlPath = Path.Combine(sourcePath, filename)
+            Dim doc As New XmlDocument
+            Dim petitionsNode As XmlNode
+            Dim flgCreateXml As Boolean = False
+            Dim rootNode As XmlNode = Nothing
+            Dim clGroupNode As XmlNode = Nothing
+            Dim formExam = My.Forms.velrovikExam
+            ' This is the same save logic as AfterProject. Keep the two in step when changing the
+            ' XML layout.
+            If Not File.Exists(BackupxmlPath) AndAlso Not formExam.ExamEnd Then
+
+                doc.AppendChild(doc.CreateProcessingInstruction("xml", "version=""1.0"" encoding=""Shift_JIS"""))
+                petitionsNode = doc.CreateElement("root")
+                doc.AppendChild(petitionsNode)
+                rootNode = doc.CreateElement("Exam1_Project4")
+                petitionsNode.AppendChild(rootNode)
+                clGroupNode = doc.CreateElement("Task5")
+                rootNode.AppendChild(clGroupNode)
+                Dim clNode As XmlNode = Nothing
+                Dim cltextNode As XmlText = Nothing
+                If numberOfCopies <> 0 Then
+                    clNode = doc.CreateElement("NumberOfCopies")
+                    cltextNode = doc.CreateTextNode(numberOfCopies)
+                    clGroupNode.AppendChild(clNode)
+                    clNode.AppendChild(cltextNode)
+                End If
+                If outputType <> 0 Then
+                    clNode = doc.CreateElement("OutputType")
+                    cltextNode = doc.CreateTextNode(outputType)
+                    clGroupNode.AppendChild(clNode)
+                    clNode.AppendChild(cltextNode)
+                End If
+                If collate <> 1 Then
+                    clNode = doc.CreateElement("Collate")
+                    cltextNode = doc.CreateTextNode(collate)
+                    clGroupNode.AppendChild(clNode)
+                    clNode.AppendChild(cltextNode)
+                End If
+                flgCreateXml = True
+            ElseIf Not formExam.ExamEnd Then
+
+                doc.LoadXml(My.Computer.FileSystem.ReadAllText(BackupxmlPath))
+                petitionsNode = doc.SelectSingleNode("root")
+                rootNode = petitionsNode.SelectSingleNode("Exam1_Project4")
+                If Not IsNothing(rootNode) Then
+                    clGroupNode = rootNode.SelectSingleNode("Task5")
+                End If
+                Dim petitionsChildNode = petitionsNode.ChildNodes
+                Dim clNode As XmlNode = Nothing
+                Dim cltextNode As XmlText = Nothing
+                If Not IsNothing(clGroupNode) Then
+                    clGroupNode.RemoveAll()
+                    doc.Save(BackupxmlPath)
+                Else
+                    If IsNothing(rootNode) Then
+                        If IsNothing(petitionsNode) Then
+                            doc.AppendChild(petitionsNode)
+                        End If
+                        rootNode = doc.CreateElement("Exam1_Project4")
+                        petitionsNode.AppendChild(rootNode)
+                    End If
+                    clGroupNode = doc.CreateElement("Task5")
+                    rootNode.AppendChild(clGroupNode)
+                End If
+                doc.Save(BackupxmlPath)
+                If numberOfCopies <> 0 Then
+                    clNode = doc.CreateElement("NumberOfCopies")
+                    cltextNode = doc.CreateTextNode(numberOfCopies)
+                    clGroupNode.AppendChild(clNode)
+                    clNode.AppendChild(cltextNode)
+                End If
+                If outputType <> 0 Then
+                    clNode = doc.CreateElement("OutputType")
+                    cltextNode = doc.CreateTextNode(outputType)
+                    clGroupNode.AppendChild(clNode)
+                    clNode.AppendChild(cltextNode)
+                End If
+                If collate <> 1 Then
+                    clNode = doc.CreateElement("Collate")
+                    cltextNode = doc.CreateTextNode(collate)
+                    clGroupNode.AppendChild(clNode)
+                    clNode.AppendChild(cltextNode)
+                End If
+                flgCreateXml = True
+            End If
+            If flgCreateXml Then
+                If Not Directory.Exists(sourcePath) Then
+                    Directory.CreateDirectory(sourcePath)
+                End If
+                doc.Save(BackupxmlPath)
+            End If
+
+        Catch ex As Exception
+            ' An exception in either the checks or the save records a failed check, so a file
+            ' error while saving fails the task.
+            logger.Warn("QE03")
+            result.AddResult(False)
+        End Try
+
+        logger.Info("QE02")
+        Return result.IsRight
+    End Function
+End Class

@@ -1,0 +1,236 @@
+Imports System.Drawing
+Imports System.Xml
+Imports Microsoft.Office.Interop
+Imports Microsoft.Office.Interop.PowerPoint
+
+Public Class Q2_14
+    Inherits Q2Base
+    Private logger As log4net.ILog = log4net.LogManager.GetLogger("LQ214")
+
+
+    ''' <summary>
+    ''' Grades the access slide in two passes. The Interop pass checks the text and colour, then the
+    ''' slide XML pass checks each run. The first failing check returns False at once.
+    ''' </summary>
+    Protected Overrides Function Mark() As Boolean
+        Dim result As New clsResult
+        Dim xmlfile As String = ""
+        logger.Info("QE01")
+        Try
+            Dim slideNo = findSlideNumber("アクセス ")
+            If slideNo > 0 Then
+                Dim slide = _PowerPoint.App.ActivePresentation.Slides(slideNo)
+                Dim targetTxt As New List(Of String)
+                Dim targetTxt2 As New List(Of String)
+                Dim fulltxt As String = ""
+                Dim fulltxt2 As String = ""
+
+                Dim isAccess1Find As Boolean = False
+                Dim isAccess2Find As Boolean = False
+                Dim isUnderline1 As Boolean = False
+                Dim isUnderline2 As Boolean = False
+
+                Dim xmlDom As New XmlDocument
+                Dim nt As XmlNameTable = xmlDom.NameTable
+                Dim ns As XmlNamespaceManager = New XmlNamespaceManager(nt)
+                clsXml.AddNamespace(ns)
+
+
+                ' The slide is exported to a temporary folder. An empty path means the export
+                ' produced nothing. The Finally block deletes whatever path was returned, on every
+                ' return path.
+                xmlfile = clsPowerPointQuest.WritePowerPointXML(_PowerPoint.App)
+                If xmlfile.Length <= 0 Then
+                    Return False
+                End If
+                ' The slide part is chosen by slide position, e.g. slide 3 reads
+                ' ppt\slides\slide3.xml.
+                xmlDom.LoadXml(My.Computer.FileSystem.ReadAllText(IO.Path.Combine(xmlfile, "ppt\slides\slide" & slideNo & ".xml")))
+
+                For Each shape As PowerPoint.Shape In slide.Shapes
+                    ' This pass matches the English shape name, but the XML pass at 59 matches a
+                    ' Japanese name. Each pass only checks anything when its own name is present
+                    ' in the graded file.
+                    If shape.Name = "Content Placeholder 2" Then
+
+                        ' The * wildcards only require each access line to appear somewhere in the
+                        ' text, in any order.
+                        result.AddResult(shape.TextFrame.TextRange.Text Like "*山王線：西赤沢駅から徒歩5分*" AndAlso shape.TextFrame.TextRange.Text Like "*地下鉄みなと線：赤沢駅から徒歩9分*")
+                        result.AddResult(shape.TextFrame.TextRange.Font.Color.RGB = 2500134) 'Black, Text 1
+                    End If
+                Next
+                ' The XML pass is skipped when text or colour is already wrong.
+                If result.IsRight = False Then
+                    Return False
+                End If
+
+                ' Runs are walked in document order. The flags move through the states first line
+                ' found, first line closed, second line found and second line closed. Each run is
+                ' checked against the phase it falls in.
+                For Each shape As XmlNode In xmlDom.SelectNodes("p:sld/p:cSld/p:spTree/p:sp", ns)
+                    Dim node = shape.SelectSingleNode("./p:nvSpPr/p:cNvPr", ns)
+                    If (IsNothing(node) = False AndAlso node.Attributes("name").Value = "コンテンツ プレースホルダー 2") Then
+                        Dim rNodes = shape.SelectNodes("./p:txBody/a:p/a:r", ns)
+                        For Each tmp As XmlNode In rNodes
+                            Dim tnode = tmp.SelectSingleNode("./a:t", ns)
+                            Dim rnode = tmp.SelectSingleNode("./a:rPr", ns)
+                            If Not isUnderline1 Then
+                                ' Runs before the first line starts must carry no underline, no
+                                ' underline fill and no character spacing.
+                                If Not tnode.InnerText.StartsWith("山") AndAlso Not isAccess1Find Then
+                                    result.AddResult(IsNothing(rnode.Attributes("u")))
+                                    result.AddResult(IsNothing(tmp.SelectSingleNode("./a:rPr/a:uFill", ns)))
+                                    result.AddResult(IsNothing(rnode.Attributes("spc")))
+                                    If result.IsRight Then
+                                        Continue For
+                                    Else
+                                        Return False
+                                    End If
+                                End If
+
+                                ' The run starting with 山 opens the first line. It needs a single
+                                ' underline filled with accent2 with no lumMod and no spc
+                                ' attribute.
+                                If tnode.InnerText.StartsWith("山") AndAlso Not isAccess1Find Then
+                                    isAccess1Find = True
+                                    targetTxt.Add(tnode.InnerText)
+                                    If IsNothing(rnode.Attributes("u")) = False Then
+                                        result.AddResult(rnode.Attributes("u").Value = "sng")
+                                        result.AddResult(tmp.SelectSingleNode("./a:rPr/a:uFill/a:solidFill/a:schemeClr", ns).Attributes("val").Value = "accent2")
+                                        result.AddResult(IsNothing(tmp.SelectSingleNode("./a:rPr/a:uFill/a:solidFill/a:schemeClr/a:lumMod", ns)))
+                                        result.AddResult(IsNothing(rnode.Attributes("spc")))
+                                    Else
+                                        result.AddResult(False)
+                                    End If
+                                    If result.IsRight Then
+                                        ' P1 skips the remaining first-line checks for this run.
+                                        ' The second-line block at P1 does nothing here because
+                                        ' isUnderline1 is still False.
+                                        GoTo P1
+                                    Else
+                                        Return False
+                                    End If
+                                End If
+                                ' A run ending with 分 closes the first line. The runs are joined
+                                ' and must equal the whole line, so a line split into several runs
+                                ' still passes, e.g. "山王線：" + "西赤沢駅から徒歩5分".
+                                If tnode.InnerText.EndsWith("分") AndAlso Not isUnderline1 Then
+                                    If isAccess1Find Then
+                                        isUnderline1 = True
+                                        targetTxt.Add(tnode.InnerText)
+                                        If IsNothing(rnode.Attributes("u")) = False Then
+                                            result.AddResult(rnode.Attributes("u").Value = "sng")
+                                            result.AddResult(tmp.SelectSingleNode("./a:rPr/a:uFill/a:solidFill/a:schemeClr", ns).Attributes("val").Value = "accent2")
+                                            result.AddResult(IsNothing(tmp.SelectSingleNode("./a:rPr/a:uFill/a:solidFill/a:schemeClr/a:lumMod", ns)))
+                                            result.AddResult(IsNothing(rnode.Attributes("spc")))
+                                        Else
+                                            result.AddResult(False)
+                                        End If
+
+                                        fulltxt = String.Join("", targetTxt.ToArray)
+                                        result.AddResult(fulltxt = "山王線：西赤沢駅から徒歩5分")
+                                        If result.IsRight Then
+                                            GoTo P1
+                                        Else
+                                            Return False
+                                        End If
+                                    End If
+                                End If
+
+                                ' Middle runs of the first line must carry the same underline as
+                                ' its first and last runs.
+                                If Not tnode.InnerText.StartsWith("地") Then
+                                    If isAccess1Find Then
+                                        targetTxt.Add(tnode.InnerText)
+                                        If IsNothing(rnode.Attributes("u")) = False Then
+                                            result.AddResult(rnode.Attributes("u").Value = "sng")
+                                            result.AddResult(tmp.SelectSingleNode("./a:rPr/a:uFill/a:solidFill/a:schemeClr", ns).Attributes("val").Value = "accent2")
+                                            result.AddResult(IsNothing(tmp.SelectSingleNode("./a:rPr/a:uFill/a:solidFill/a:schemeClr/a:lumMod", ns)))
+                                            result.AddResult(IsNothing(rnode.Attributes("spc")))
+                                        Else
+                                            result.AddResult(False)
+                                        End If
+                                        If result.IsRight Then
+                                            Continue For
+                                        Else
+                                            Return False
+                                        End If
+                                    End If
+                                End If
+                            End If
+P1:
+                            ' The second line is only checked after the first has closed. Its runs
+                            ' must also have spc="-80", which is condensed spacing in hundredths
+                            ' of a point.
+                            If isUnderline1 AndAlso Not isUnderline2 Then
+                                If tnode.InnerText.StartsWith("地") AndAlso Not isAccess2Find Then
+                                    isAccess2Find = True
+                                    targetTxt2.Add(tnode.InnerText)
+                                    If IsNothing(rnode.Attributes("u")) = False Then
+                                        result.AddResult(rnode.Attributes("u").Value = "sng")
+                                        result.AddResult(tmp.SelectSingleNode("./a:rPr/a:uFill/a:solidFill/a:schemeClr", ns).Attributes("val").Value = "accent2")
+                                        result.AddResult(IsNothing(tmp.SelectSingleNode("./a:rPr/a:uFill/a:solidFill/a:schemeClr/a:lumMod", ns)))
+                                        ' A run without spc makes this lookup throw. The Catch at
+                                        ' 192 then grades the task as wrong.
+                                        result.AddResult(rnode.Attributes("spc").Value = "-80")
+                                    Else
+                                        result.AddResult(False)
+                                    End If
+                                    If result.IsRight Then
+                                        Continue For
+                                    Else
+                                        Return False
+                                    End If
+                                End If
+                                ' A run ending with 分 closes the second line. The joined runs must
+                                ' equal the full second line.
+                                If tnode.InnerText.EndsWith("分") AndAlso Not isUnderline2 AndAlso isAccess2Find Then
+                                    isUnderline2 = True
+                                    targetTxt2.Add(tnode.InnerText)
+                                    If IsNothing(rnode.Attributes("u")) = False Then
+                                        result.AddResult(rnode.Attributes("u").Value = "sng")
+                                        result.AddResult(tmp.SelectSingleNode("./a:rPr/a:uFill/a:solidFill/a:schemeClr", ns).Attributes("val").Value = "accent2")
+                                        result.AddResult(IsNothing(tmp.SelectSingleNode("./a:rPr/a:uFill/a:solidFill/a:schemeClr/a:lumMod", ns)))
+                                        result.AddResult(rnode.Attributes("spc").Value = "-80")
+                                    Else
+                                        result.AddResult(False)
+                                    End If
+
+                                    fulltxt2 = String.Join("", targetTxt2.ToArray)
+                                    result.AddResult(fulltxt2 = "地下鉄みなと線：赤沢駅から徒歩9分")
+                                ElseIf Not tnode.InnerText.EndsWith("分") Then
+                                    If isAccess2Find Then
+                                        targetTxt2.Add(tnode.InnerText)
+                                        If IsNothing(rnode.Attributes("u")) = False Then
+                                            result.AddResult(rnode.Attributes("u").Value = "sng")
+                                            result.AddResult(tmp.SelectSingleNode("./a:rPr/a:uFill/a:solidFill/a:schemeClr", ns).Attributes("val").Value = "accent2")
+                                            result.AddResult(IsNothing(tmp.SelectSingleNode("./a:rPr/a:uFill/a:solidFill/a:schemeClr/a:lumMod", ns)))
+                                            result.AddResult(rnode.Attributes("spc").Value = "-80")
+                                        Else
+                                            result.AddResult(False)
+                                        End If
+                                        If result.IsRight = False Then
+                                            Return False
+                                        End If
+                                    End If
+                                End If
+                            End If
+                        Next
+                    End If
+                Next
+
+            Else
+                result.AddResult(False)
+            End If
+        Catch ex As Exception
+            logger.Warn("QE03")
+            result.AddResult(False)
+        Finally
+            clsPowerPointQuest.DeletePowerPointXML(xmlfile)
+        End Try
+        logger.Info("QE02")
+        Return result.IsRight
+    End Function
+
+
+End Class

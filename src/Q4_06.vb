@@ -1,0 +1,112 @@
+Imports Microsoft.Office.Interop
+Imports Microsoft.Office.Core
+Imports System.IO
+
+Public Class Q4_06
+    Inherits Q4Base
+
+    Dim logger As log4net.ILog = log4net.LogManager.GetLogger("LQ406")
+
+    Public Sub New()
+    End Sub
+
+    ''' <summary>
+    ''' Runs only for the task run. Copies the sample video into the study folder so the learner can
+    ''' insert it. Overwrite is on, so a copy left by an earlier run does not make File.Copy throw.
+    ''' </summary>
+    Public Overrides Sub BeforeProject(isTask As Boolean)
+        If isTask Then
+            _PowerPoint.App.ActiveWindow.ViewType = PowerPoint.PpViewType.ppViewNormal
+            Dim Mos01 As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
+            Dim Resources As String = clsMosBase.GetResourcesFolderPath(4)
+            Dim tmpStr As String = Path.Combine(Mos01, "tea.mp4")
+            System.IO.File.Copy(Path.Combine(Resources, "tea.mp4"), tmpStr, True)
+        End If
+    End Sub
+    ''' <summary>
+    ''' Removes the video that BeforeProject copied. File.Delete does not throw when the file itself
+    ''' is already absent.
+    ''' </summary>
+    Public Overrides Sub AfterProject(isTask As Boolean)
+        If isTask Then
+            Dim Mos01 As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
+            System.IO.File.Delete(Path.Combine(Mos01, "tea.mp4"))
+        End If
+    End Sub
+
+    Protected Overrides Function Mark() As Boolean
+        Dim result As New clsResult
+        logger.Info("QE01")
+
+        Try
+            Dim pageSlideNumber As Integer = findSlideNumber("中国茶の入れ方のポイント")
+            If 0 < pageSlideNumber Then
+                Dim objPres As PowerPoint.Presentation = _PowerPoint.App.ActivePresentation
+                Dim objSlide As PowerPoint.Slide = objPres.Slides(pageSlideNumber)
+                'スライド番号3の図形
+                Dim Def As PowerPoint.Shape = objSlide.Shapes(3)
+                Dim DefFlg As Boolean = False
+
+                Dim count As Integer = 0
+
+                Dim SlideRight As Single = 0 '全図形の最大右位置
+                Dim SlideLeft As Single = 0
+                Dim SlideHeight As Single = objPres.PageSetup.SlideHeight
+                Dim SlideWidth As Single = objPres.PageSetup.SlideWidth
+                Dim TextTop As Single = 0
+                ' Bottom edge of the third shape on the slide. It is checked against a fixed lower
+                ' limit further down.
+                Dim TextBottom As Single = Def.Top + Def.Height
+                Dim TextLeft As Single = 0
+                Dim TextHeight As Single = 0
+                Dim TextWidth As Single = 0
+
+                For Each objShape As PowerPoint.Shape In objSlide.Shapes
+                    If objShape.Name = "コンテンツ プレースホルダー 2" Then
+                        ' This is the right edge of the content placeholder. The picture must
+                        ' start at or to the right of it.
+                        SlideLeft = objShape.Left + objShape.Width
+                        count += 1
+                    End If
+                    'テキストボックスチェック
+                    Select Case objShape.Type
+                        Case 16  'msoPicture
+                            If objShape.Name = "tea" Then
+                                TextTop = objShape.Top
+                                TextLeft = objShape.Left
+                                TextHeight = objShape.Height
+                                TextWidth = objShape.Width
+                                ' Height is taken in thousandths of a point, rounded by CInt, and
+                                ' must fall in 170078..170200. For example, 170.1 pt gives 170100
+                                ' and passes.
+                                result.AddResult((CInt(TextHeight * 1000) >= 170078 AndAlso CInt(TextHeight * 1000) <= 170200))
+                                count += 1
+                            End If
+                    End Select
+                Next
+
+                ' Position checks run only once both the placeholder and the picture have been
+                ' counted. Otherwise DefFlg stays False and the check fails.
+                If count = 2 Then
+                    result.AddResult(SlideLeft <= TextLeft)
+                    result.AddResult(SlideRight < TextTop)
+                    ' Right and bottom edges are compared in thousandths, so the picture must stay
+                    ' inside the slide.
+                    result.AddResult(CInt((TextLeft + TextWidth) * 1000) <= SlideWidth * 1000)
+                    result.AddResult(CInt((TextTop + TextHeight) * 1000) <= SlideHeight * 1000)
+                    result.AddResult(260.948883 <= TextBottom)
+                    DefFlg = True
+                End If
+                result.AddResult(DefFlg)
+            Else
+                result.AddResult(False)
+            End If
+        Catch ex As Exception
+            logger.Warn("QE03")
+            result.AddResult(False)
+        End Try
+        logger.Info("QE02")
+        Return result.IsRight
+    End Function
+
+End Class
