@@ -39,7 +39,7 @@ Public Class Q1_22
         Dim filename = SETTING_FILE_NAME
         Dim pre = _PowerPoint.App.ActivePresentation
         Dim xmlFilePath As String = ""
-        Dim formExam = My.Forms.velrovikExam
+        Dim formExam = My.Forms.fomExam
         ' The backup folder is only created while the exam is running. After the exam ends nothing
         ' here writes to it.
         If Not formExam.ExamEnd AndAlso Not Directory.Exists(sourcePath) Then
@@ -134,7 +134,7 @@ Public Class Q1_22
         Dim flgCreateXml As Boolean = False
         Dim rootNode As XmlNode = Nothing
         Dim clGroupNode As XmlNode = Nothing
-        Dim formExam = My.Forms.velrovikExam
+        Dim formExam = My.Forms.fomExam
         ' With no backup file yet, a new document is built with a Shift_JIS declaration. Neither
         ' branch writes anything once the exam has ended.
         If Not File.Exists(BackupxmlPath) AndAlso Not formExam.ExamEnd Then
@@ -251,7 +251,7 @@ Public Class Q1_22
         Dim doc As New XmlDocument
         Dim rootNode As XmlNode = Nothing
         Dim clGroupNode As XmlNode = Nothing
-        Dim formExam = My.Forms.velrovikExam
+        Dim formExam = My.Forms.fomExam
         ' Runs only for question 22 while the exam is running. Task5 in the backup is emptied, and
         ' BeforeProject later reads that as all three defaults. Other groups in the file stay.
         If File.Exists(BackupxmlPath) AndAlso _ExamQuest.QuestNo = 22 AndAlso Not formExam.ExamEnd Then
@@ -309,7 +309,7 @@ Public Class Q1_22
             Dim flgCreateXml As Boolean = False
             Dim rootNode As XmlNode = Nothing
             Dim clGroupNode As XmlNode = Nothing
-            Dim formExam = My.Forms.velrovikExam
+            Dim formExam = My.Forms.fomExam
             ' This is the same save logic as AfterProject. Keep the two in step when changing the
             ' XML layout.
             If Not File.Exists(BackupxmlPath) AndAlso Not formExam.ExamEnd Then

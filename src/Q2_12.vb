@@ -47,9 +47,9 @@ Public Class Q2_12
             Dim blnWriteFlag As Boolean = False
             Dim objXmlElELROOT As XmlNode = Nothing
             Dim objXmlElELChild As XmlNode = Nothing
-            Dim objexamdefine As velrovikExam = Nothing
+            Dim objexamdefine As fomExam = Nothing
 
-            objexamdefine = velrovikExam
+            objexamdefine = fomExam
             ' Once ExamEnd is True, the file is neither read nor written.
             If IO.File.Exists(settingXmlPath) = False And objexamdefine.ExamEnd = False Then
                 'xmlファイルがない場合
@@ -180,7 +180,7 @@ Public Class Q2_12
             Dim blnmovieflg As Boolean = False
             Dim strResamplingStatus2_2_6_val As String = ""
 
-            Dim objexamdefine As velrovikExam = velrovikExam
+            Dim objexamdefine As fomExam = fomExam
             ' After the exam ends, the backup is read from the study folder instead of the history
             ' backup folder.
             If objexamdefine.ExamEnd Then

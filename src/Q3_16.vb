@@ -35,7 +35,7 @@ Public Class Q3_16
             Dim presentation As Presentation = CType(ppt.App, Microsoft.Office.Interop.PowerPoint._Application).ActivePresentation
             Dim slideShowPath As String = ""
 
-            Dim frmExam As velrovikExam = CType(velrovikExam, velrovikExam)
+            Dim frmExam As fomExam = CType(fomExam, fomExam)
 
             If frmExam.ExamEnd = False Then
                 ' The folder is created only when ExamEnd is False, matching the only case in
@@ -239,7 +239,7 @@ Public Class Q3_16
             Dim readSettingRootPPMode As XmlNode = Nothing
             Dim settingDocRewrite As Boolean = False
 
-            Dim frmExam As velrovikExam = CType(velrovikExam, velrovikExam)
+            Dim frmExam As fomExam = CType(fomExam, fomExam)
 
             ' When ExamEnd is True neither branch runs and nothing is saved.
             If File.Exists(btnXMLPath) = False AndAlso frmExam.ExamEnd = False Then
@@ -420,7 +420,7 @@ Public Class Q3_16
         Dim readSettingRootPPMode As XmlNode = Nothing
         ' Only the review modes clear the saved settings. An empty section makes the next
         ' BeforeProject apply nothing.
-        If velrovikExam.ReviewMode = velrovikExam.ReviewModes.Pertask OrElse velrovikExam.ReviewMode = velrovikExam.ReviewModes.Miss OrElse velrovikExam.ReviewMode = velrovikExam.ReviewModes.Mark Then
+        If fomExam.ReviewMode = fomExam.ReviewModes.Pertask OrElse fomExam.ReviewMode = fomExam.ReviewModes.Miss OrElse fomExam.ReviewMode = fomExam.ReviewModes.Mark Then
             ' The section is cleared only for QuestNo 12 through 16. `And` evaluates both
             ' comparisons before the file check.
             If _ExamQuest.QuestNo >= 12 And _ExamQuest.QuestNo < 17 AndAlso
@@ -574,7 +574,7 @@ Public Class Q3_16
             Dim readSettingRootPPMode As XmlNode = Nothing
             Dim settingDocRewrite As Boolean = False
 
-            Dim frmExam As velrovikExam = CType(velrovikExam, velrovikExam)
+            Dim frmExam As fomExam = CType(fomExam, fomExam)
 
             ' A new file with the Shift_JIS declaration is built only when none exists and ExamEnd
             ' is False.

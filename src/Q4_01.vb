@@ -28,7 +28,7 @@ Public Class Q4_01
         Dim sourceFolder As String = System.IO.Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.DesktopDirectory),
             Common.clsMos._StudyDocumentsFolderName, Common.clsMos._StudyFolderName)
 
-        Dim HistoyFolder As String = System.IO.Path.Combine(Common.clsMosBase.GetHistoyFolderPath(), "backup")
+        Dim HistoyFolder As String = System.IO.Path.Combine(clsMosBase.GetHistoyFolderPath(), "backup")
         Dim ExamFileName As String = "settingBackup.xml"
         Dim presentation As Microsoft.Office.Interop.PowerPoint.Presentation =
             App.ActivePresentation
@@ -138,7 +138,7 @@ Public Class Q4_01
             If isTask = False Then
                 ' Copied with overwrite so a repeated start does not fail on a leftover video.
                 ' AfterProject deletes it again.
-                Dim ResourcesFolder = Common.clsMosBase.GetResourcesFolderPath(4)
+                Dim ResourcesFolder = clsMosBase.GetResourcesFolderPath(4)
                 Dim destination As String = IO.Path.Combine(sourceFolder, "tea.mp4")
                 System.IO.File.Copy(
                         System.IO.Path.Combine(ResourcesFolder, "tea.mp4"),
@@ -174,7 +174,7 @@ Common.clsMos._StudyDocumentsFolderName, "Result")
 
 
         Dim ExamFileName As String = "settingBackup.xml"
-        Dim HistoyFolder As String = System.IO.Path.Combine(Common.clsMosBase.GetHistoyFolderPath(), "backup")
+        Dim HistoyFolder As String = System.IO.Path.Combine(clsMosBase.GetHistoyFolderPath(), "backup")
 
         Dim filePath As String = System.IO.Path.Combine(HistoyFolder, ExamFileName)
         'fileが存在しなければ作成   あれば  
@@ -313,7 +313,7 @@ Common.clsMos._StudyDocumentsFolderName, "Result")
         Dim sourceFolder _
             As String = System.IO.Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.DesktopDirectory),
             Common.clsMos._StudyDocumentsFolderName, Common.clsMos._StudyFolderName)
-        Dim HistoyFolder As String = System.IO.Path.Combine(Common.clsMosBase.GetHistoyFolderPath(), "backup")
+        Dim HistoyFolder As String = System.IO.Path.Combine(clsMosBase.GetHistoyFolderPath(), "backup")
 
         Dim ExamFileName As String = "settingBackup.xml"
         Dim HistoryPath As String = System.IO.Path.Combine(HistoyFolder, ExamFileName)
@@ -381,7 +381,7 @@ Common.clsMos._StudyDocumentsFolderName, "Result")
             ' Saves the current guide state with the same layout and rules as AfterProject.
             ' Because this is inside the Try, a write error adds a failed check.
             Dim ExamFileName As String = "settingBackup.xml"
-            Dim HistoyFolder As String = System.IO.Path.Combine(Common.clsMosBase.GetHistoyFolderPath(), "backup")
+            Dim HistoyFolder As String = System.IO.Path.Combine(clsMosBase.GetHistoyFolderPath(), "backup")
 
             Dim filePath As String = System.IO.Path.Combine(HistoyFolder, ExamFileName)
             'fileが存在しなければ作成   あれば  

@@ -29,7 +29,7 @@ Public Class Q5_30
             ' AfterProject deletes the file again.
             System.IO.File.Copy(System.IO.Path.Combine(sPath, "torikeshi.mp4"), ds, True)
 
-            With velrovikExam
+            With fomExam
                 If .ExamEnd = False AndAlso Not System.IO.Directory.Exists(backupFolderPath) Then
                     System.IO.Directory.CreateDirectory(backupFolderPath)
                 End If
@@ -95,7 +95,7 @@ Public Class Q5_30
                     pptPres.PrintOptions.PrintColorType = colorType
                     _PowerPoint.SetForeground()
                     _PowerPoint.App.Windows(1).Activate()
-                    velrovikExam.Activate()
+                    fomExam.Activate()
                     Me.SendEsc()
                 End If
             End With
@@ -124,7 +124,7 @@ Public Class Q5_30
             Dim isFirst As Boolean = False
             Dim xNode As System.Xml.XmlNode = Nothing
             Dim stMenu As velrovikStartMenu = velrovikStartMenu
-            Dim exam As velrovikExam = velrovikExam
+            Dim exam As fomExam = fomExam
 
             ' When the exam has ended, neither branch runs, isFirst stays False and the backup
             ' file is not touched.
@@ -226,7 +226,7 @@ Public Class Q5_30
     Public Overrides Sub AfterClose()
         ' Cleanup runs only in these review modes, but the base AfterClose is called in every
         ' case.
-        If velrovikExam.ReviewMode = velrovikExam.ReviewModes.None OrElse velrovikExam.ReviewMode = velrovikExam.ReviewModes.Project Then
+        If fomExam.ReviewMode = fomExam.ReviewModes.None OrElse fomExam.ReviewMode = fomExam.ReviewModes.Project Then
             Dim docFolder As String = System.IO.Path.Combine(System.Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
             _App.CloseOffice(False)
             Dim backupFolderPath As String = System.IO.Path.Combine(clsMosBase.GetHistoyFolderPath, "backup")

@@ -23,7 +23,7 @@ Public Class Q5_31
             pptPres = _PowerPoint.App.ActivePresentation
             Dim resultFilePath As String = ""
 
-            With velrovikExam
+            With fomExam
                 If .ExamEnd = False AndAlso System.IO.Directory.Exists(backupFolderPath) = False Then
                     System.IO.Directory.CreateDirectory(backupFolderPath)
                 End If
@@ -89,7 +89,7 @@ Public Class Q5_31
                     pptPres.PrintOptions.PrintColorType = colorType
                     _PowerPoint.SetForeground()
                     _PowerPoint.App.Windows(1).Activate()
-                    velrovikExam.Activate()
+                    fomExam.Activate()
                     Me.SendEsc()
                 End If
             End With
@@ -117,7 +117,7 @@ Public Class Q5_31
             Dim nd As System.Xml.XmlNode
             Dim isFirst As Boolean = False
             Dim xNode As System.Xml.XmlNode = Nothing
-            Dim exam As velrovikExam = velrovikExam
+            Dim exam As fomExam = fomExam
             ' When the exam has ended, neither branch runs, isFirst stays False and the backup
             ' file is not touched.
             If System.IO.File.Exists(backupFilePath) = False AndAlso exam.ExamEnd = False Then
@@ -266,7 +266,7 @@ Public Class Q5_31
             Dim isFirst As Boolean = False
             Dim xNode As System.Xml.XmlNode = Nothing
             Dim stMenu As velrovikStartMenu = velrovikStartMenu
-            Dim exam As velrovikExam = velrovikExam
+            Dim exam As fomExam = fomExam
             ' The same two branches as in AfterProject: a new file is built when none exists, and
             ' an existing one has only its Exam5_Project6 element replaced.
             If System.IO.File.Exists(backupFilePath) = False AndAlso exam.ExamEnd = False Then

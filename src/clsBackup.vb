@@ -105,19 +105,19 @@ Public Class clsBackup
     Return questContainerList
   End Function
 
-  Public Function ReadBackupReviewModeXml() As velrovikExam.ReviewModes
+  Public Function ReadBackupReviewModeXml() As fomExam.ReviewModes
     If IsNothing(xmlDoc) Then
-      Return velrovikExam.ReviewModes.None
+      Return fomExam.ReviewModes.None
     End If
 
     Try
       ' The attribute holds the enum's integer value, as WriteBackupXml writes it.
-      Return CType(clsXml.GetRootNode(xmlDoc)("questContainer").Attributes("reviewMode").Value, velrovikExam.ReviewModes)
+      Return CType(clsXml.GetRootNode(xmlDoc)("questContainer").Attributes("reviewMode").Value, fomExam.ReviewModes)
     Catch ex As XmlException
       logger.Error(ex.ToString)
     End Try
 
-    Return velrovikExam.ReviewModes.None
+    Return fomExam.ReviewModes.None
   End Function
 
   Public Function ReadBackupRandomModeXml() As Boolean
@@ -148,7 +148,7 @@ Public Class clsBackup
     Return 0
   End Function
 
-  Public Function WriteBackupXml(exam As clsExam, questContainerList As List(Of clsExamQuestContainer), reviewMode As velrovikExam.ReviewModes, questContainerIndex As Integer) As Boolean
+  Public Function WriteBackupXml(exam As clsExam, questContainerList As List(Of clsExamQuestContainer), reviewMode As fomExam.ReviewModes, questContainerIndex As Integer) As Boolean
     Dim blnRet As Boolean = True
     If IsNothing(xmlDoc) Then
       Return False
