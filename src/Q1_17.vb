@@ -33,7 +33,7 @@ Public Class Q1_17
                     Dim searchCnt As Integer = 0
                     ' Each entry that matches any of slides 1–4 counts once. The order within the
                     ' show is not checked.
-                    For i = 1 To arry.Length - 1
+                    For i = 1 To arry.Length
                         If CInt(arry.GetValue(i)) = presen.Slides(1).SlideID Then
                             searchCnt += 1
                         ElseIf CInt(arry.GetValue(i)) = presen.Slides(2).SlideID Then

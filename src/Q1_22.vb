@@ -272,7 +272,6 @@ Public Class Q1_22
         If Not Directory.Exists(sourcePath) Then
             Directory.CreateDirectory(sourcePath)
         End If
-        doc.Save(BackupxmlPath)
 
         ' Base close handling runs last, after the backup file is written.
         MyBase.AfterClose()

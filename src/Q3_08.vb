@@ -99,7 +99,7 @@ Public Class Q3_08
 
                     'グラフデータの確認
                     '◇系列1：1月から12月の構成比 家電（153077A7.xlsxシートの「売上集計」テーブルのB3セルからB7セルの値）
-                    list = doc.SelectNodes("c:chartSpace/c:chart/c:plotArea/c:pieChart/c:ser/c:cat/c:strRef/c:strCache/c:pt", nsmgr)
+                    list = doc.SelectNodes("c:chartSpace/c:chart/c:plotArea/c:pie3DChart/c:ser/c:cat/c:strRef/c:strCache/c:pt", nsmgr)
                     Dim itemValues = {"家電", "パソコン", "AV機器", "カメラ", "その他"}
 
                     Dim iItemIndex As Integer = 0

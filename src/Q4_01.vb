@@ -26,7 +26,7 @@ Public Class Q4_01
 
         'ガイド復元ファイル作成
         Dim sourceFolder As String = System.IO.Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.DesktopDirectory),
-            Common.clsMos._StudyDocumentsFolderName, Common.clsMos._StudyFolderName)
+            clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
 
         Dim HistoyFolder As String = System.IO.Path.Combine(clsMosBase.GetHistoyFolderPath(), "backup")
         Dim ExamFileName As String = "settingBackup.xml"
@@ -150,7 +150,7 @@ Public Class Q4_01
         'チェックをかけないとならない
         'インストールと異なりresultにファイルが存在する場合前のファイルが残っている可能性あり
         Dim sourceFolder2 As String = System.IO.Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.DesktopDirectory),
-Common.clsMos._StudyDocumentsFolderName, "Result")
+clsMos._StudyDocumentsFolderName, "Result")
         Dim HistoyFolder2 As String = "settingBackup.xml"
         Dim filePath2 As String = System.IO.Path.Combine(sourceFolder2, HistoyFolder2)
         ' At marking, a settingBackup.xml left in the Result folder is removed.
@@ -166,7 +166,7 @@ Common.clsMos._StudyDocumentsFolderName, "Result")
 
         ' File.Delete does not throw when the file is absent, so this also runs when BeforeProject
         ' copied nothing.
-        System.IO.File.Delete(System.IO.Path.Combine(System.IO.Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.DesktopDirectory), Common.clsMos._StudyDocumentsFolderName, Common.clsMos._StudyFolderName), "tea.mp4"))
+        System.IO.File.Delete(System.IO.Path.Combine(System.IO.Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName), "tea.mp4"))
 
         '---------------------------------
         Dim presentation As Microsoft.Office.Interop.PowerPoint.Presentation =
@@ -312,7 +312,7 @@ Common.clsMos._StudyDocumentsFolderName, "Result")
         'データ保存場所
         Dim sourceFolder _
             As String = System.IO.Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.DesktopDirectory),
-            Common.clsMos._StudyDocumentsFolderName, Common.clsMos._StudyFolderName)
+            clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
         Dim HistoyFolder As String = System.IO.Path.Combine(clsMosBase.GetHistoyFolderPath(), "backup")
 
         Dim ExamFileName As String = "settingBackup.xml"

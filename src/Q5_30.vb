@@ -123,7 +123,7 @@ Public Class Q5_30
             Dim nd As System.Xml.XmlNode
             Dim isFirst As Boolean = False
             Dim xNode As System.Xml.XmlNode = Nothing
-            Dim stMenu As velrovikStartMenu = velrovikStartMenu
+            Dim stMenu As fomStartMenu = fomStartMenu
             Dim exam As fomExam = fomExam
 
             ' When the exam has ended, neither branch runs, isFirst stays False and the backup

@@ -265,7 +265,7 @@ Public Class Q5_31
             Dim nd As System.Xml.XmlNode
             Dim isFirst As Boolean = False
             Dim xNode As System.Xml.XmlNode = Nothing
-            Dim stMenu As velrovikStartMenu = velrovikStartMenu
+            Dim stMenu As fomStartMenu = fomStartMenu
             Dim exam As fomExam = fomExam
             ' The same two branches as in AfterProject: a new file is built when none exists, and
             ' an existing one has only its Exam5_Project6 element replaced.

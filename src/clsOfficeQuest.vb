@@ -6,6 +6,7 @@ Imports Microsoft.Win32
 ''' its lifecycle around the project, and SetMark stores what Mark decides.
 ''' </summary>
 Public MustInherit Class clsOfficeQuest
+    Inherits clsMos
 
     Protected _ExamQuest As clsExamQuest
     Protected _App As clsOfficeWindow
@@ -78,6 +79,13 @@ Public MustInherit Class clsOfficeQuest
 
     Public Shared Function BeginWith(text As String, prefix As String) As Boolean
         Return Not IsNothing(text) AndAlso text.StartsWith(prefix, StringComparison.Ordinal)
+    End Function
+
+    ''' <summary>
+    ''' True when both strings are the same once half-width katakana are widened.
+    ''' </summary>
+    Protected Shared Function CompStr(value1 As String, value2 As String) As Boolean
+        Return _ToWideKana(If(value1, "")) = _ToWideKana(If(value2, ""))
     End Function
 
     ''' <summary>

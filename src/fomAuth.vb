@@ -53,7 +53,7 @@ Public Class fomAuth
             Return False
         End If
         Using md5 As MD5 = MD5.Create()
-            Return Convert.ToBase64String(md5.ComputeHash(Text.Encoding.UTF8.GetBytes(answer))) = digest
+            Return Convert.ToBase64String(md5.ComputeHash(System.Text.Encoding.UTF8.GetBytes(answer))) = digest
         End Using
     End Function
 

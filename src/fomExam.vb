@@ -16,8 +16,8 @@ Public Class fomExam
         Pertask
     End Enum
 
-    Public ExamEnd As Boolean = False
-    Public ReviewMode As ReviewModes = ReviewModes.None
+    Public Property ExamEnd As Boolean = False
+    Public Property ReviewMode As ReviewModes = ReviewModes.None
 
     Public Shared ReadOnly ExamSeconds As Integer = 50 * 60
 
@@ -113,6 +113,21 @@ Public Class fomExam
         _OpenProject()
     End Sub
 
+    ''' <summary>
+    ''' The tasks of the open project (or the one task of a task review), and the window it is open in.
+    ''' </summary>
+    Friend ReadOnly Property ProjectQuests As List(Of clsExamQuest)
+        Get
+            Return _Quests
+        End Get
+    End Property
+
+    Friend ReadOnly Property OfficeWindow As clsOfficeWindow
+        Get
+            Return _Window
+        End Get
+    End Property
+
     Private ReadOnly Property _IsTask As Boolean
         Get
             Return ReviewMode = ReviewModes.Pertask OrElse ReviewMode = ReviewModes.Miss OrElse ReviewMode = ReviewModes.Mark
@@ -205,16 +220,17 @@ Public Class fomExam
     End Sub
 
     ''' <summary>
-    ''' Leaves the open project: saves the file, grades each task and closes the office window,
-    ''' undoing the graders' escapes last in, first out.
+    ''' Leaves the open project: saves the file, grades each task, lets each grader put its
+    ''' settings aside (some close the office window there) and closes the window, undoing the
+    ''' graders' escapes last in, first out.
     ''' </summary>
     Private Sub _CloseProject(isTimeOut As Boolean)
-        For Each quest As clsExamQuest In _Quests
-            _Call("AfterProject", quest, Sub() quest.OfficeResult.AfterProject(_IsTask))
-        Next
         _Window.SaveFile()
         For Each quest As clsExamQuest In _Quests
             _Call("SetMark", quest, Sub() quest.OfficeResult.SetMark(isTimeOut))
+        Next
+        For Each quest As clsExamQuest In _Quests
+            _Call("AfterProject", quest, Sub() quest.OfficeResult.AfterProject(_IsTask))
         Next
         _Window.CloseFile()
         For ii As Integer = _Quests.Count - 1 To 0 Step -1
@@ -222,6 +238,7 @@ Public Class fomExam
             _Call("AfterClose", quest, Sub() quest.OfficeResult.AfterClose())
         Next
         _Window.CloseOffice(False)
+        _Window = Nothing
         _Index += _Quests.Count
         If Not ExamEnd Then
             Dim backup As New clsBackup
@@ -289,18 +306,48 @@ Public Class fomExam
             lvwResult.Items.Add(item)
         Next
 
-        Dim standards As New List(Of clsStandard)
-        For ii As Integer = 0 To clsMos.StandardList.Length - 1
-            Dim no As Integer = ii + 1
-            Dim quests = _Exam.QuestList.Where(Function(q) q.Standard = no)
-            standards.Add(New clsStandard With {.No = no, .Title = clsMos.StandardList(ii), .CaseCount = quests.Count, .RightCount = quests.Count(Function(q) q.IsAllRight)})
-        Next
+        Dim standards As List(Of clsStandard) = GetStandardList(_Exam)
         Dim chart As New clsRadarChart(picChart)
         chart.WriteChart(standards.Select(Function(s) s.GetRightRate()).ToArray())
         lblRates.Text = String.Join(vbCrLf, standards.Select(Function(s) String.Format("{0} {1}: {2}%", s.No, s.Title, s.GetRightRate())))
-        Dim total As New clsStandard With {.CaseCount = _Exam.QuestList.Count, .RightCount = _Exam.QuestList.Count(Function(q) q.IsAllRight)}
+        Dim total As New clsStandard With {.CaseCount = _Exam.QuestList.Count, .RightCount = _Exam.QuestList.Where(Function(q) q.IsAllRight).Count()}
         lblTotal.Text = String.Format("正答率 {0}%", total.GetRightRate())
         btnPrint.Enabled = clsPrint.IsSetPrinter
+    End Sub
+
+    ''' <summary>
+    ''' For each skill area, the tasks of that area and the right ones.
+    ''' </summary>
+    Friend Shared Function GetStandardList(exam As clsExam) As List(Of clsStandard)
+        Dim standards As New List(Of clsStandard)
+        For ii As Integer = 0 To clsMos.StandardList.Length - 1
+            Dim no As Integer = ii + 1
+            Dim quests = exam.QuestList.Where(Function(q) q.Standard = no)
+            standards.Add(New clsStandard With {.No = no, .Title = clsMos.StandardList(ii), .CaseCount = quests.Count, .RightCount = quests.Count(Function(q) q.IsAllRight)})
+        Next
+        Return standards
+    End Function
+
+    ''' <summary>
+    ''' Closing the screen in the middle of the exam leaves the open project as it is saved, so that
+    ''' the start menu can resume the exam from the backup; the study folder keeps its files.
+    ''' </summary>
+    Private Sub fomExam_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
+        tmrExam.Enabled = False
+        If pnlExam.Visible AndAlso Not IsNothing(_Window) Then
+            _Window.SaveFile()
+            _Window.CloseFile()
+            For ii As Integer = _Quests.Count - 1 To 0 Step -1
+                Dim quest As clsExamQuest = _Quests(ii)
+                _Call("AfterClose", quest, Sub() quest.OfficeResult.AfterClose())
+            Next
+            _Window.CloseOffice(False)
+            _Window = Nothing
+            If ExamEnd Then
+                _StudyFolder.Close()
+            End If
+        End If
+        My.Forms.fomStartMenu.Show()
     End Sub
 
     Private Sub lvwResult_ItemChecked(sender As Object, e As ItemCheckedEventArgs) Handles lvwResult.ItemChecked
@@ -339,7 +386,6 @@ Public Class fomExam
     End Sub
 
     Private Sub btnMenu_Click(sender As Object, e As EventArgs) Handles btnMenu.Click
-        Me.Hide()
-        My.Forms.fomStartMenu.Show()
+        Me.Close()
     End Sub
 End Class

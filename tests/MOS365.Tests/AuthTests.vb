@@ -7,6 +7,7 @@ Public Class AuthTests
     <Fact>
     Public Sub RefusesWrongAndEmptyAnswers()
         Using form As New fomAuth
+            form.Show()
             Dim question As String = form.lblQuestion.Text
             For Each answer As String In {"", "12345678"}
                 form.txtAnswer.Text = answer

@@ -1,0 +1,145 @@
+Imports Microsoft.Office.Core
+Imports Microsoft.Office.Interop.PowerPoint
+
+''' <summary>
+''' For each exam, a grader that reads the object model and one that reads the saved file's XML:
+''' right when the presentation is laid out to its check, wrong with one thing off.
+''' </summary>
+Public Class GraderTests
+    Private Const NsP As String = "xmlns:a=""http://schemas.openxmlformats.org/drawingml/2006/main"" xmlns:r=""http://schemas.openxmlformats.org/officeDocument/2006/relationships"" xmlns:p=""http://schemas.openxmlformats.org/presentationml/2006/main"""
+
+    Private Shared Sub _AddSlides(presentation As Presentation, ParamArray titles As String())
+        For Each title As String In titles
+            ExamRun.AddSlide(presentation, title)
+        Next
+    End Sub
+
+    Private Shared Function _Theme(schemeName As String) As String
+        Return String.Format("<a:theme {0} name=""{1}""><a:themeElements><a:clrScheme name=""{1}""/></a:themeElements></a:theme>", NsP, schemeName)
+    End Function
+
+    Public Class Exam1
+        Private Shared Sub _HideSlides(presentation As Presentation, hiddenTitle As String)
+            _AddSlides(presentation, "1", "2", "3", "4", "5", "6", "7", "8", "カスタマイズ事例①：語学専門派遣会社", "カスタマイズ事例②：銀行系派遣会社", "11")
+            For Each slide As Slide In presentation.Slides
+                Dim title As String = slide.Shapes.Title.TextFrame.TextRange.Text
+                slide.SlideShowTransition.Hidden = If(title.StartsWith("カスタマイズ") OrElse title = hiddenTitle, MsoTriState.msoTrue, MsoTriState.msoFalse)
+            Next
+        End Sub
+
+        <Fact>
+        Public Sub Q1_09HiddenSlidesFromTheObjectModel()
+            Assert.True(ExamRun.Grade(1, 9, Sub(p) _HideSlides(p, "")))
+            Assert.False(ExamRun.Grade(1, 9, Sub(p) _HideSlides(p, "11")))
+        End Sub
+
+        <Fact>
+        Public Sub Q1_35ThemeColorsFromTheSavedXml()
+            Dim layout = Function(scheme As String) New Action(Of Presentation)(
+                Sub(p)
+                    ExamRun.WritePackage(p, "ppt/theme/theme1.xml", _Theme(scheme))
+                    p.Final = True
+                End Sub)
+            Assert.True(ExamRun.Grade(1, 35, layout("青")))
+            Assert.False(ExamRun.Grade(1, 35, layout("緑")))
+        End Sub
+    End Class
+
+    Public Class Exam2
+        <Fact>
+        Public Sub Q2_11SlideShowSettingsFromTheObjectModel()
+            Dim layout = Function(loopShow As MsoTriState) New Action(Of Presentation)(
+                Sub(p)
+                    p.SlideShowSettings.ShowType = PpSlideShowType.ppShowTypeWindow2
+                    p.SlideShowSettings.ShowWithAnimation = MsoTriState.msoFalse
+                    p.SlideShowSettings.ShowWithNarration = MsoTriState.msoTrue
+                    p.SlideShowSettings.LoopUntilStopped = loopShow
+                End Sub)
+            Assert.True(ExamRun.Grade(2, 11, layout(MsoTriState.msoFalse)))
+            Assert.False(ExamRun.Grade(2, 11, layout(MsoTriState.msoTrue)))
+        End Sub
+
+        <Fact>
+        Public Sub Q2_17SummaryZoomLinksFromTheSavedXml()
+            Dim layout = Function(secondTarget As String) New Action(Of Presentation)(
+                Sub(p)
+                    _AddSlides(p, "歯の健康について", "コース紹介", "3")
+                    p.SectionProperties.AddBeforeSlide(1, "概要")
+                    p.SectionProperties.AddBeforeSlide(2, "サマリー セクション")
+                    Dim picture As String = "<p:pic><p:nvPicPr><p:cNvPr id=""{0}"" name=""z{0}""><a:hlinkClick r:id=""rId{0}""/></p:cNvPr></p:nvPicPr></p:pic>"
+                    ExamRun.WritePackage(p,
+                        "ppt/slides/slide2.xml", String.Format("<p:sld {0}><p:cSld><p:spTree>{1}{2}</p:spTree></p:cSld></p:sld>", NsP, String.Format(picture, 2), String.Format(picture, 3)),
+                        "ppt/slides/_rels/slide2.xml.rels", String.Format("<Relationships xmlns=""http://schemas.openxmlformats.org/package/2006/relationships""><Relationship Id=""rId2"" Target=""slide3.xml""/><Relationship Id=""rId3"" Target=""{0}""/></Relationships>", secondTarget))
+                End Sub)
+            Assert.True(ExamRun.Grade(2, 17, layout("slide7.xml")))
+            Assert.False(ExamRun.Grade(2, 17, layout("slide5.xml")))
+        End Sub
+    End Class
+
+    Public Class Exam3
+        <Fact>
+        Public Sub Q3_05KioskShowFromTheObjectModel()
+            Dim layout = Function(endingSlide As Integer) New Action(Of Presentation)(
+                Sub(p)
+                    p.SlideShowSettings.ShowType = PpSlideShowType.ppShowTypeKiosk
+                    p.SlideShowSettings.StartingSlide = 2
+                    p.SlideShowSettings.EndingSlide = endingSlide
+                End Sub)
+            Assert.True(ExamRun.Grade(3, 5, layout(7)))
+            Assert.False(ExamRun.Grade(3, 5, layout(8)))
+        End Sub
+
+        <Fact>
+        Public Sub Q3_06ReadOnlyRecommendedFromTheSavedXml()
+            Dim layout = Function(value As String) New Action(Of Presentation)(
+                Sub(p) ExamRun.WritePackage(p, "ppt/presProps.xml", String.Format(
+                    "<p:presentationPr {0}><p:extLst><p:ext uri=""1""/><p:ext uri=""2""/><p:ext uri=""3""/><p:ext uri=""4""><p1710:readonlyRecommended xmlns:p1710=""http://schemas.microsoft.com/office/powerpoint/2017/10/main"" val=""{1}""/></p:ext></p:extLst></p:presentationPr>", NsP, value)))
+            Assert.True(ExamRun.Grade(3, 6, layout("1")))
+            Assert.False(ExamRun.Grade(3, 6, layout("0")))
+        End Sub
+    End Class
+
+    Public Class Exam4
+        <Fact>
+        Public Sub Q4_34SlideOrderFromTheObjectModel()
+            Dim titles As String() = {"グループ概要", "事業紹介", "グループコンセプト", "グループ会社一覧" & Chr(11) & "-Food-", "レストラン", "カフェ", "ケータリング"}
+            Assert.True(ExamRun.Grade(4, 34, Sub(p) _AddSlides(p, titles)))
+            Assert.False(ExamRun.Grade(4, 34, Sub(p) _AddSlides(p, titles.Reverse().ToArray())))
+        End Sub
+
+        <Fact>
+        Public Sub Q4_18ThemeAndSlideSizeFromTheSavedXml()
+            Dim layout = Function(scheme As String) New Action(Of Presentation)(
+                Sub(p)
+                    p.PageSetup.SlideSize = PpSlideSizeType.ppSlideSizeOnScreen16x10
+                    p.PageSetup.SlideWidth = 720
+                    p.PageSetup.SlideHeight = 450
+                    ExamRun.WritePackage(p, "ppt/theme/theme1.xml", _Theme(scheme))
+                End Sub)
+            Assert.True(ExamRun.Grade(4, 18, layout("イオン")))
+            Assert.False(ExamRun.Grade(4, 18, layout("Office")))
+        End Sub
+    End Class
+
+    Public Class Exam5
+        <Fact>
+        Public Sub Q5_23CoverTransitionFromTheObjectModel()
+            Dim layout = Function(lastEffect As PpEntryEffect) New Action(Of Presentation)(
+                Sub(p)
+                    _AddSlides(p, "生徒募集のご案内", "コース紹介")
+                    p.Slides(1).SlideShowTransition.EntryEffect = PpEntryEffect.ppEffectCoverLeftUp
+                    p.Slides(2).SlideShowTransition.EntryEffect = lastEffect
+                End Sub)
+            Assert.True(ExamRun.Grade(5, 23, layout(PpEntryEffect.ppEffectCoverLeftUp)))
+            Assert.False(ExamRun.Grade(5, 23, layout(PpEntryEffect.ppEffectNone)))
+        End Sub
+
+        <Fact>
+        Public Sub Q5_35EmbeddedFontsFromTheSavedXml()
+            Dim layout = Function(subset As String) New Action(Of Presentation)(
+                Sub(p) ExamRun.WritePackage(p, "ppt/presentation.xml", String.Format("<p:presentation {0} embedTrueTypeFonts=""1"" saveSubsetFonts=""{1}""/>", NsP, subset)))
+            Assert.True(ExamRun.Grade(5, 35, layout("1")))
+            Assert.False(ExamRun.Grade(5, 35, layout("0")))
+        End Sub
+    End Class
+End Class

@@ -1,0 +1,86 @@
+Imports System.Xml
+Imports Microsoft.Win32
+
+''' <summary>
+''' The rules the jobs rest on: results, registry escapes and the result XML.
+''' </summary>
+Public Class RuleTests
+    <Fact>
+    Public Sub ResultIsRightOnlyWhenSomethingWasAddedAndAllWereRight()
+        Dim result As New clsResult
+        Assert.False(result.IsRight)
+        result.AddResult(True)
+        Assert.True(result.IsRight)
+        result.AddResult(False)
+        result.AddResult(True)
+        Assert.False(result.IsRight)
+    End Sub
+
+    <Fact>
+    Public Sub EscapeRestoresAValueOrDeletesOneThatWasNotThere()
+        Dim key As String = "Software\MOS365Tests\Escape"
+        clsCommon.SetRegValue(key, "Kept", 7, RegistryValueKind.DWord)
+        clsCommon.DeleteRegValue(key, "Absent")
+        Dim kept As New clsCommon.EscapeRegValue
+        Dim absent As New clsCommon.EscapeRegValue
+        kept.Escape(key, "Kept", RegistryValueKind.DWord)
+        absent.Escape(key, "Absent", RegistryValueKind.String)
+        clsCommon.SetRegValue(key, "Kept", 9, RegistryValueKind.DWord)
+        clsCommon.SetRegValue(key, "Absent", "x", RegistryValueKind.String)
+
+        kept.Restore()
+        absent.Restore()
+
+        Using regKey As RegistryKey = Registry.CurrentUser.OpenSubKey(key)
+            Assert.Equal(7, regKey.GetValue("Kept"))
+            Assert.Null(regKey.GetValue("Absent"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub EscapeRegValuesPutsBackTheWholeKey()
+        Dim key As String = "Software\MOS365Tests\Values"
+        clsCommon.SetRegValue(key, "url1", "a", RegistryValueKind.String)
+        Dim values As New clsOfficeQuest.EscapeRegValues(key)
+        values.Escape(True)
+        Using regKey As RegistryKey = Registry.CurrentUser.OpenSubKey(key)
+            Assert.Empty(regKey.GetValueNames())
+        End Using
+        clsCommon.SetRegValue(key, "url2", "b", RegistryValueKind.String)
+
+        values.Restore()
+
+        Using regKey As RegistryKey = Registry.CurrentUser.OpenSubKey(key)
+            Assert.Equal({"url1"}, regKey.GetValueNames())
+            Assert.Equal("a", regKey.GetValue("url1"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ExamResultXmlReadsBack()
+        Dim exam As clsExam = ExamRun.LoadExam(3)
+        exam.QuestList(4).Result = clsResult.ResultTypes.Right
+        exam.QuestList(5).Result = clsResult.ResultTypes.Wrong
+        exam.QuestList(5).ReviewResult = clsResult.ResultTypes.Right
+        exam.QuestList(6).Mark = True
+        exam.QuestList(6).IsTimeOut = True
+
+        Dim document As New XmlDocument
+        Dim examNode As XmlElement = exam.GetResultXml(document, True)
+        Dim texts As New List(Of XmlNode)
+        For examNo As Short = 1 To clsMosBase.ExamQty
+            texts.Add(clsXml.GetRootNode(clsXml.LoadXml(clsMosBase.GetExamTextFilePath(examNo), False)))
+        Next
+        Dim readBack As New clsExam
+        Assert.True(readBack.SetResultQuestList(examNode))
+        Assert.True(readBack.SetQuestXml(texts, examNode))
+
+        Assert.Equal(3, readBack.ExamNo)
+        Assert.Equal(35, readBack.QuestList.Count)
+        Assert.Equal(clsResult.ResultTypes.Right, readBack.QuestList(4).Result)
+        Assert.True(readBack.QuestList(5).IsAllRight)
+        Assert.True(readBack.QuestList(6).Mark AndAlso readBack.QuestList(6).IsTimeOut)
+        Assert.Equal(exam.QuestList(6).Title, readBack.QuestList(6).Title)
+        Assert.IsType(Of Q3_07)(readBack.QuestList(6).OfficeResult)
+    End Sub
+End Class
