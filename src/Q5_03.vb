@@ -6,7 +6,7 @@ Public Class Q5_03
         Dim retResult As New clsResult
         Dim idSlide As Integer
         Dim mySld As PowerPoint.Slide
-        Dim objAnim As PowerPoint.Animation
+        Dim objAnim As PowerPoint.AnimationSettings
         Dim slideCount As Integer
 
         logger.Info("QE01")

@@ -60,7 +60,7 @@ Public Class fomExam
         lvwResult.Columns.Add("結果", 80)
         pnlExam.Controls.AddRange(New Control() {lblTime, lblProject, pnlTasks, btnNext, btnEnd})
         pnlResult.Controls.AddRange(New Control() {lvwResult, picChart, lblRates, lblTotal, btnPrint, btnMenu})
-        Dim reviewTexts As String() = {"すべて", "チェック", "不正解", "プロジェクト", "見直し"}
+        Dim reviewTexts As String() = {"すべて", "あとで見直す", "不正解", "プロジェクト", "見直し"}
         Dim modes As ReviewModes() = {ReviewModes.Normal, ReviewModes.Mark, ReviewModes.Miss, ReviewModes.Project, ReviewModes.Pertask}
         For ii As Integer = 0 To modes.Length - 1
             Dim mode As ReviewModes = modes(ii)
@@ -286,7 +286,7 @@ Public Class fomExam
         If Not ExamEnd Then
             ExamEnd = True
             clsBackup.DeleteBackupXml()
-            For Each quest As clsExamQuest In _Exam.QuestList
+            For Each quest As clsExamQuest In _Exam.QuestList.GroupBy(Function(q) q.ProjectNo).Select(Function(g) g.First())
                 Dim filePath As String = Path.Combine(_StudyFolder.Path, _ExamFileName(quest))
                 If File.Exists(filePath) Then
                     clsCommon.CopyFile(filePath, Path.Combine(clsMosBase.GetHistoyFolderPath(), clsMosBase.ExamReviewFileName(quest.ExamNo, quest.ProjectNo, _StartDate)))

@@ -6,7 +6,7 @@ Imports Microsoft.Office.Core
 
 Namespace Microsoft.Office.Interop.PowerPoint
 
-    ' An item that knows the collection it was first added to (for Index, Parent and Delete).
+    ' An item that knows the collection it was first added to (for its index, and to leave it).
     Friend Interface IOwned
         Property Owner As Object
     End Interface
@@ -45,10 +45,7 @@ Namespace Microsoft.Office.Interop.PowerPoint
             End Get
         End Property
         Public Function Add(item As T) As T
-            Return Insert(L.Count + 1, item)
-        End Function
-        Friend Function Insert(index As Integer, item As T) As T
-            L.Insert(index - 1, item)
+            L.Add(item)
             Dim o = TryCast(item, IOwned)
             If o IsNot Nothing AndAlso o.Owner Is Nothing Then o.Owner = Me
             Return item
@@ -285,9 +282,9 @@ Namespace Microsoft.Office.Interop.PowerPoint
             Return N(sectionIndex - 1).Item2
         End Function
         Public Function AddBeforeSlide(SlideIndex As Integer, sectionName As String) As Integer
-            N.Add(Tuple.Create(SlideIndex, sectionName))
-            N.Sort(Function(a, b) a.Item1.CompareTo(b.Item1))
-            Return N.FindIndex(Function(t) t.Item1 = SlideIndex AndAlso t.Item2 = sectionName) + 1
+            Dim i = N.FindLastIndex(Function(t) t.Item1 <= SlideIndex) + 1
+            N.Insert(i, Tuple.Create(SlideIndex, sectionName))
+            Return i + 1
         End Function
     End Class
 

@@ -37,7 +37,7 @@ Namespace Microsoft.Office.Core
     End Class
 
     Public Class TextFrame2
-        Public Property TextRange As New TextRange2
+        Public ReadOnly Property TextRange As New TextRange2
         Public Property Column As New TextColumn2
     End Class
 

@@ -46,7 +46,7 @@ Namespace Microsoft.Office.Interop.PowerPoint
         Private Shared LastId As Integer
         Friend Property Owner As Object Implements IOwned.Owner
         Public Sub New()
-            TextFrame = New TextFrame With {.TextRange = New TextRange With {.R2 = TextFrame2.TextRange}}
+            TextFrame = New TextFrame(TextFrame2.TextRange)
         End Sub
         Public Property Id As Integer = Threading.Interlocked.Increment(LastId)
         Public Property Name As String = ""
@@ -58,8 +58,8 @@ Namespace Microsoft.Office.Interop.PowerPoint
         Public Property Width As Single
         Public Property Height As Single
         Public Property HasTextFrame As MsoTriState
-        Public Property TextFrame2 As New TextFrame2
-        Public Property TextFrame As TextFrame
+        Public ReadOnly Property TextFrame2 As New TextFrame2
+        Public ReadOnly Property TextFrame As TextFrame
         Public Property PlaceholderFormat As New PlaceholderFormat
         Public Property GroupItems As New GroupShapes
         Public Property Fill As New FillFormat
@@ -154,13 +154,9 @@ Namespace Microsoft.Office.Interop.PowerPoint
         Public Property ResamplingStatus As PpMediaTaskStatus
     End Class
 
-    Public Class Animation
-        Public Property EntryEffect As PpEntryEffect
-    End Class
-
     Public Class AnimationSettings
-        Inherits Animation
         Public Property Animate As MsoTriState
+        Public Property EntryEffect As PpEntryEffect
         Public Property AdvanceMode As PpAdvanceMode = PpAdvanceMode.ppAdvanceOnClick
         Public Property PlaySettings As New PlaySettings
     End Class

@@ -34,7 +34,6 @@ Namespace Microsoft.Office.Interop.PowerPoint
         Public Property Comments As New Comments
         Public Property TimeLine As New TimeLine
         Public Property Background As New ShapeRange
-        Public Property Master As Master
         Public Property CustomLayout As CustomLayout
         Public Property Design As Design
         ' Follows the slide's place in its presentation.
@@ -77,7 +76,6 @@ Namespace Microsoft.Office.Interop.PowerPoint
         Public Property CustomLayouts As New CustomLayouts
         Public Property Shapes As New Shapes
         Public Property HeadersFooters As New HeadersFooters
-        Public Property Background As New ShapeRange
     End Class
 
     Public Class CustomLayouts

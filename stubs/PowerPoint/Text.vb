@@ -6,7 +6,10 @@ Imports Microsoft.Office.Core
 Namespace Microsoft.Office.Interop.PowerPoint
 
     Public Class TextFrame
-        Public Property TextRange As TextRange
+        Friend Sub New(r2 As TextRange2)
+            TextRange = New TextRange With {.R2 = r2}
+        End Sub
+        Public ReadOnly Property TextRange As TextRange
         Public Property Orientation As MsoTextOrientation = MsoTextOrientation.msoTextOrientationHorizontal
         Public ReadOnly Property HasText As MsoTriState
             Get
@@ -16,7 +19,7 @@ Namespace Microsoft.Office.Interop.PowerPoint
     End Class
 
     Public Class TextRange
-        Friend R2 As New TextRange2
+        Friend R2 As TextRange2
         Public Property Font As New Font
         Public Property ParagraphFormat As New ParagraphFormat
         Public Property Text As String
@@ -30,7 +33,6 @@ Namespace Microsoft.Office.Interop.PowerPoint
     End Class
 
     Public Class Font
-        Public Property Name As String = ""
         Public Property Size As Single
         Public Property Bold As MsoTriState
         Public Property Color As New ColorFormat
