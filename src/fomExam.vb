@@ -80,6 +80,8 @@ Public Class fomExam
         For ii As Integer = 0 To exam.QuestList.Count - 1
             containers.Add(New clsExamQuestContainer With {.QuestIndex = ii, .ExamQuest = exam.QuestList(ii)})
         Next
+        ' A new exam leaves behind the one that was left in the middle, with its files.
+        clsBackup.DeleteBackupXml()
         _Run(exam, containers, ReviewModes.None, 0, False, False)
     End Sub
 
@@ -105,6 +107,9 @@ Public Class fomExam
         pnlExam.Visible = True
         _StudyFolder = New clsMosBase.clsStudyFolder
         _StudyFolder.Open()
+        If Not isRestore Then
+            _StudyFolder.Clear()
+        End If
         If _Containers.Count = 0 Then
             _Finish()
             Return

@@ -84,3 +84,29 @@ Public Class RuleTests
         Assert.IsType(Of Q3_07)(readBack.QuestList(6).OfficeResult)
     End Sub
 End Class
+
+''' <summary>
+''' Finding slides by title and checking their order, through the stand-in.
+''' </summary>
+Public Class SlideOrderTests
+    <Fact>
+    Public Sub SlidePositionFollowsTheTitleList()
+        Dim quest As clsExamQuest = ExamRun.LoadExam(2).QuestList(0)
+        Dim window As clsPowerPointWindow = ExamRun.OpenQuest(quest)
+        Dim grader As clsPowerPointQuest = quest.OfficeResult
+        For Each title As String In {"abc", "x3", "x2", "x4"}
+            ExamRun.AddSlide(window.App.ActivePresentation, title)
+        Next
+        Dim titles As String() = {"abc", "x2", "x3", "x4"}
+
+        Assert.Equal(1, grader.findSlideNumber("ABC"))
+        Assert.Equal(3, grader.findSlideNumber("x2"))
+        Assert.Equal(-1, grader.findSlideNumber("none"))
+        Assert.True(grader.IsRightSlidePosition("abc", titles))
+        Assert.True(grader.IsRightSlidePosition("x4", titles))
+        Assert.False(grader.IsRightSlidePosition("x2", titles))
+        Assert.False(grader.IsRightSlidePosition("x3", titles))
+        window.CloseFile()
+        window.CloseOffice()
+    End Sub
+End Class
