@@ -237,6 +237,18 @@ Public Class fomExam
         For Each quest As clsExamQuest In _Quests
             _Call("AfterProject", quest, Sub() quest.OfficeResult.AfterProject(_IsTask))
         Next
+        _CloseWindow()
+        _Index += _Quests.Count
+        If Not ExamEnd Then
+            Dim backup As New clsBackup
+            backup.WriteBackupXml(_Exam, _Containers, ReviewMode, _Index)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Closes the file and the window; AfterClose runs in the reverse order of BeforeOpen.
+    ''' </summary>
+    Private Sub _CloseWindow()
         _Window.CloseFile()
         For ii As Integer = _Quests.Count - 1 To 0 Step -1
             Dim quest As clsExamQuest = _Quests(ii)
@@ -244,11 +256,6 @@ Public Class fomExam
         Next
         _Window.CloseOffice(False)
         _Window = Nothing
-        _Index += _Quests.Count
-        If Not ExamEnd Then
-            Dim backup As New clsBackup
-            backup.WriteBackupXml(_Exam, _Containers, ReviewMode, _Index)
-        End If
     End Sub
 
     Private Sub btnNext_Click(sender As Object, e As EventArgs) Handles btnNext.Click
@@ -341,13 +348,7 @@ Public Class fomExam
         tmrExam.Enabled = False
         If pnlExam.Visible AndAlso Not IsNothing(_Window) Then
             _Window.SaveFile()
-            _Window.CloseFile()
-            For ii As Integer = _Quests.Count - 1 To 0 Step -1
-                Dim quest As clsExamQuest = _Quests(ii)
-                _Call("AfterClose", quest, Sub() quest.OfficeResult.AfterClose())
-            Next
-            _Window.CloseOffice(False)
-            _Window = Nothing
+            _CloseWindow()
             If ExamEnd Then
                 _StudyFolder.Close()
             End If
