@@ -80,8 +80,13 @@ Public Class fomExam
         For ii As Integer = 0 To exam.QuestList.Count - 1
             containers.Add(New clsExamQuestContainer With {.QuestIndex = ii, .ExamQuest = exam.QuestList(ii)})
         Next
-        ' A new exam leaves behind the one that was left in the middle, with its files.
+        ' A new exam leaves behind the one that was left in the middle, with its files and the
+        ' settings the graders kept for it.
         clsBackup.DeleteBackupXml()
+        Dim settingFolder As String = Path.Combine(clsMosBase.GetHistoyFolderPath(), "backup")
+        If Directory.Exists(settingFolder) Then
+            clsMosBase.DeleteInnerFiles(settingFolder)
+        End If
         _Run(exam, containers, ReviewModes.None, 0, False, False)
     End Sub
 
