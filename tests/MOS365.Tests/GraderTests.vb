@@ -34,6 +34,22 @@ Public Class GraderTests
         End Sub
 
         <Fact>
+        Public Sub Q1_17CustomShowCountsEveryOneOfItsSlides()
+            Dim layout = Function(lastSlide As Integer) New Action(Of Presentation)(
+                Sub(p)
+                    _AddSlides(p, "1", "2", "3", "4", "5")
+                    ' PowerPoint hands SlideIDs back as an array that starts at 1.
+                    Dim ids As Array = Array.CreateInstance(GetType(Integer), {4}, {1})
+                    For ii As Integer = 1 To 4
+                        ids.SetValue(p.Slides(If(ii = 4, lastSlide, ii)).SlideID, ii)
+                    Next
+                    p.SlideShowSettings.NamedSlideShows.Add(New NamedSlideShow With {.Name = "SWOT分析", .SlideIDs = ids})
+                End Sub)
+            Assert.True(ExamRun.Grade(1, 17, layout(4)))
+            Assert.False(ExamRun.Grade(1, 17, layout(5)))
+        End Sub
+
+        <Fact>
         Public Sub Q1_35ThemeColorsFromTheSavedXml()
             Dim layout = Function(scheme As String) New Action(Of Presentation)(
                 Sub(p)
