@@ -47,7 +47,6 @@ Public Class fomExam
     Friend lblTotal As New Label With {.Location = New Point(500, 440), .AutoSize = True}
     Friend WithEvents btnPrint As New Button With {.Text = "印刷", .Location = New Point(12, 480), .Size = New Size(70, 30)}
     Friend WithEvents btnMenu As New Button With {.Text = "メニューへ", .Location = New Point(88, 480), .Size = New Size(90, 30)}
-    Friend ReviewButtons As New Dictionary(Of ReviewModes, Button)
 
     Public Sub New()
         Me.Text = clsMos.AppConstName
@@ -66,7 +65,6 @@ Public Class fomExam
             Dim mode As ReviewModes = modes(ii)
             Dim button As New Button With {.Text = reviewTexts(ii), .Location = New Point(184 + 84 * ii, 480), .Size = New Size(80, 30)}
             AddHandler button.Click, Sub() StartReview(mode)
-            ReviewButtons.Add(mode, button)
             pnlResult.Controls.Add(button)
         Next
         Me.Controls.AddRange(New Control() {pnlExam, pnlResult})
