@@ -4,6 +4,7 @@
 Module modMain
     <STAThread()>
     Public Sub Main()
+        log4net.Config.BasicConfigurator.Configure()
         Application.EnableVisualStyles()
         Application.SetCompatibleTextRenderingDefault(False)
 
