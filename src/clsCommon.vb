@@ -87,8 +87,8 @@ Public Class clsCommon
             Return Nothing
         End If
         Dim filePath As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "image", fileName)
-        Using stream As New FileStream(filePath, FileMode.Open, FileAccess.Read)
-            Return New Bitmap(Image.FromStream(stream))
+        Using stream As New FileStream(filePath, FileMode.Open, FileAccess.Read), loaded As Image = Image.FromStream(stream)
+            Return New Bitmap(loaded)
         End Using
     End Function
 

@@ -147,14 +147,17 @@ Public Class fomExam
     End Function
 
     ''' <summary>
-    ''' Runs a lifecycle call; one that raises is logged and the run goes on.
+    ''' Runs a lifecycle call on each quest's grader in turn; one that raises is logged and the run
+    ''' goes on.
     ''' </summary>
-    Private Sub _Call(name As String, quest As clsExamQuest, action As Action)
-        Try
-            action()
-        Catch ex As Exception
-            logger.Warn(String.Format("{0} Q{1}_{2:00}: {3}", name, quest.ExamNo, quest.QuestNo, ex.Message))
-        End Try
+    Private Sub _Call(name As String, quests As IEnumerable(Of clsExamQuest), action As Action(Of clsOfficeQuest))
+        For Each quest As clsExamQuest In quests
+            Try
+                action(quest.OfficeResult)
+            Catch ex As Exception
+                logger.Warn(String.Format("{0} Q{1}_{2:00}: {3}", name, quest.ExamNo, quest.QuestNo, ex.Message))
+            End Try
+        Next
     End Sub
 
     Private Sub _OpenProject()
@@ -191,16 +194,12 @@ Public Class fomExam
         _IsRestore = False
         For Each quest As clsExamQuest In _Quests
             quest.OfficeResult.Initialise(quest, _Window)
-            _Call("BeforeOpen", quest, Sub() quest.OfficeResult.BeforeOpen(isRestore))
         Next
+        _Call("BeforeOpen", _Quests, Sub(grader) grader.BeforeOpen(isRestore))
         _Window.OpenOffice(isRestore)
         _Window.OpenFile(filePath)
-        For Each quest As clsExamQuest In _Quests
-            _Call("AfterLoad", quest, Sub() quest.OfficeResult.AfterLoad(isRestore))
-        Next
-        For Each quest As clsExamQuest In _Quests
-            _Call("BeforeProject", quest, Sub() quest.OfficeResult.BeforeProject(_IsTask))
-        Next
+        _Call("AfterLoad", _Quests, Sub(grader) grader.AfterLoad(isRestore))
+        _Call("BeforeProject", _Quests, Sub(grader) grader.BeforeProject(_IsTask))
         _ShowProject()
     End Sub
 
@@ -234,12 +233,8 @@ Public Class fomExam
     ''' </summary>
     Private Sub _CloseProject(isTimeOut As Boolean)
         _Window.SaveFile()
-        For Each quest As clsExamQuest In _Quests
-            _Call("SetMark", quest, Sub() quest.OfficeResult.SetMark(isTimeOut))
-        Next
-        For Each quest As clsExamQuest In _Quests
-            _Call("AfterProject", quest, Sub() quest.OfficeResult.AfterProject(_IsTask))
-        Next
+        _Call("SetMark", _Quests, Sub(grader) grader.SetMark(isTimeOut))
+        _Call("AfterProject", _Quests, Sub(grader) grader.AfterProject(_IsTask))
         _CloseWindow()
         _Index += _Quests.Count
         If Not ExamEnd Then
@@ -253,10 +248,7 @@ Public Class fomExam
     ''' </summary>
     Private Sub _CloseWindow()
         _Window.CloseFile()
-        For ii As Integer = _Quests.Count - 1 To 0 Step -1
-            Dim quest As clsExamQuest = _Quests(ii)
-            _Call("AfterClose", quest, Sub() quest.OfficeResult.AfterClose())
-        Next
+        _Call("AfterClose", Enumerable.Reverse(_Quests), Sub(grader) grader.AfterClose())
         _Window.CloseOffice(False)
         _Window = Nothing
     End Sub
