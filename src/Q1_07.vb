@@ -169,7 +169,7 @@ Public Class Q1_07
                                         For Each ps1s As Shape In s3.Shapes
                                             ' The frame's cNvPr id is matched against the live
                                             ' shape's Id, so its position is read through Interop.
-                                            If ps1s.Id = CInt(node_monkey_cNvPr.Attributes.Item("id").Value) Then
+                                            If ps1s.Id = CInt(node_monkey_cNvPr.Attributes("id").Value) Then
                                                 ' The edges are Integer, so Single positions are
                                                 ' rounded on assignment; for example, a Top of 120.6
                                                 ' becomes 121.
@@ -192,7 +192,7 @@ Public Class Q1_07
                                     ElseIf childNode.Attributes(0).Value = "{B175BA06-021C-4DE8-82EB-D4FCE5C2BE76}" Then
                                         logger.Info("QE01_14")
                                         For Each ps2s As Shape In s3.Shapes
-                                            If ps2s.Id = CInt(node_monkey_cNvPr.Attributes.Item("id").Value) Then
+                                            If ps2s.Id = CInt(node_monkey_cNvPr.Attributes("id").Value) Then
                                                 Ptr2ndTop = ps2s.Top
                                                 Ptr2ndBottom = ps2s.Top + ps2s.Height
                                                 Ptr2ndLeft = ps2s.Left

@@ -31,8 +31,8 @@ Public Class Q5_05
                         For j As Integer = 0 To xmlDoc.ChildNodes(1).ChildNodes.Count - 1
                             If xmlDoc.ChildNodes(1).ChildNodes(j).InnerText = "確認して修正しました。電話番号を確認してください。" Then
                                 ' A matching comment without a status attribute adds no result.
-                                If Not IsNothing(xmlDoc.ChildNodes(1).ChildNodes(j).Attributes.Item("status")) Then
-                                    result.AddResult(xmlDoc.ChildNodes(1).ChildNodes(j).Attributes.Item("status").Value = "resolved")
+                                If Not IsNothing(xmlDoc.ChildNodes(1).ChildNodes(j).Attributes("status")) Then
+                                    result.AddResult(xmlDoc.ChildNodes(1).ChildNodes(j).Attributes("status").Value = "resolved")
                                 End If
                             End If
                         Next

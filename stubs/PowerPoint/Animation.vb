@@ -21,7 +21,14 @@ Namespace Microsoft.Office.Interop.PowerPoint
         Public Property Shape As Shape
         Public Property EffectType As MsoAnimEffect
         Public Property [Exit] As MsoTriState
-        Public Property DisplayName As String = ""
+        ' Named after the animated shape as the animation list shows it: its text when it holds
+        ' text (Q2_02, Q4_03 compare that), else its name (Q3_15).
+        Public ReadOnly Property DisplayName As String
+            Get
+                If Shape Is Nothing Then Return ""
+                Return If(Shape.TextFrame.TextRange.Text = "", Shape.Name, Shape.TextFrame.TextRange.Text)
+            End Get
+        End Property
         Public Property Timing As New Timing
         Public Property EffectParameters As New EffectParameters
         Public Property Behaviors As New AnimationBehaviors

@@ -198,7 +198,7 @@ Namespace Microsoft.Office.Interop.PowerPoint
         Public Property OutputType As PpPrintOutputType = PpPrintOutputType.ppPrintOutputSlides
         Public Property PrintColorType As PpPrintColorType
         Public Property NumberOfCopies As Integer = 1
-        Public Property Collate As MsoTriState
+        Public Property Collate As MsoTriState = MsoTriState.msoTrue
         Public Property HandoutOrder As PpPrintHandoutOrder
         Public Property SectionIndex As Integer
     End Class

@@ -110,7 +110,7 @@ Namespace Microsoft.Office.Core
     End Class
 
     Public Class ParagraphFormat2
-        Public Property Alignment As MsoParagraphAlignment
+        Public Property Alignment As MsoParagraphAlignment = MsoParagraphAlignment.msoAlignLeft
         Public Property SpaceWithin As Single
         Public Property Bullet As New BulletFormat2
     End Class

@@ -28,6 +28,27 @@ Public Class GraderTests
         End Sub
 
         <Fact>
+        Public Sub Q1_07SectionZoomsFromTheSavedXml()
+            ' Each zoom is saved as its frame (section id, shape id) and its picture (link).
+            Dim zoom As String = "<p:graphicFrame><p:nvGraphicFramePr><p:cNvPr id=""{0}"" name=""z""/></p:nvGraphicFramePr><a:graphic><a:graphicData><psez:sectionZm><psez:sectionZmObj sectionId=""{{{1}}}""/></psez:sectionZm></a:graphicData></a:graphic></p:graphicFrame>" &
+                "<p:pic><p:nvPicPr><p:cNvPr id=""{0}"" name=""セクション ズーム {0}""><a:hlinkClick r:id=""rId{2}""/></p:cNvPr></p:nvPicPr></p:pic>"
+            Dim layout = Function(secondLeft As Single) New Action(Of Presentation)(
+                Sub(p)
+                    Dim slide As Slide = ExamRun.AddSlide(p, "語学")
+                    slide.Shapes.Title.Height = 100
+                    Dim first As Shape = slide.Shapes.Add(New Shape With {.Type = MsoShapeType.msoShapeTypeMixed, .Left = 100, .Top = 150, .Width = 200, .Height = 120})
+                    Dim second As Shape = slide.Shapes.Add(New Shape With {.Type = MsoShapeType.msoShapeTypeMixed, .Left = secondLeft, .Top = 150, .Width = 200, .Height = 120})
+                    ExamRun.WritePackage(p,
+                        "ppt/slides/slide1.xml", String.Format("<p:sld {0} xmlns:psez=""http://schemas.microsoft.com/office/powerpoint/2016/sectionzoom""><p:cSld><p:spTree>{1}{2}</p:spTree></p:cSld></p:sld>", NsP,
+                            String.Format(zoom, first.Id, "0E67A39C-ABB0-4088-9442-4578F6CC6D88", 2), String.Format(zoom, second.Id, "B175BA06-021C-4DE8-82EB-D4FCE5C2BE76", 3)),
+                        "ppt/slides/_rels/slide1.xml.rels", "<Relationships xmlns=""http://schemas.openxmlformats.org/package/2006/relationships""><Relationship Id=""rId2"" Target=""slide2.xml""/><Relationship Id=""rId3"" Target=""slide6.xml""/></Relationships>")
+                End Sub)
+            Assert.True(ExamRun.Grade(1, 7, layout(400)))
+            ' The second zoom overlaps the first.
+            Assert.False(ExamRun.Grade(1, 7, layout(200)))
+        End Sub
+
+        <Fact>
         Public Sub Q1_09HiddenSlidesFromTheObjectModel()
             Assert.True(ExamRun.Grade(1, 9, Sub(p) _HideSlides(p, "")))
             Assert.False(ExamRun.Grade(1, 9, Sub(p) _HideSlides(p, "11")))
@@ -138,6 +159,18 @@ Public Class GraderTests
     End Class
 
     Public Class Exam5
+        <Fact>
+        Public Sub Q5_05ResolvedCommentFromTheSavedXml()
+            Dim layout = Function(status As String) New Action(Of Presentation)(
+                Sub(p)
+                    _AddSlides(p, "校舎一覧")
+                    p.Slides(1).Comments.Add(New Comment With {.Text = "確認して修正しました。電話番号を確認してください。"})
+                    ExamRun.WritePackage(p, "ppt/comments/modernComment_106_1CDEBEA4.xml", String.Format(
+                        "<?xml version=""1.0"" encoding=""UTF-8"" standalone=""yes""?><p188:cmLst {0} xmlns:p188=""http://schemas.microsoft.com/office/powerpoint/2018/8/main""><p188:cm id=""{{1}}"" status=""{1}""><p188:txBody><a:p><a:r><a:t>確認して修正しました。電話番号を確認してください。</a:t></a:r></a:p></p188:txBody></p188:cm></p188:cmLst>", NsP, status))
+                End Sub)
+            Assert.True(ExamRun.Grade(5, 5, layout("resolved")))
+            Assert.False(ExamRun.Grade(5, 5, layout("active")))
+        End Sub
         <Fact>
         Public Sub Q5_23CoverTransitionFromTheObjectModel()
             Dim layout = Function(lastEffect As PpEntryEffect) New Action(Of Presentation)(
