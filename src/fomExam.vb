@@ -74,10 +74,6 @@ Public Class fomExam
     ''' Starts a new exam from its first project.
     ''' </summary>
     Public Sub StartExam(exam As clsExam)
-        Dim containers As New List(Of clsExamQuestContainer)
-        For ii As Integer = 0 To exam.QuestList.Count - 1
-            containers.Add(New clsExamQuestContainer With {.QuestIndex = ii, .ExamQuest = exam.QuestList(ii)})
-        Next
         ' A new exam leaves behind the one that was left in the middle, with its files and the
         ' settings the graders kept for it.
         clsBackup.DeleteBackupXml()
@@ -85,8 +81,15 @@ Public Class fomExam
         If Directory.Exists(settingFolder) Then
             clsMosBase.DeleteInnerFiles(settingFolder)
         End If
-        _Run(exam, containers, ReviewModes.None, 0, False, False)
+        _Run(exam, _MakeContainers(exam, exam.QuestList), ReviewModes.None, 0, False, False)
     End Sub
+
+    ''' <summary>
+    ''' The run of the given quests of the exam, each with its place in the exam's list.
+    ''' </summary>
+    Private Shared Function _MakeContainers(exam As clsExam, quests As IEnumerable(Of clsExamQuest)) As List(Of clsExamQuestContainer)
+        Return quests.Select(Function(q) New clsExamQuestContainer With {.QuestIndex = exam.QuestList.IndexOf(q), .ExamQuest = q}).ToList()
+    End Function
 
     ''' <summary>
     ''' Continues an exam read back from the backup at the project where it stopped.
@@ -374,11 +377,7 @@ Public Class fomExam
             Case ReviewModes.Mark
                 quests = quests.Where(Function(q) q.Mark)
         End Select
-        Dim containers As New List(Of clsExamQuestContainer)
-        For Each quest As clsExamQuest In quests
-            containers.Add(New clsExamQuestContainer With {.QuestIndex = _Exam.QuestList.IndexOf(quest), .ExamQuest = quest})
-        Next
-        _Run(_Exam, containers, mode, 0, True, False)
+        _Run(_Exam, _MakeContainers(_Exam, quests), mode, 0, True, False)
     End Sub
 
     Private Sub btnPrint_Click(sender As Object, e As EventArgs) Handles btnPrint.Click
