@@ -45,21 +45,23 @@ Public Class Q1_18
         Dim presen = _PowerPoint.App.ActivePresentation
         Dim settingFilePath = ""
         Dim slideNumber = findSlideNumber("中華四大料理")
-        Dim slide = presen.Slides(slideNumber)
-        For Each shape As Microsoft.Office.Interop.PowerPoint.Shape In slide.Shapes
-            ' These live values are kept only for shapes that the XML below does not supply.
-            Select Case shape.TextFrame.TextRange.Text
-                Case "北京料理"
-                    beijingTop = shape.Top
-                Case "広東料理"
-                    cantonTop = shape.Top
-                Case "上海料理"
-                    shanghaiTop = shape.Top
-                Case "四川料理"
-                    sichuanTop = shape.Top
-                Case Else
-            End Select
-        Next
+        If slideNumber > 0 Then
+            Dim slide = presen.Slides(slideNumber)
+            For Each shape As Microsoft.Office.Interop.PowerPoint.Shape In slide.Shapes
+                ' These live values are kept only for shapes that the XML below does not supply.
+                Select Case shape.TextFrame.TextRange.Text
+                    Case "北京料理"
+                        beijingTop = shape.Top
+                    Case "広東料理"
+                        cantonTop = shape.Top
+                    Case "上海料理"
+                        shanghaiTop = shape.Top
+                    Case "四川料理"
+                        sichuanTop = shape.Top
+                    Case Else
+                End Select
+            Next
+        End If
 
         If form.ExamEnd = False Then
             If (IO.Directory.Exists(backupDataFolder) = False) Then
@@ -212,8 +214,8 @@ Public Class Q1_18
         If isTask = False Then
 
             Dim xmlnodeTaskSub2 As Xml.XmlNode = Nothing
-            ' These defaults equal the values AfterProject leaves out of Task5, so an absent
-            ' element reads back as the value that was skipped.
+            ' These defaults equal the values AfterProject leaves out of Task5. An absent copy
+            ' count or output type is left as PowerPoint has it, since 0 is no valid value.
             Dim NumberOfCopies As Integer = 0
             Dim OutputType As Integer = 0
             Dim Collate As Integer = 1
@@ -239,10 +241,10 @@ Public Class Q1_18
                         End Select
                     Next
                     ' Applied only when a Task5 node exists. An emptied Task5, as left by
-                    ' AfterClose, applies all three defaults.
+                    ' AfterClose, applies only the Collate default.
                     Dim pre = presen.PrintOptions
-                    pre.NumberOfCopies = NumberOfCopies
-                    pre.OutputType = CType(OutputType, Microsoft.Office.Interop.PowerPoint.PpPrintOutputType)
+                    If NumberOfCopies <> 0 Then pre.NumberOfCopies = NumberOfCopies
+                    If OutputType <> 0 Then pre.OutputType = CType(OutputType, Microsoft.Office.Interop.PowerPoint.PpPrintOutputType)
                     pre.Collate = CType(Collate, Microsoft.Office.Core.MsoTriState)
                 End If
             End If
@@ -300,8 +302,8 @@ Public Class Q1_18
                     Dim xmlnodeItem As Xml.XmlNode = Nothing
                     Dim xmlText1 As Xml.XmlText = Nothing
 
-                    ' Zero copies, OutputType 0 and Collate 1 are omitted. BeforeProject's
-                    ' defaults stand in for them.
+                    ' Zero copies, OutputType 0 and Collate 1 are omitted. BeforeProject then
+                    ' leaves copies and output type as they are and applies Collate 1.
                     If NumberOfCopies <> 0 Then
                         xmlnodeItem = xmld.CreateElement("NumberOfCopies")
                         xmlText1 = xmld.CreateTextNode(NumberOfCopies)

@@ -69,9 +69,9 @@ Public Class Q1_22
         Dim doc As New XmlDocument
         Dim rootNode As XmlNode = Nothing
         Dim clGroupNode As XmlNode = Nothing
-        ' The defaults 0, 0 and 1 match the values the writers leave out, so a missing element
-        ' restores its default. Example: a Task5 holding only NumberOfCopies 4 gives 4 copies,
-        ' output type 0 and collate 1.
+        ' The defaults 0, 0 and 1 match the values the writers leave out. A missing copy count or
+        ' output type is left as PowerPoint has it, since 0 is no valid value. Example: a Task5
+        ' holding only NumberOfCopies 4 gives 4 copies, the current output type and collate 1.
         Dim numberOfCopies As Integer = 0
         Dim outputType As Integer = 0
         Dim collate As Integer = 1
@@ -97,10 +97,10 @@ Public Class Q1_22
                             collate = clnode.InnerText
                     End Select
                 Next
-                ' Settings are applied only when Task5 exists. An empty Task5 applies all three
-                ' defaults.
-                pre.PrintOptions.NumberOfCopies = numberOfCopies
-                pre.PrintOptions.OutputType = outputType
+                ' Settings are applied only when Task5 exists. An empty Task5 applies only the
+                ' Collate default.
+                If numberOfCopies <> 0 Then pre.PrintOptions.NumberOfCopies = numberOfCopies
+                If outputType <> 0 Then pre.PrintOptions.OutputType = outputType
                 pre.PrintOptions.Collate = collate
             End If
         End If

@@ -68,7 +68,7 @@ Public Class Q2_01
             Dim xml As XmlDocument = New XmlDocument()
             Dim xn As XmlNode = Nothing
             ' These defaults stay when the file, the node or a child is missing: no slide range,
-            ' colour type 0 (no preview switch) and output type 0.
+            ' colour type 0 (no preview switch) and output type 0 (left as it is).
             Dim colorType As Integer = 0
             Dim startPage As Integer = 1
             Dim endPage As Integer = 1
@@ -120,8 +120,8 @@ Public Class Q2_01
                     Next
                 End If
             End If
-            ' Set even when no setting file was read, using the 0 default.
-            activePresen.PrintOptions.OutputType = CType(ProprintOutputType2_1_3, PpPrintOutputType) '印刷内容
+            ' Left as it is when no output type was read, since 0 is no valid value.
+            If ProprintOutputType2_1_3 <> 0 Then activePresen.PrintOptions.OutputType = CType(ProprintOutputType2_1_3, PpPrintOutputType) '印刷内容
             If colorType <> 0 Then '色指定が白黒でない場合、印刷プレビュー画面に
                 ' The colour type is applied while the window is in print preview. PowerPoint is
                 ' then brought forward and window 1 activated, and only after that does focus

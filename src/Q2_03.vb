@@ -139,7 +139,8 @@ Public Class Q2_03 : Inherits Q2Base
             End If
 
 
-            myPresen.PrintOptions.OutputType = outputMode
+            ' Left as it is when no output type was read, since 0 is no valid value.
+            If outputMode <> 0 Then myPresen.PrintOptions.OutputType = outputMode
 
             If (slideNo <> 0) Then
 
@@ -388,17 +389,19 @@ Public Class Q2_03 : Inherits Q2Base
 
         Dim xmlDoc As New Xml.XmlDocument
         Dim xmlRoot As XmlNode = Nothing
-        xmlDoc.LoadXml(My.Computer.FileSystem.ReadAllText(filePath))
+        If IO.File.Exists(filePath) Then
+            xmlDoc.LoadXml(My.Computer.FileSystem.ReadAllText(filePath))
 
-        ' The saved settings are cleared after the task closes, so the next BeforeProject that
-        ' reads this file finds an empty Exam2_Project1 and restores nothing. RemoveAll also drops
-        ' any attributes on the node.
-        xmlRoot = xmlDoc.SelectSingleNode("root").SelectSingleNode("Exam2_Project1")
+            ' The saved settings are cleared after the task closes, so the next BeforeProject that
+            ' reads this file finds an empty Exam2_Project1 and restores nothing. RemoveAll also drops
+            ' any attributes on the node.
+            xmlRoot = xmlDoc.SelectSingleNode("root").SelectSingleNode("Exam2_Project1")
 
-        If Not IsNothing(xmlRoot) Then
+            If Not IsNothing(xmlRoot) Then
 
-            xmlRoot.RemoveAll()
-            xmlDoc.Save(filePath)
+                xmlRoot.RemoveAll()
+                xmlDoc.Save(filePath)
+            End If
         End If
 
         MyBase.AfterClose()

@@ -25,8 +25,9 @@ Public Class Q2_10
                 ' into the first branch, and its text then fails the check.
                 If objMysp.Name <> "Footer Placeholder 5" Then
                     ' Any other notes-master shape holding the text also fails, so the text must
-                    ' appear only in the footer.
-                    objResult.AddResult(objMysp.TextFrame2.TextRange.Text.Contains("首都圏計画") = False)
+                    ' appear only in the footer. A shape with no text frame, such as the slide
+                    ' image, holds no text.
+                    If objMysp.HasTextFrame Then objResult.AddResult(objMysp.TextFrame2.TextRange.Text.Contains("首都圏計画") = False)
                 Else
                     '名前フッターが［首都圏計画］と入力される。
                     objResult.AddResult(objMysp.TextFrame2.TextRange.Text.Equals("首都圏計画"))

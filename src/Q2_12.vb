@@ -141,18 +141,20 @@ Public Class Q2_12
         Dim objDom As XmlDocument = New XmlDocument()
         Dim objXmlElELROOT As XmlNode = Nothing
 
-        objDom.LoadXml(My.Computer.FileSystem.ReadAllText(settingXmlPath))
+        If IO.File.Exists(settingXmlPath) Then
+            objDom.LoadXml(My.Computer.FileSystem.ReadAllText(settingXmlPath))
 
-        'rootノードを取得
-        objXmlElELROOT = objDom.SelectSingleNode("root")
+            'rootノードを取得
+            objXmlElELROOT = objDom.SelectSingleNode("root")
 
-        Dim objXmlElELChild As XmlNode = objXmlElELROOT.SelectSingleNode("Exam2_Project2")
-        If Not IsNothing(objXmlElELChild) Then
-            ' RemoveAll empties Exam2_Project2 but keeps the element, so a stale Done status
-            ' cannot pass the next attempt.
-            objXmlElELChild.RemoveAll()
+            Dim objXmlElELChild As XmlNode = objXmlElELROOT.SelectSingleNode("Exam2_Project2")
+            If Not IsNothing(objXmlElELChild) Then
+                ' RemoveAll empties Exam2_Project2 but keeps the element, so a stale Done status
+                ' cannot pass the next attempt.
+                objXmlElELChild.RemoveAll()
 
-            objDom.Save(settingXmlPath)
+                objDom.Save(settingXmlPath)
+            End If
         End If
 
         MyBase.AfterClose()

@@ -48,10 +48,8 @@ Public Class Q2_14
                 xmlDom.LoadXml(My.Computer.FileSystem.ReadAllText(IO.Path.Combine(xmlfile, "ppt\slides\slide" & slideNo & ".xml")))
 
                 For Each shape As PowerPoint.Shape In slide.Shapes
-                    ' This pass matches the English shape name, but the XML pass at 59 matches a
-                    ' Japanese name. Each pass only checks anything when its own name is present
-                    ' in the graded file.
-                    If shape.Name = "Content Placeholder 2" Then
+                    ' Both passes match the placeholder by its English or its Japanese name.
+                    If shape.Name = "Content Placeholder 2" OrElse shape.Name = "コンテンツ プレースホルダー 2" Then
 
                         ' The * wildcards only require each access line to appear somewhere in the
                         ' text, in any order.
@@ -69,7 +67,7 @@ Public Class Q2_14
                 ' checked against the phase it falls in.
                 For Each shape As XmlNode In xmlDom.SelectNodes("p:sld/p:cSld/p:spTree/p:sp", ns)
                     Dim node = shape.SelectSingleNode("./p:nvSpPr/p:cNvPr", ns)
-                    If (IsNothing(node) = False AndAlso node.Attributes("name").Value = "コンテンツ プレースホルダー 2") Then
+                    If (IsNothing(node) = False AndAlso (node.Attributes("name").Value = "コンテンツ プレースホルダー 2" OrElse node.Attributes("name").Value = "Content Placeholder 2")) Then
                         Dim rNodes = shape.SelectNodes("./p:txBody/a:p/a:r", ns)
                         For Each tmp As XmlNode In rNodes
                             Dim tnode = tmp.SelectSingleNode("./a:t", ns)
@@ -103,9 +101,11 @@ Public Class Q2_14
                                         result.AddResult(False)
                                     End If
                                     If result.IsRight Then
-                                        ' P1 skips the remaining first-line checks for this run.
-                                        ' The second-line block at P1 does nothing here because
-                                        ' isUnderline1 is still False.
+                                        ' A run that also ends with 分 holds the whole first line
+                                        ' and closes it. P1 skips the remaining first-line checks
+                                        ' for this run, and the second-line block there does
+                                        ' nothing with it.
+                                        isUnderline1 = tnode.InnerText.EndsWith("分")
                                         GoTo P1
                                     Else
                                         Return False

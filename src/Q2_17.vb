@@ -64,15 +64,15 @@ Public Class Q2_17
                                 _pathname = clsPowerPointQuest._GetXmlTargetalue(xmlDoc1, hLinkpath)
 
                                 If _pathname = "slide3.xml" Then
-                                    slidecout = slidecout + 1
+                                    slidecout = slidecout Or 1
                                 ElseIf _pathname = "slide7.xml" Then
-                                    slidecout = slidecout + 1
+                                    slidecout = slidecout Or 2
                                 End If
 
                             End If
                         Next
-                        ' Two links to the same target also reach 2.
-                        result.AddResult(slidecout = 2)
+                        ' A link to slide3.xml sets bit 1 and one to slide7.xml bit 2, and both are needed.
+                        result.AddResult(slidecout = 3)
 
                         ' Section names are indexed from 1, so this is the second section.
                         result.AddResult(presentation.SectionProperties.Name(2) = "サマリー セクション")

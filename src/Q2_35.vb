@@ -13,6 +13,8 @@ Public Class Q2_35
         logger.Info("QE01")
         Try
             Dim sldNo As Integer = findSlideNumber("楓が丘地区防災訓練")
+            ' Without the titled slide the 50% pattern has nowhere to be.
+            gret.AddResult(sldNo > 0)
             Dim ppt = App.ActivePresentation
             For Idx As Integer = 1 To ppt.Slides.Count
                 Dim s3 As Slide = ppt.Slides(Idx)

@@ -58,6 +58,7 @@ Public Class Q3_02
             retResult.AddResult(sections(4) = "キャンペーン")
 
             '■スライド数と、ランダムな数枚のスライドのテキスト、セクション所属確認
+            retResult.AddResult(work.Slides.Count = sectionNames.Length)
             For idx = 1 To work.Slides.Count
                 retResult.AddResult(work.Slides(idx).Shapes.Title.TextFrame.TextRange.Text = sectionNames(idx - 1))
                 ' After the title slide, slides map to sections in pairs: 2-3, 4-5, 6-7 and 8-9 go

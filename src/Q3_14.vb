@@ -79,10 +79,10 @@ Public Class Q3_14 : Inherits Q3Base
                         Next
 
                         If cnt > 0 Then
-                            ' The left edge must be strictly greater than 498 and the top strictly
+                            ' The left edge must be at least 498 and the top strictly
                             ' below 107. The bottom and right edges must stay within the slide
                             ' size taken from PageSetup.
-                            r.AddResult((.Shapes(cnt).Left > 498))
+                            r.AddResult((.Shapes(cnt).Left >= 498))
                             r.AddResult(l < .Shapes(cnt).Top)
                             r.AddResult(h >= .Shapes(cnt).Top + .Shapes(cnt).Height)
                             r.AddResult(r1 <= .Shapes(cnt).Left)

@@ -457,7 +457,7 @@ Public Class Q3_16
 
             If activePresentation.PrintOptions.RangeType = PpPrintRangeType.ppPrintSlideRange Then
                 Dim slideNums As Integer = activePresentation.PrintOptions.Ranges.Count
-                ' Only 1 or 11 ranges can pass. With 2 to 10 ranges, p1_3_all_flag stays False and
+                ' Only 1 or 11 ranges can pass. With any other count, p1_3_all_flag stays False and
                 ' the False result is added below.
                 If slideNums >= 1 And slideNums <= 11 Then
                     '連続印刷範囲の指定が1つの場合
@@ -500,10 +500,10 @@ Public Class Q3_16
                             result.AddResult(j = slideNums)
                         End If
                     End If
-                    ' This records False when neither single-range form matched or when the
-                    ' 11-range case did not apply.
-                    result.AddResult(p1_3_all_flag)
                 End If
+                ' This records False when neither single-range form matched, when the 11-range
+                ' case did not apply, or when the range count is outside 1 to 11.
+                result.AddResult(p1_3_all_flag)
             Else
                 ' Any range type other than a slide range must be ppPrintAll.
                 result.AddResult(activePresentation.PrintOptions.RangeType = PpPrintRangeType.ppPrintAll)

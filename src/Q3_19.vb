@@ -42,8 +42,8 @@ Public Class Q3_19
 					End If
 				Next
 				' A higher ZOrderPosition is further to the front, so the picture must be above
-				' the rectangle.
-				Dim overlapped As Boolean = shZorder >= rectZorder
+				' the rectangle. Two shapes never share a position, and a missing picture stays 0.
+				Dim overlapped As Boolean = shZorder > rectZorder
 				result.AddResult(overlapped)
 			Else
 				result.AddResult(False)

@@ -48,7 +48,7 @@ Public Class Q3_29
                             For Each PPShape As Microsoft.Office.Interop.PowerPoint.Shape In pptSlide.Shapes
                                 ' Only the first shape whose placeholder holds a picture is
                                 ' checked. Exit For keeps CheckCnt at 1.
-                                If PPShape.PlaceholderFormat.ContainedType = Microsoft.Office.Core.MsoShapeType.msoPicture Then
+                                If PPShape.Type = Microsoft.Office.Core.MsoShapeType.msoPlaceholder AndAlso PPShape.PlaceholderFormat.ContainedType = Microsoft.Office.Core.MsoShapeType.msoPicture Then
                                     Dim pptPicFrmt As Microsoft.Office.Interop.PowerPoint.PictureFormat = PPShape.PictureFormat
 
                                     result.AddResult(PPShape.AutoShapeType = Microsoft.Office.Core.MsoAutoShapeType.msoShapeRectangle)

@@ -313,16 +313,18 @@ Public Class Q3_30
         Dim xmlDoc As New XmlDocument
         Dim rootNode As XmlNode = Nothing
 
-        ' Expects the backup file to exist, since ReadAllText throws otherwise. The section is
+        ' Without a backup file there is nothing to clear. The section is
         ' emptied rather than deleted, so later runs find it and start with no stored settings.
-        xmlDoc.LoadXml(My.Computer.FileSystem.ReadAllText(backupfilePath)) '正解データ読込
-        'ルート要素を取得
-        rootNode = xmlDoc.SelectSingleNode("root").SelectSingleNode("Exam3_Project6")
-        'ルート要素が取得できなかった場合は終了
-        If IsNothing(rootNode) Then
-        Else
-            rootNode.RemoveAll()
-            xmlDoc.Save(backupfilePath) '保存
+        If IO.File.Exists(backupfilePath) Then
+            xmlDoc.LoadXml(My.Computer.FileSystem.ReadAllText(backupfilePath)) '正解データ読込
+            'ルート要素を取得
+            rootNode = xmlDoc.SelectSingleNode("root").SelectSingleNode("Exam3_Project6")
+            'ルート要素が取得できなかった場合は終了
+            If IsNothing(rootNode) Then
+            Else
+                rootNode.RemoveAll()
+                xmlDoc.Save(backupfilePath) '保存
+            End If
         End If
 
         MyBase.AfterClose()

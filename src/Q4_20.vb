@@ -66,11 +66,9 @@ Public Class Q4_20
                                 Next
                             End If
                         Next
-                        ' Adds one result per graphic frame. rotateok is not reset between frames,
-                        ' so frames listed before the model add False and frames after it add
-                        ' True.
-                        result.AddResult(rotateok)
                     Next
+                    ' One result for all graphic frames: some frame must hold the rotated model.
+                    result.AddResult(rotateok)
 
                     result.AddResult(effectcnt = 2)
                 Else

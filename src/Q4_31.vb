@@ -68,15 +68,15 @@ Public Class Q4_31
                             xmlDoc2.LoadXml(My.Computer.FileSystem.ReadAllText(Path.Combine(xml, "ppt\slides\_rels\slide" & iPageNo & ".xml.rels")))
                             linkSlideName = clsPowerPointQuest._GetXmlTargetalue(xmlDoc2, targetdata)
                             If linkSlideName = "slide4.xml" Then
-                                picct += 1
+                                picct = picct Or 1
                             ElseIf linkSlideName = "slide8.xml" Then
-                                picct += 1
+                                picct = picct Or 2
                             End If
                         End If
                     Next
                 End If
-                ' Each link to slide4.xml or slide8.xml counts once, and two are needed.
-                result.AddResult(picct = 2)
+                ' A link to slide4.xml sets bit 1 and one to slide8.xml bit 2, and both are needed.
+                result.AddResult(picct = 3)
 
                 ' These are limits in points. The first zoom must have top > 41, bottom < 355,
                 ' left > 35 and right < 365. The second zoom must have top > 41, bottom < 355,

@@ -191,13 +191,15 @@ Public Class Q5_13 : Inherits Q5Base
         Dim bkXML As New XmlDocument
         Dim projectCommandsNd As XmlNode = Nothing
 
-        ' This expects the history backup file to exist. ReadAllText raises if it does not.
-        bkXML.LoadXml(My.Computer.FileSystem.ReadAllText(backupPath))
-        projectCommandsNd = bkXML.SelectSingleNode("root").SelectSingleNode("Exam5_Project2")
+        ' Without a history backup file there is nothing to clear.
+        If IO.File.Exists(backupPath) Then
+            bkXML.LoadXml(My.Computer.FileSystem.ReadAllText(backupPath))
+            projectCommandsNd = bkXML.SelectSingleNode("root").SelectSingleNode("Exam5_Project2")
 
-        If Not IsNothing(projectCommandsNd) Then
-            projectCommandsNd.RemoveAll()
-            bkXML.Save(backupPath)
+            If Not IsNothing(projectCommandsNd) Then
+                projectCommandsNd.RemoveAll()
+                bkXML.Save(backupPath)
+            End If
         End If
         MyBase.AfterClose()
     End Sub
@@ -527,6 +529,9 @@ Public Class Q5_16 : Inherits Q5Base
                     japaneseResult.AddResult(sld.TimeLine.MainSequence(1).Exit = Microsoft.Office.Core.MsoTriState.msoTrue)
                     japaneseResult.AddResult(sld.TimeLine.MainSequence(1).EffectType = Microsoft.Office.Interop.PowerPoint.MsoAnimEffect.msoAnimEffectFly)
                     japaneseResult.AddResult(sld.TimeLine.MainSequence(1).EffectParameters.Direction = Microsoft.Office.Interop.PowerPoint.MsoAnimDirection.msoAnimDirectionRight)
+                Else
+                    ' The animation must be on the icon.
+                    japaneseResult.AddResult(False)
                 End If
             Else
                 japaneseResult.AddResult(False)

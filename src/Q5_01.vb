@@ -59,7 +59,7 @@ Public Class Q5_01
             Dim intOutputType As Integer = 0
 
             ' A missing file or a missing Exam5_Project1 node keeps the defaults: range 1-1, no
-            ' pattern, no section and output type 0. Each numeric element must hold integer text
+            ' pattern, no section and no output type. Each numeric element must hold integer text
             ' for CInt.
             If IO.File.Exists(strLoadPath) Then
                 xDoc.LoadXml(My.Computer.FileSystem.ReadAllText(strLoadPath))
@@ -102,8 +102,8 @@ Public Class Q5_01
                 myPres.PrintOptions.sectionIndex = CInt(strSection)
             End If
 
-            ' Always set, so when nothing was saved the output type becomes 0.
-            myPres.PrintOptions.OutputType = intOutputType
+            ' Left as it is when nothing was saved, since 0 is no valid output type.
+            If intOutputType <> 0 Then myPres.PrintOptions.OutputType = intOutputType
         End If
     End Sub
 
@@ -299,8 +299,8 @@ Public Class Q5_01
 
     ''' <summary>
     ''' Runs only for review mode 0 or Project. It empties the saved print settings, so the next
-    ''' BeforeProject finds no values and applies only output type 0. The backup file must exist; if
-    ''' it is missing, the read throws before MyBase.AfterClose is reached.
+    ''' BeforeProject finds no values and applies none. A missing backup file leaves nothing to
+    ''' clear.
     ''' </summary>
     Public Overrides Sub AfterClose()
         If My.Forms.fomExam.ReviewMode = 0 OrElse My.Forms.fomExam.ReviewMode = fomExam.ReviewModes.Project Then
@@ -313,11 +313,13 @@ Public Class Q5_01
             Dim xDoc As New Xml.XmlDocument
             Dim projectNode As Xml.XmlNode = Nothing
 
-            xDoc.LoadXml(My.Computer.FileSystem.ReadAllText(strBackupPath))
-            projectNode = xDoc.SelectSingleNode("root").SelectSingleNode("Exam5_Project1")
-            If Not IsNothing(projectNode) Then
-                projectNode.RemoveAll()
-                xDoc.Save(strBackupPath)
+            If IO.File.Exists(strBackupPath) Then
+                xDoc.LoadXml(My.Computer.FileSystem.ReadAllText(strBackupPath))
+                projectNode = xDoc.SelectSingleNode("root").SelectSingleNode("Exam5_Project1")
+                If Not IsNothing(projectNode) Then
+                    projectNode.RemoveAll()
+                    xDoc.Save(strBackupPath)
+                End If
             End If
         End If
         ' Q5Base.AfterClose runs in every review mode and also calls _App.CloseOffice(False).

@@ -71,7 +71,7 @@ Public Class Q5_07
 
 
             ' With no file, or with an empty Exam5_Project1 element, every default below stays and
-            ' only OutputType is written, as 0.
+            ' nothing is applied.
             If File.Exists(FullName) Then
                 settingsXmlDocument.LoadXml(My.Computer.FileSystem.ReadAllText(FullName))
 
@@ -123,7 +123,7 @@ Public Class Q5_07
                 presen.PrintOptions.SectionIndex = CInt(printOptionSection)
             End If
 
-            presen.PrintOptions.OutputType = printOutputType
+            If printOutputType <> 0 Then presen.PrintOptions.OutputType = printOutputType
         End If
     End Sub
 
@@ -230,8 +230,8 @@ Public Class Q5_07
                     End If
 
 
-                    ' OutputType 0 is not written. BeforeProject's default of 0 restores the same
-                    ' value.
+                    ' OutputType 0 is not written. BeforeProject then leaves the output type as it
+                    ' is.
                     If printOutputType <> 0 Then
                         settingNode = settingsXmlDocument.CreateElement("PrintOutputType5_1_7")
                         valueText = settingsXmlDocument.CreateTextNode(CStr(printOutputType))
@@ -368,18 +368,20 @@ Public Class Q5_07
         Dim settingsXmlDocument As XmlDocument = New XmlDocument()
         Dim projectSettingNode As XmlNode = Nothing
 
-        ' The backup file must exist and contain a root element. ReadAllText throws otherwise, and
-        ' a missing root makes the next line throw.
-        settingsXmlDocument.LoadXml(My.Computer.FileSystem.ReadAllText(settingXml))
+        ' Without a backup file there is nothing to clear. A file without a root element makes the
+        ' line after the read throw.
+        If IO.File.Exists(settingXml) Then
+            settingsXmlDocument.LoadXml(My.Computer.FileSystem.ReadAllText(settingXml))
 
-        projectSettingNode = settingsXmlDocument.SelectSingleNode("root").SelectSingleNode("Exam5_Project1")
+            projectSettingNode = settingsXmlDocument.SelectSingleNode("root").SelectSingleNode("Exam5_Project1")
 
-        ' The element is emptied but kept, so a later BeforeProject finds no values and falls back
-        ' to its defaults: no range or section applied and OutputType set to 0.
-        If Not IsNothing(projectSettingNode) Then
-            ' Projectを削除した場合は、プロジェクト設定を削除する。
-            projectSettingNode.RemoveAll()
-            settingsXmlDocument.Save(settingXml)
+            ' The element is emptied but kept, so a later BeforeProject finds no values and falls back
+            ' to its defaults: no range, section or output type applied.
+            If Not IsNothing(projectSettingNode) Then
+                ' Projectを削除した場合は、プロジェクト設定を削除する。
+                projectSettingNode.RemoveAll()
+                settingsXmlDocument.Save(settingXml)
+            End If
         End If
         MyBase.AfterClose()
     End Sub
@@ -409,13 +411,12 @@ Public Class Q5_07
                             res.AddResult(False)
                         End If
                     Case 2, 3
-                        ' The first alternative requires exactly two ranges, 2-2 then 3-3. The
-                        ' second checks the first two ranges for 3-3 then 2-2.
-                        If presen.PrintOptions.Ranges.Count = 2 AndAlso
+                        ' Exactly two ranges are required, 2-2 then 3-3 or 3-3 then 2-2.
+                        If presen.PrintOptions.Ranges.Count = 2 AndAlso (
                            presen.PrintOptions.Ranges(1).Start.ToString = "2" AndAlso presen.PrintOptions.Ranges(1).End.ToString = "2" AndAlso
                            presen.PrintOptions.Ranges(2).Start.ToString = "3" AndAlso presen.PrintOptions.Ranges(2).End.ToString = "3" OrElse
                            presen.PrintOptions.Ranges(1).Start.ToString = "3" AndAlso presen.PrintOptions.Ranges(1).End.ToString = "3" AndAlso
-                           presen.PrintOptions.Ranges(2).Start.ToString = "2" AndAlso presen.PrintOptions.Ranges(2).End.ToString = "2" Then
+                           presen.PrintOptions.Ranges(2).Start.ToString = "2" AndAlso presen.PrintOptions.Ranges(2).End.ToString = "2") Then
                             res.AddResult(True)
                         Else
                             res.AddResult(False)

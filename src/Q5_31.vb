@@ -219,14 +219,16 @@ Public Class Q5_31
         Dim backupFilePath As String = System.IO.Path.Combine(backupFolderPath, fileName)
         Dim doc As New System.Xml.XmlDocument()
         Dim xNode As System.Xml.XmlNode = Nothing
-        Dim str = My.Computer.FileSystem.ReadAllText(backupFilePath)
-        doc.LoadXml(str)
-        xNode = doc.SelectSingleNode("root").SelectSingleNode("Exam5_Project6")
-        ' The element is emptied rather than removed. The reader then finds no children and keeps
-        ' PowerPoint's current settings next session.
-        If IsNothing(xNode) = False Then
-            xNode.RemoveAll()
-            doc.Save(backupFilePath)
+        If IO.File.Exists(backupFilePath) Then
+            Dim str = My.Computer.FileSystem.ReadAllText(backupFilePath)
+            doc.LoadXml(str)
+            xNode = doc.SelectSingleNode("root").SelectSingleNode("Exam5_Project6")
+            ' The element is emptied rather than removed. The reader then finds no children and keeps
+            ' PowerPoint's current settings next session.
+            If IsNothing(xNode) = False Then
+                xNode.RemoveAll()
+                doc.Save(backupFilePath)
+            End If
         End If
 
         MyBase.AfterClose()

@@ -202,8 +202,8 @@ Public Class clsExamQuest
         If Not IsNothing(examFileName) Then
 
             Dim srcFilePath As String = clsMosBase.GetExamFilePath(Me.ExamNo, examFileName)
-            ' The temporary copy is named by makeFileName, not by FileName.
-            Dim dstFilePath As String = IO.Path.Combine(clsMosBase.ExamTempFolderPath(Me.ExamNo, Me.QuestNo), makeFileName)
+            ' The temporary copy is named by makeFileName, or by FileName when none is given.
+            Dim dstFilePath As String = IO.Path.Combine(clsMosBase.ExamTempFolderPath(Me.ExamNo, Me.QuestNo), If(makeFileName, examFileName))
 
             ' A missing source file copies nothing; the method always returns True.
             If IO.File.Exists(srcFilePath) Then

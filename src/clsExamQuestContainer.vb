@@ -25,7 +25,7 @@ Public Class clsExamQuestContainer
             logger.Error(ex.ToString)
             Return False
         End Try
-        Return True
+        Return ExamQuest IsNot Nothing
     End Function
 
     Public Function GetResultXml(ByVal document As Xml.XmlDocument) As System.Xml.XmlElement

@@ -409,9 +409,9 @@ Public MustInherit Class clsMosBase
                     End If
                 End If
             Catch ex As Exception
-                ' A failure returns False only while the documents folder still exists. A failed
-                ' restore of the backup still returns True.
-                If Directory.Exists(_DocumentPath) Then
+                ' A failure returns False while the documents folder still exists, or while the
+                ' backup is still waiting to be moved back.
+                If Directory.Exists(_DocumentPath) OrElse Directory.Exists(_BackupPath) Then
                     Return False
                 End If
             End Try

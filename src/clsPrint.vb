@@ -48,13 +48,16 @@ Public Class clsPrint
             ' Captured before the dialog opens, so the print shows the control as it was then.
             _MemoryImage = _CaptureForm(printControl)
             AddHandler prdCtrl.PrintPage, AddressOf prdCtrl_PrintPage
-            Dim dlgPrint As New PrintDialog() With {.UseEXDialog = True, .Document = prdCtrl}
-
-            If dlgPrint.ShowDialog() = DialogResult.OK Then
-                prdCtrl.Print()
-            End If
-            ' Disposed whether or not the user confirmed printing.
-            _MemoryImage.Dispose()
+            Using dlgPrint As New PrintDialog() With {.UseEXDialog = True, .Document = prdCtrl}
+                Try
+                    If dlgPrint.ShowDialog() = DialogResult.OK Then
+                        prdCtrl.Print()
+                    End If
+                Finally
+                    ' Disposed whether or not the user confirmed printing, and when printing fails.
+                    _MemoryImage.Dispose()
+                End Try
+            End Using
 
         Else
             dlgMessage.ShowDialog("用紙のサイズにA4が指定できませんでした。", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)

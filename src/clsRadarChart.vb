@@ -37,6 +37,7 @@ Public Class clsRadarChart
     ''' <param name="rateList">描画するデータ</param>
     Public Sub WriteChart(ByVal rateList As Integer())
 
+        _Canvas.Image?.Dispose()
         _Canvas.Image = New Bitmap(_Canvas.Width, _Canvas.Height)
 
         Dim g As Graphics = Graphics.FromImage(_Canvas.Image)

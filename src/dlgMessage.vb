@@ -98,6 +98,9 @@ Public Class dlgMessage
                 btn(0) = _GetNewButton("OK", DialogResult.OK)
         End Select
 
+        For Each oldButton As Control In pnlFooter.Controls.OfType(Of Control).ToArray()
+            oldButton.Dispose()
+        Next
         pnlFooter.Controls.Clear()
         pnlFooter.Controls.AddRange(btn)
 
@@ -154,6 +157,9 @@ Public Class dlgMessage
                 btn(0) = _GetNewButton(buttonText, DialogResult.OK)
         End Select
 
+        For Each oldButton As Control In pnlFooter.Controls.OfType(Of Control).ToArray()
+            oldButton.Dispose()
+        Next
         pnlFooter.Controls.Clear()
         pnlFooter.Controls.AddRange(btn)
 

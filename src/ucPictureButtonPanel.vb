@@ -80,10 +80,8 @@ Public Class ucPictureButtonPanel
                 Me.pnlButton.BackgroundImage = _imgHover
             End If
         End If
+        ' The control's own MouseEnter handler raises MouseEnterEvent, with the control as sender.
         MyBase.OnMouseEnter(e)
-        ' MouseEnterEvent is raised here with the panel as sender. The control's own MouseEnter
-        ' handler also raises it, with the control as sender.
-        RaiseEvent MouseEnterEvent(sender, e)
     End Sub
 
     Private Sub pnlButton_MouseLeave(sender As Object, e As EventArgs) Handles pnlButton.MouseLeave
@@ -93,7 +91,6 @@ Public Class ucPictureButtonPanel
             End If
         End If
         MyBase.OnMouseLeave(e)
-        RaiseEvent MouseLeaveEvent(sender, e)
     End Sub
 
     Private Sub pnlButton_Click(sender As Object, e As EventArgs) Handles pnlButton.Click

@@ -195,9 +195,27 @@ Namespace Microsoft.Office.Interop.PowerPoint
     Public Class PrintOptions
         Public Property Ranges As New PrintRanges
         Public Property RangeType As PpPrintRangeType = PpPrintRangeType.ppPrintAll
-        Public Property OutputType As PpPrintOutputType = PpPrintOutputType.ppPrintOutputSlides
+        Private _OutputType As PpPrintOutputType = PpPrintOutputType.ppPrintOutputSlides, _NumberOfCopies As Integer = 1
+        ' As in PowerPoint, an output type or a copy count below 1 is refused.
+        Public Property OutputType As PpPrintOutputType
+            Get
+                Return _OutputType
+            End Get
+            Set(value As PpPrintOutputType)
+                If value < 1 Then Throw New ArgumentException("The value is out of range.")
+                _OutputType = value
+            End Set
+        End Property
         Public Property PrintColorType As PpPrintColorType
-        Public Property NumberOfCopies As Integer = 1
+        Public Property NumberOfCopies As Integer
+            Get
+                Return _NumberOfCopies
+            End Get
+            Set(value As Integer)
+                If value < 1 Then Throw New ArgumentException("The value is out of range.")
+                _NumberOfCopies = value
+            End Set
+        End Property
         Public Property Collate As MsoTriState = MsoTriState.msoTrue
         Public Property HandoutOrder As PpPrintHandoutOrder
         Public Property SectionIndex As Integer
