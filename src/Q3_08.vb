@@ -23,12 +23,14 @@ Public Class Q3_08
 
                 'グラフオブジェクトの確認
                 Dim chartFlg As Boolean = False
+                Dim chartName As String = ""
                 ' chartFlg ends True only when at least one chart was seen and none had a point
                 ' count other than five.
                 For Each o As PowerPoint.Shape In slide.Shapes
                     If o.HasChart = MsoTriState.msoTrue Then
                         Dim s As PowerPoint.SeriesCollection = o.Chart.SeriesCollection
                         chartFlg = True
+                        chartName = o.Name
 
                         'グラフデータの確認
                         Dim points As Array = s.Item(1).Values
@@ -94,8 +96,14 @@ Public Class Q3_08
                         retResult.AddResult(False)
                         Return False
                     End If
-                    ' The category check reads chart1.xml only, whichever chart was graded above.
-                    doc.LoadXml(My.Computer.FileSystem.ReadAllText(IO.Path.Combine(strTempPath, "ppt\charts\chart1.xml")))
+                    ' The category check reads the part of the last chart graded above, found
+                    ' through the slide's relationships.
+                    Dim slideDoc As New XmlDocument
+                    Dim relsDoc As New XmlDocument
+                    slideDoc.LoadXml(My.Computer.FileSystem.ReadAllText(IO.Path.Combine(strTempPath, "ppt\slides\slide" & slideNo & ".xml")))
+                    relsDoc.LoadXml(My.Computer.FileSystem.ReadAllText(IO.Path.Combine(strTempPath, "ppt\slides\_rels\slide" & slideNo & ".xml.rels")))
+                    Dim chartId As String = slideDoc.SelectSingleNode("//p:graphicFrame[p:nvGraphicFramePr/p:cNvPr/@name='" & chartName & "']//c:chart/@r:id", nsmgr).Value
+                    doc.LoadXml(My.Computer.FileSystem.ReadAllText(IO.Path.Combine(strTempPath, "ppt\slides", _GetXmlTargetalue(relsDoc, chartId))))
 
                     'グラフデータの確認
                     '◇系列1：1月から12月の構成比 家電（153077A7.xlsxシートの「売上集計」テーブルのB3セルからB7セルの値）
