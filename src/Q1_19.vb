@@ -76,12 +76,7 @@ Public Class Q1_19
                     If path.Length > 0 Then
                         ' The chart part read is the one that the matched placeholder's frame links
                         ' to through the slide's relationships.
-                        Dim slideDoc As New XmlDocument
-                        Dim relsDoc As New XmlDocument
-                        slideDoc.LoadXml(My.Computer.FileSystem.ReadAllText(System.IO.Path.Combine(path, "ppt\slides\slide" & targetSlideNumber & ".xml")))
-                        relsDoc.LoadXml(My.Computer.FileSystem.ReadAllText(System.IO.Path.Combine(path, "ppt\slides\_rels\slide" & targetSlideNumber & ".xml.rels")))
-                        Dim chartId As String = slideDoc.SelectSingleNode("//p:graphicFrame[p:nvGraphicFramePr/p:cNvPr/@name='" & targetSlide.Shapes(targetChartPosition).Name & "']//c:chart/@r:id", xmlNsMgr).Value
-                        xmlDoc.LoadXml(My.Computer.FileSystem.ReadAllText(System.IO.Path.Combine(path, "ppt\slides", _GetXmlTargetalue(relsDoc, chartId))))
+                        xmlDoc.LoadXml(My.Computer.FileSystem.ReadAllText(GetChartFile(path, targetSlideNumber, targetSlide.Shapes(targetChartPosition).Name, xmlNsMgr)))
                         Dim idxnodes = xmlDoc.SelectNodes("/c:chartSpace/c:chart/c:plotArea/c:barChart/c:ser/c:tx/c:strRef/c:strCache", xmlNsMgr)
                         Dim vdxnodes = xmlDoc.SelectNodes("/c:chartSpace/c:chart/c:plotArea/c:barChart/c:ser/c:cat/c:strRef/c:strCache", xmlNsMgr)
                         Dim ddxnodes = xmlDoc.SelectNodes("/c:chartSpace/c:chart/c:plotArea/c:barChart/c:ser/c:val/c:numRef/c:numCache", xmlNsMgr)

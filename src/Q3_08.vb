@@ -98,12 +98,7 @@ Public Class Q3_08
                     End If
                     ' The category check reads the part of the last chart graded above, found
                     ' through the slide's relationships.
-                    Dim slideDoc As New XmlDocument
-                    Dim relsDoc As New XmlDocument
-                    slideDoc.LoadXml(My.Computer.FileSystem.ReadAllText(IO.Path.Combine(strTempPath, "ppt\slides\slide" & slideNo & ".xml")))
-                    relsDoc.LoadXml(My.Computer.FileSystem.ReadAllText(IO.Path.Combine(strTempPath, "ppt\slides\_rels\slide" & slideNo & ".xml.rels")))
-                    Dim chartId As String = slideDoc.SelectSingleNode("//p:graphicFrame[p:nvGraphicFramePr/p:cNvPr/@name='" & chartName & "']//c:chart/@r:id", nsmgr).Value
-                    doc.LoadXml(My.Computer.FileSystem.ReadAllText(IO.Path.Combine(strTempPath, "ppt\slides", _GetXmlTargetalue(relsDoc, chartId))))
+                    doc.LoadXml(My.Computer.FileSystem.ReadAllText(GetChartFile(strTempPath, slideNo, chartName, nsmgr)))
 
                     'グラフデータの確認
                     '◇系列1：1月から12月の構成比 家電（153077A7.xlsxシートの「売上集計」テーブルのB3セルからB7セルの値）

@@ -458,6 +458,18 @@ Public MustInherit Class clsPowerPointQuest
 
         Return strVal
     End Function
+    ''' <summary>
+    ''' The path of the chart part that the named shape's frame on slide targetSlide links to
+    ''' through the slide's relationships.
+    ''' </summary>
+    Protected Shared Function GetChartFile(xmlPath As String, targetSlide As Integer, shapeName As String, manager As XmlNamespaceManager) As String
+        Dim slideDoc As New XmlDocument
+        Dim relsDoc As New XmlDocument
+        slideDoc.LoadXml(My.Computer.FileSystem.ReadAllText(Path.Combine(xmlPath, $"ppt\slides\slide{targetSlide}.xml")))
+        relsDoc.LoadXml(My.Computer.FileSystem.ReadAllText(Path.Combine(xmlPath, $"ppt\slides\_rels\slide{targetSlide}.xml.rels")))
+        Dim chartId As String = slideDoc.SelectSingleNode("//p:graphicFrame[p:nvGraphicFramePr/p:cNvPr/@name='" & shapeName & "']//c:chart/@r:id", manager).Value
+        Return Path.Combine(xmlPath, "ppt\slides", _GetXmlTargetalue(relsDoc, chartId))
+    End Function
     Protected Shared Function GetInkFile(xmlPath As String, targetSlide As Integer, targetId As String) As String
         Try
             Dim xmlDoc As New XmlDocument
