@@ -291,7 +291,7 @@ Public Class Q3_23
 								'図にテリュ場合と設定されていると合格
 								Dim relDom As New System.Xml.XmlDocument
 								relDom.LoadXml(My.Computer.FileSystem.ReadAllText(IO.Path.Combine(xmlFolder, "ppt\slides\_rels\slide" & slideNo & ".xml.rels")))
-								Dim imageFile As String = clsPowerPointQuest._GetXmlTargetalue(relDom, blipDom.Attributes("r:embed").Value)
+								Dim imageFile As String = clsPowerPointQuest._GetXmlTargetValue(relDom, blipDom.Attributes("r:embed").Value)
 								If imageFile.Length > 0 Then
 									' The relationship Target is a relative path such as
 									' "../media/image3.jpg", so only the text after the last
@@ -315,7 +315,7 @@ Public Class Q3_23
 						If imageRelateId.Length > 0 Then
 							Dim relDom As New System.Xml.XmlDocument
 							relDom.LoadXml(My.Computer.FileSystem.ReadAllText(IO.Path.Combine(xmlFolder, "ppt\slides\_rels\slide" & slideNo & ".xml.rels")))
-							imageName = clsPowerPointQuest._GetXmlTargetalue(relDom, imageRelateId)
+							imageName = clsPowerPointQuest._GetXmlTargetValue(relDom, imageRelateId)
 						End If
 						If imageName.Length > 0 Then
 							fileExtension = IO.Path.GetExtension(imageName)
@@ -355,7 +355,7 @@ Public Class Q3_22
 		_PowerPoint.App.CommandBars("Comments").Visible = False
 		_PowerPoint.App.CommandBars("Custom Animation").Visible = False
 		Dim StudyDocumentsLib As String = IO.Path.Combine(System.Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
-		Dim ansDocumentsLib As String = IO.Path.Combine(clsMosBase.GetHistoyFolderPath(), "backup")
+		Dim ansDocumentsLib As String = IO.Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
 		Dim pdfFile As String = IO.Path.Combine(StudyDocumentsLib, "中堅社員研修.pdf")
 		Dim pdfAnsFile As String = IO.Path.Combine(ansDocumentsLib, "中堅社員研修.pdf")
 		If IO.File.Exists(pdfAnsFile) Then
@@ -374,7 +374,7 @@ Public Class Q3_22
 			p.Terminate()
 		Next
 		Dim StudyDocumentsLib As String = IO.Path.Combine(System.Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
-		Dim ansDocumentsLib As String = IO.Path.Combine(clsMosBase.GetHistoyFolderPath(), "backup")
+		Dim ansDocumentsLib As String = IO.Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
 		' The PDF backup and cleanup only run for question numbers 17 to 22 inclusive.
 		If _ExamQuest.QuestNo >= 17 And _ExamQuest.QuestNo <= 22 Then
 			Dim pdfFile As String = IO.Path.Combine(StudyDocumentsLib, "中堅社員研修.pdf")
@@ -409,7 +409,7 @@ Public Class Q3_22
 	Public Overrides Sub AfterClose()
 		Dim StudyDocumentsLib As String = IO.Path.Combine(System.Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
 		_App.CloseOffice(False)
-		Dim ansDocumentsLib As String = IO.Path.Combine(clsMosBase.GetHistoyFolderPath(), "backup")
+		Dim ansDocumentsLib As String = IO.Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
 		Dim settingfile As String = "settingBackup.xml"
 		Dim backupFolder As String = IO.Path.Combine(ansDocumentsLib, settingfile)
 		_App.CloseOffice(False)

@@ -23,7 +23,7 @@ Public Class Q1_01
             Dim _backupFolder As String
             Dim ppt As Microsoft.Office.Interop.PowerPoint.Presentation
             _targetFolder = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
-            _backupFolder = Path.Combine(clsMosBase.GetHistoyFolderPath(), "backup")
+            _backupFolder = Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
 
             ppt = _PowerPoint.App.ActivePresentation
 

@@ -138,7 +138,7 @@ Public Class Q1_07
                             Dim GotoSlideint As String = ""
                             docR.LoadXml(My.Computer.FileSystem.ReadAllText(Path.Combine(PptxDir,
                                                                         "ppt\slides\_rels\slide" & nSlideIndex & ".xml.rels")))
-                            GotoSlideint = clsPowerPointQuest._GetXmlTargetalue(docR, StrRid)
+                            GotoSlideint = clsPowerPointQuest._GetXmlTargetValue(docR, StrRid)
                             logger.Info("QE01_11")
                             ' スライド2,　6 をチェックする
                             If GotoSlideint = "slide2.xml" Then

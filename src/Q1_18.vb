@@ -38,7 +38,7 @@ Public Class Q1_18
         Dim form = fomExam
 
         Dim studyFolderPath As String = IO.Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
-        Dim backupDataFolder As String = IO.Path.Combine(clsMosBase.GetHistoyFolderPath(), "backup")
+        Dim backupDataFolder As String = IO.Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
         Dim settingFileName As String = "settingBackup.xml"
         Dim lastSettingFilePath As String = IO.Path.Combine(studyFolderPath, settingFileName)
         Dim lastSettingFilePath1 As String = IO.Path.Combine(backupDataFolder, settingFileName)
@@ -274,7 +274,7 @@ Public Class Q1_18
 
             Dim settingFileName As String = "settingBackup.xml"
             Dim studyFolderPath As String = IO.Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
-            Dim backupDataFolder As String = IO.Path.Combine(clsMosBase.GetHistoyFolderPath(), "backup")
+            Dim backupDataFolder As String = IO.Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
             Dim lastSettingFilePath1 As String = IO.Path.Combine(backupDataFolder, settingFileName)
 
             Dim xmld As Xml.XmlDocument
@@ -406,7 +406,7 @@ Public Class Q1_18
         If fomExam.ReviewMode = fomExam.ReviewModes.Normal OrElse fomExam.ReviewMode = fomExam.ReviewModes.Project Then
             Dim studyFolderPath As String = IO.Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
             _App.CloseOffice(False)
-            Dim backupDataFolder As String = IO.Path.Combine(clsMosBase.GetHistoyFolderPath(), "backup")
+            Dim backupDataFolder As String = IO.Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
             Dim settingFileName As String = "settingBackup.xml"
             Dim lastSettingFilePath As String = IO.Path.Combine(backupDataFolder, settingFileName)
 

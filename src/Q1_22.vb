@@ -35,7 +35,7 @@ Public Class Q1_22
         _PowerPoint.App.CommandBars("Custom Animation").Visible = False
 
         Dim xmlPath = Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
-        Dim sourcePath = Path.Combine(clsMosBase.GetHistoyFolderPath(), "backup")
+        Dim sourcePath = Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
         Dim filename = SETTING_FILE_NAME
         Dim pre = _PowerPoint.App.ActivePresentation
         Dim xmlFilePath As String = ""
@@ -127,7 +127,7 @@ Public Class Q1_22
 
         Dim filename = SETTING_FILE_NAME
         Dim xmlPath = Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
-        Dim sourcePath = Path.Combine(clsMosBase.GetHistoyFolderPath(), "backup")
+        Dim sourcePath = Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
         Dim BackupxmlPath = Path.Combine(sourcePath, filename)
         Dim doc As New XmlDocument
         Dim petitionsNode As XmlNode
@@ -246,7 +246,7 @@ Public Class Q1_22
     Public Overrides Sub AfterClose()
         Dim filename = SETTING_FILE_NAME
         Dim xmlPath = Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
-        Dim sourcePath = Path.Combine(clsMosBase.GetHistoyFolderPath(), "backup")
+        Dim sourcePath = Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
         Dim BackupxmlPath = Path.Combine(sourcePath, filename)
         Dim doc As New XmlDocument
         Dim rootNode As XmlNode = Nothing
@@ -301,7 +301,7 @@ Public Class Q1_22
 
             Dim filename = SETTING_FILE_NAME
             Dim xmlPath = Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
-            Dim sourcePath = Path.Combine(clsMosBase.GetHistoyFolderPath(), "backup")
+            Dim sourcePath = Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
             Dim BackupxmlPath = Path.Combine(sourcePath, filename)
             Dim doc As New XmlDocument
             Dim petitionsNode As XmlNode

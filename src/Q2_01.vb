@@ -32,7 +32,7 @@ Public Class Q2_01
             Dim fileName As String = Path.Combine(pptFolderName, "fitness.3mf")
             clsCommon.CopyFile(Path.Combine(resourcesFolderName, "fitness.3mf"), fileName)
 
-            Dim furikaeriFolderName = Path.Combine(clsMosBase.GetHistoyFolderPath, "backup")
+            Dim furikaeriFolderName = Path.Combine(clsMosBase.GetHistoryFolderPath, "backup")
             Dim furikaeriFileName As String = "settingBackup.xml"
 
             Dim activePresen As PowerPoint.Presentation = _PowerPoint.App.ActivePresentation
@@ -184,7 +184,7 @@ Public Class Q2_01
                 End If
             End If
             Dim furikaeriFileName As String = "settingBackup.xml"
-            Dim furikaeriFolderName = Path.Combine(clsMosBase.GetHistoyFolderPath, "backup")
+            Dim furikaeriFolderName = Path.Combine(clsMosBase.GetHistoryFolderPath, "backup")
             Dim furikaeriFilePath As String = Path.Combine(furikaeriFolderName, furikaeriFileName)
             Dim xml As XmlDocument = New XmlDocument()
             Dim xn As XmlNode = Nothing
@@ -337,7 +337,7 @@ Public Class Q2_01
                 MOS365.fomExam.ReviewModes.Project
                 Dim pptFolderName As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
                 _App.CloseOffice(False)
-                Dim furikaeriFolderName = Path.Combine(clsMosBase.GetHistoyFolderPath, "backup")
+                Dim furikaeriFolderName = Path.Combine(clsMosBase.GetHistoryFolderPath, "backup")
                 Dim furikaeriFileName As String = "settingBackup.xml"
                 Dim furikaeriFilePath As String = Path.Combine(furikaeriFolderName, furikaeriFileName)
                 Dim xml As XmlDocument = New XmlDocument()

@@ -31,7 +31,7 @@ Public Class Q2_03 : Inherits Q2Base
 
             Dim wfolder As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory),
                                                  clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
-            Dim backUpFolder As String = Path.Combine(clsMosBase.GetHistoyFolderPath(), "backup")
+            Dim backUpFolder As String = Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
             Dim strXmlName As String = "settingBackup.xml"
 
             Dim myPresen = App.ActivePresentation
@@ -216,7 +216,7 @@ Public Class Q2_03 : Inherits Q2Base
             Dim xmlName As String = "settingBackup.xml"
             Dim wfolder As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory),
                                                          clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
-            Dim backUpFolder As String = Path.Combine(clsMosBase.GetHistoyFolderPath(), "backup")
+            Dim backUpFolder As String = Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
             Dim backXmlPath As String = Path.Combine(backUpFolder, xmlName)
             Dim xmlDoc As New XmlDocument
             Dim isUpdate As Boolean = False
@@ -384,7 +384,7 @@ Public Class Q2_03 : Inherits Q2Base
         Dim wfolder As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory),
                                          clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
         _App.CloseOffice(False)
-        Dim wfolderBackup = Path.Combine(clsMosBase.GetHistoyFolderPath(), "backup")
+        Dim wfolderBackup = Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
         Dim filePath As String = Path.Combine(wfolderBackup, "settingBackup.xml")
 
         Dim xmlDoc As New Xml.XmlDocument
@@ -498,7 +498,7 @@ Public Class Q2_03 : Inherits Q2Base
             Dim xmlName As String = "settingBackup.xml"
             Dim wfolder As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory),
                                                     clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
-            Dim backUpFolder As String = Path.Combine(clsMosBase.GetHistoyFolderPath(), "backup")
+            Dim backUpFolder As String = Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
 
             Dim backXmlPath As String = Path.Combine(backUpFolder, xmlName)
             Dim xmlDoc As New XmlDocument

@@ -35,7 +35,7 @@ Public Class Q2_07
 			Next
 			Dim backupFileName As String = "settingBackup.xml"
 			Dim datapath As String = System.IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
-			Dim oFilePath As String = System.IO.Path.Combine(clsMosBase.GetHistoyFolderPath(), "backup")
+			Dim oFilePath As String = System.IO.Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
 			' The backup sits in the history folder's backup subfolder. AfterClose clears the same
 			' path.
 			Dim Setting2_2_6 As String = System.IO.Path.Combine(oFilePath, backupFileName)
@@ -142,7 +142,7 @@ Public Class Q2_07
 			Dim studyFolderPath As String = System.IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
 			_App.CloseOffice(False)
 
-			Dim oFilePath As String = System.IO.Path.Combine(clsMosBase.GetHistoyFolderPath(), "backup")
+			Dim oFilePath As String = System.IO.Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
 			Dim backupFileName As String = "settingBackup.xml"
 			Dim Setting2_2_6 As String = System.IO.Path.Combine(oFilePath, backupFileName)
 

@@ -40,7 +40,7 @@ Public Class Q2_12
 
             Dim backupFileName As String = "settingBackup.xml"
             Dim strFilePath As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), _StudyDocumentsFolderName, _StudyFolderName)
-            Dim backupPath = Path.Combine(clsMosBase.GetHistoyFolderPath, "backup")
+            Dim backupPath = Path.Combine(clsMosBase.GetHistoryFolderPath, "backup")
             Dim settingXmlPath = Path.Combine(backupPath, backupFileName)
 
             Dim objDom As XmlDocument = New XmlDocument()
@@ -134,7 +134,7 @@ Public Class Q2_12
         _App.CloseOffice(False)
 
         '作業後ファイル復元用のバックアップファイル削除
-        Dim backupPath = Path.Combine(clsMosBase.GetHistoyFolderPath, "backup")
+        Dim backupPath = Path.Combine(clsMosBase.GetHistoryFolderPath, "backup")
         Dim backupFileName As String = "settingBackup.xml"
         Dim settingXmlPath = Path.Combine(backupPath, backupFileName)
 
@@ -171,7 +171,7 @@ Public Class Q2_12
 
         Try
             Dim strFilePath As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), _StudyDocumentsFolderName, _StudyFolderName)
-            Dim backupPath = Path.Combine(clsMosBase.GetHistoyFolderPath, "backup")
+            Dim backupPath = Path.Combine(clsMosBase.GetHistoryFolderPath, "backup")
             Dim backupFileName As String = "settingBackup.xml"
 
             Dim objPre As Presentation = _PowerPoint.App.ActivePresentation

@@ -21,7 +21,7 @@ Public Class Q2_13
         _PowerPoint.App.CommandBars.Item("Custom Animation").Visible = False
         If Not isTask Then
             Dim tgtFolder As String = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName) '①このプロジェクタの置き場
-            Dim bakFolder As String = IO.Path.Combine(clsMosBase.GetHistoyFolderPath(), "backup") '②バックアップ置き場
+            Dim bakFolder As String = IO.Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup") '②バックアップ置き場
             Dim settingBakName As String = "settingBackup.xml" '操作を行っても保存しない設定周りを「settingBackup.xml」に保存する事にする。
             Dim activePresentation As Presentation = _PowerPoint.App.ActivePresentation
             Dim loadFile As String = ""
@@ -105,7 +105,7 @@ Public Class Q2_13
             buikiID = activePresentation.PrintOptions.NumberOfCopies
 
             Dim settingBakName As String = "settingBackup.xml" '操作を行っても保存しない設定周りを「settingBackup.xml」に保存する事にする。
-            Dim bakFolder As String = IO.Path.Combine(clsMosBase.GetHistoyFolderPath(), "backup") '②バックアップ置き場
+            Dim bakFolder As String = IO.Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup") '②バックアップ置き場
             Dim settingBakRoot As String = IO.Path.Combine(bakFolder, settingBakName)
             Dim settingXml As XmlDocument = New XmlDocument
             Dim settingXRoot As XmlNode
@@ -239,7 +239,7 @@ Public Class Q2_13
 
             Dim tgtFolder As String = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName) '①このプロジェクタの置き場
             _App.CloseOffice(False)
-            Dim bakFolder As String = IO.Path.Combine(clsMosBase.GetHistoyFolderPath(), "backup") '②バックアップ置き場
+            Dim bakFolder As String = IO.Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup") '②バックアップ置き場
             Dim settingBakName As String = "settingBackup.xml" '操作を行っても保存しない設定周りを「settingBackup.xml」に保存する事にする。
             Dim settingBakRoot As String = IO.Path.Combine(bakFolder, settingBakName)
             Dim settingXml As XmlDocument = New XmlDocument

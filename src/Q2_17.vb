@@ -61,7 +61,7 @@ Public Class Q2_17
                                 _pathname = ""
                                 xmlDoc1.LoadXml(My.Computer.FileSystem.ReadAllText((System.IO.Path.Combine(path, "ppt\slides\_rels\slide" & pageNum & ".xml.rels"))))
 
-                                _pathname = clsPowerPointQuest._GetXmlTargetalue(xmlDoc1, hLinkpath)
+                                _pathname = clsPowerPointQuest._GetXmlTargetValue(xmlDoc1, hLinkpath)
 
                                 If _pathname = "slide3.xml" Then
                                     slidecout = slidecout Or 1

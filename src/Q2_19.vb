@@ -25,7 +25,7 @@ Public Class Q2_19
             Dim cp = Path.Combine(
                 System.Environment.GetFolderPath(System.Environment.SpecialFolder.DesktopDirectory),
                 _StudyDocumentsFolderName, _StudyFolderName)
-            Dim backupFolderPath = Path.Combine(clsMosBase.GetHistoyFolderPath(), "backup")
+            Dim backupFolderPath = Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
             Dim xmlName As String = "settingBackup.xml"
 
             Dim presentation = _PowerPoint.App.ActivePresentation
@@ -152,7 +152,7 @@ Public Class Q2_19
             phl = presentation.PrintOptions.Collate
             phn = presentation.PrintOptions.NumberOfCopies
             Dim xmlName As String = "settingBackup.xml"
-            Dim backupFolderPath = Path.Combine(clsMosBase.GetHistoyFolderPath(), "backup")
+            Dim backupFolderPath = Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
             Dim xmlpath As String
             xmlpath = Path.Combine(backupFolderPath, xmlName)
 
@@ -303,7 +303,7 @@ Public Class Q2_19
 
         ' Runs before the backup file is touched.
         _App.CloseOffice(False)
-        Dim backupFolderPath = Path.Combine(clsMosBase.GetHistoyFolderPath(), "backup")
+        Dim backupFolderPath = Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
         Dim xmlName As String = "settingBackup.xml"
         Dim xmlpath As String
         xmlpath = Path.Combine(backupFolderPath, xmlName)
@@ -366,7 +366,7 @@ Public Class Q2_19
             phn = presentation.PrintOptions.NumberOfCopies
             phto = presentation.PageSetup.NotesOrientation
             Dim xmlName As String = "settingBackup.xml"
-            Dim backupFolderPath = Path.Combine(clsMosBase.GetHistoyFolderPath(), "backup")
+            Dim backupFolderPath = Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
             Dim xmlpath As String
             xmlpath = Path.Combine(backupFolderPath, xmlName)
 

@@ -34,7 +34,7 @@ Public Class Q3_12
             ' The study folder is Desktop \ study documents folder \ study folder name.
             ' AfterProject uses the same path.
             Dim originfolder As String = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
-            Dim backupfolder As String = IO.Path.Combine(clsMosBase.GetHistoyFolderPath(), "backup")
+            Dim backupfolder As String = IO.Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
             Dim backupName As String = "settingBackup.xml"
 
             '現在のドキュメントを取得
@@ -245,7 +245,7 @@ Public Class Q3_12
             'バックアップファイルパスを生成
             Dim Quest3_3_1backup As String = "settingBackup.xml"
             Dim originfolder As String = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
-            Dim backupfolder As String = IO.Path.Combine(clsMosBase.GetHistoyFolderPath(), "backup")
+            Dim backupfolder As String = IO.Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
             Dim pathQuest3_3_1backup As String = IO.Path.Combine(backupfolder, Quest3_3_1backup)
 
             '以下にxmlノードを書き込む
@@ -456,7 +456,7 @@ Public Class Q3_12
 
 
             _App.CloseOffice(False)
-            Dim backupfolder As String = IO.Path.Combine(clsMosBase.GetHistoyFolderPath(), "backup")
+            Dim backupfolder As String = IO.Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
             Dim backupName As String = "settingBackup.xml"
             Dim pathQuest3_3_5backup As String = IO.Path.Combine(backupfolder, backupName)
 

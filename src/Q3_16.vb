@@ -29,7 +29,7 @@ Public Class Q3_16
             Dim ppt = _PowerPoint
             CType(ppt.App, Microsoft.Office.Interop.PowerPoint._Application).ActiveWindow.ViewType = PpViewType.ppViewNormal
             Dim displayFolderPath As String = System.IO.Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
-            Dim settingpath As String = System.IO.Path.Combine(clsMosBase.GetHistoyFolderPath(), "backup")
+            Dim settingpath As String = System.IO.Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
             Dim settingFileName As String = "settingBackup.xml"
 
             Dim presentation As Presentation = CType(ppt.App, Microsoft.Office.Interop.PowerPoint._Application).ActivePresentation
@@ -230,7 +230,7 @@ Public Class Q3_16
             End If
             Dim settingFileName As String = "settingBackup.xml"
             Dim settingDisplayFolderPath As String = System.IO.Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
-            Dim settingpath As String = System.IO.Path.Combine(clsMosBase.GetHistoyFolderPath(), "backup")
+            Dim settingpath As String = System.IO.Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
             Dim btnXMLPath As String = System.IO.Path.Combine(settingpath, settingFileName)
 
             '入力項目のチェック
@@ -412,7 +412,7 @@ Public Class Q3_16
         Dim displayDocFilePath As String = System.IO.Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
         ' Office is closed before the backup file is edited.
         _App.CloseOffice(False)
-        Dim btnXMLPath As String = System.IO.Path.Combine(clsMosBase.GetHistoyFolderPath(), "backup")
+        Dim btnXMLPath As String = System.IO.Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
         Dim settingFileName As String = "settingBackup.xml"
         Dim settingPath As String = System.IO.Path.Combine(btnXMLPath, settingFileName)
         Dim settingDoc As XmlDocument = New XmlDocument()
@@ -565,7 +565,7 @@ Public Class Q3_16
 
             Dim settingFileName As String = "settingBackup.xml"
             Dim settingDisplayFolderPath As String = System.IO.Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
-            Dim settingpath As String = System.IO.Path.Combine(clsMosBase.GetHistoyFolderPath(), "backup")
+            Dim settingpath As String = System.IO.Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
             Dim btnXMLPath As String = System.IO.Path.Combine(settingpath, settingFileName)
 
             '入力項目のチェック

@@ -20,7 +20,7 @@ Public Class Q3_17
 		' File.Copy does not overwrite, so it throws if the PDF is already there.
 		If isTask = False Then
 			Dim folderPath As String = System.IO.Path.Combine(System.Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
-			Dim backupPath As String = System.IO.Path.Combine(clsMosBase.GetHistoyFolderPath, "backup")
+			Dim backupPath As String = System.IO.Path.Combine(clsMosBase.GetHistoryFolderPath, "backup")
 			Dim targetFile As PowerPoint.Presentation = _PowerPoint.App.ActivePresentation
 			Dim path As String = System.IO.Path.Combine(folderPath, "中堅社員研修.pdf")
 			Dim backupFile As String = System.IO.Path.Combine(backupPath, "中堅社員研修.pdf")
@@ -40,7 +40,7 @@ Public Class Q3_17
 			Next
 			Dim configFileName As String = "settingBackup.xml"
 			Dim folderPath As String = System.IO.Path.Combine(System.Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
-			Dim backupPath As String = System.IO.Path.Combine(clsMosBase.GetHistoyFolderPath, "backup")
+			Dim backupPath As String = System.IO.Path.Combine(clsMosBase.GetHistoryFolderPath, "backup")
 			Dim configFileBackup As String = IO.Path.Combine(backupPath, configFileName)
 			Dim pdfFilePath As String = System.IO.Path.Combine(folderPath, "中堅社員研修.pdf")
 			Dim backupFile As String = System.IO.Path.Combine(backupPath, "中堅社員研修.pdf")
@@ -75,7 +75,7 @@ Public Class Q3_17
 			Dim folderPath As String = System.IO.Path.Combine(System.Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
 			' Office is closed before the deletes so it does not hold the files open.
 			_App.CloseOffice(False)
-			Dim backupPath As String = System.IO.Path.Combine(clsMosBase.GetHistoyFolderPath, "backup")
+			Dim backupPath As String = System.IO.Path.Combine(clsMosBase.GetHistoryFolderPath, "backup")
 			Dim path As String = System.IO.Path.Combine(folderPath, "中堅社員研修.pdf")
 			Dim backupFile As String = System.IO.Path.Combine(backupPath, "中堅社員研修.pdf")
 			If System.IO.File.Exists(path) Then

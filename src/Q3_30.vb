@@ -27,7 +27,7 @@ Public Class Q3_30
         'Desktopフォルダのパス
         Dim strDestDeskFol As String = System.IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
         Dim strResFilderPath As String = clsMosBase.GetResourcesFolderPath(3)
-        Dim backupFolderPath As String = System.IO.Path.Combine(clsMosBase.GetHistoyFolderPath(), "backup") '復元用フォルダ
+        Dim backupFolderPath As String = System.IO.Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup") '復元用フォルダ
         Dim xmlFileName As String = "settingBackup.xml"
 
         Dim pptCurrentPre As PowerPoint.Presentation = pp_app.ActivePresentation
@@ -163,7 +163,7 @@ Public Class Q3_30
 
         'バックアップファイルチェック、コピー
         Dim xmlFileName As String = "settingBackup.xml"
-        Dim backupFolderPath As String = System.IO.Path.Combine(clsMosBase.GetHistoyFolderPath(), "backup") '復元用フォルダ
+        Dim backupFolderPath As String = System.IO.Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup") '復元用フォルダ
         Dim backupfilePath As String = IO.Path.Combine(backupFolderPath, xmlFileName) 'バックアップファイルのパス
 
         Dim xmlDoc As New XmlDocument()
@@ -307,7 +307,7 @@ Public Class Q3_30
         _App.CloseOffice(False)
 
         '項目を削除したキーを調査、削除
-        Dim backupFolderPath As String = System.IO.Path.Combine(clsMosBase.GetHistoyFolderPath(), "backup") '復元用フォルダ
+        Dim backupFolderPath As String = System.IO.Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup") '復元用フォルダ
         Dim xmlFileName As String = "settingBackup.xml"
         Dim backupfilePath As String = IO.Path.Combine(backupFolderPath, xmlFileName)
         Dim xmlDoc As New XmlDocument
@@ -391,7 +391,7 @@ Public Class Q3_30
             'バックアップファイルチェック、コピー
             Dim xmlFileName As String = "settingBackup.xml"
             Dim strStudyFol As String = System.IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
-            Dim backupFolderPath As String = System.IO.Path.Combine(clsMosBase.GetHistoyFolderPath(), "backup") '復元用フォルダ
+            Dim backupFolderPath As String = System.IO.Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup") '復元用フォルダ
             Dim backupfilePath As String = IO.Path.Combine(backupFolderPath, xmlFileName) 'バックアップファイルのパス
 
             Dim xmlDoc As New XmlDocument()

@@ -28,7 +28,7 @@ Public Class Q4_01
         Dim sourceFolder As String = System.IO.Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.DesktopDirectory),
             clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
 
-        Dim HistoyFolder As String = System.IO.Path.Combine(clsMosBase.GetHistoyFolderPath(), "backup")
+        Dim HistoyFolder As String = System.IO.Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
         Dim ExamFileName As String = "settingBackup.xml"
         Dim presentation As Microsoft.Office.Interop.PowerPoint.Presentation =
             App.ActivePresentation
@@ -174,7 +174,7 @@ clsMos._StudyDocumentsFolderName, "Result")
 
 
         Dim ExamFileName As String = "settingBackup.xml"
-        Dim HistoyFolder As String = System.IO.Path.Combine(clsMosBase.GetHistoyFolderPath(), "backup")
+        Dim HistoyFolder As String = System.IO.Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
 
         Dim filePath As String = System.IO.Path.Combine(HistoyFolder, ExamFileName)
         'fileが存在しなければ作成   あれば  
@@ -313,7 +313,7 @@ clsMos._StudyDocumentsFolderName, "Result")
         Dim sourceFolder _
             As String = System.IO.Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.DesktopDirectory),
             clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
-        Dim HistoyFolder As String = System.IO.Path.Combine(clsMosBase.GetHistoyFolderPath(), "backup")
+        Dim HistoyFolder As String = System.IO.Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
 
         Dim ExamFileName As String = "settingBackup.xml"
         Dim HistoryPath As String = System.IO.Path.Combine(HistoyFolder, ExamFileName)
@@ -381,7 +381,7 @@ clsMos._StudyDocumentsFolderName, "Result")
             ' Saves the current guide state with the same layout and rules as AfterProject.
             ' Because this is inside the Try, a write error adds a failed check.
             Dim ExamFileName As String = "settingBackup.xml"
-            Dim HistoyFolder As String = System.IO.Path.Combine(clsMosBase.GetHistoyFolderPath(), "backup")
+            Dim HistoyFolder As String = System.IO.Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
 
             Dim filePath As String = System.IO.Path.Combine(HistoyFolder, ExamFileName)
             'fileが存在しなければ作成   あれば  

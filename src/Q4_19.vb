@@ -21,7 +21,7 @@ Public Class Q4_19
             ' 表示されるＰＤＦファイルをコピー
             Dim studyPath As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory),
                                               clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
-            Dim backupPath As String = Path.Combine(clsMosBase.GetHistoyFolderPath(), "backup")
+            Dim backupPath As String = Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
             Dim app As Microsoft.Office.Interop.PowerPoint.Application = _PowerPoint.App
             Dim activeDocument As Microsoft.Office.Interop.PowerPoint.Presentation = app.ActivePresentation
 
@@ -49,7 +49,7 @@ Public Class Q4_19
             Dim settingFileName As String = "settingBackup.xml"
             Dim studyPath As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory),
                                               clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
-            Dim backupPath As String = Path.Combine(clsMosBase.GetHistoyFolderPath(), "backup")
+            Dim backupPath As String = Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
             Dim backupSettingFileName As String = Path.Combine(backupPath, settingFileName)
 
             ' The backup folder is created only while the exam is still running. After ExamEnd
@@ -98,7 +98,7 @@ Public Class Q4_19
             clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
         ' Office is closed before deleting so the files are not held open.
         _App.CloseOffice(False)
-        Dim backupPath As String = Path.Combine(clsMosBase.GetHistoyFolderPath(), "backup")
+        Dim backupPath As String = Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
 
         Dim pdfFile As String = Path.Combine(studyPath, "イベント案内.pdf")
         Dim pdfFileBack As String = Path.Combine(backupPath, "イベント案内.pdf")

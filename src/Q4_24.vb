@@ -26,7 +26,7 @@ Public Class Q4_24
 
             desktopPath = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
 
-            backupFolder = IO.Path.Combine(clsMosBase.GetHistoyFolderPath, "backup")
+            backupFolder = IO.Path.Combine(clsMosBase.GetHistoryFolderPath, "backup")
 
             fileMyPdf = IO.Path.Combine(desktopPath, "イベント案内.pdf")
             fileBackup = IO.Path.Combine(backupFolder, "イベント案内.pdf")
@@ -56,7 +56,7 @@ Public Class Q4_24
 
             desktopPath = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
 
-            backupFolder = IO.Path.Combine(clsMosBase.GetHistoyFolderPath, "backup")
+            backupFolder = IO.Path.Combine(clsMosBase.GetHistoryFolderPath, "backup")
 
             ' PowerPoint is closed before the file is moved.
             _App.CloseOffice(False)
@@ -98,7 +98,7 @@ Public Class Q4_24
 
         _App.CloseOffice(False)
 
-        backupFolder = IO.Path.Combine(clsMosBase.GetHistoyFolderPath, "backup")
+        backupFolder = IO.Path.Combine(clsMosBase.GetHistoryFolderPath, "backup")
         fileBackupSetting = IO.Path.Combine(backupFolder, "settingBackup.xml")
 
         _App.CloseOffice(False)

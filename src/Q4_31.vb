@@ -66,7 +66,7 @@ Public Class Q4_31
                             Dim xmlDoc2 As New Xml.XmlDocument
                             Dim linkSlideName As String = ""
                             xmlDoc2.LoadXml(My.Computer.FileSystem.ReadAllText(Path.Combine(xml, "ppt\slides\_rels\slide" & iPageNo & ".xml.rels")))
-                            linkSlideName = clsPowerPointQuest._GetXmlTargetalue(xmlDoc2, targetdata)
+                            linkSlideName = clsPowerPointQuest._GetXmlTargetValue(xmlDoc2, targetdata)
                             If linkSlideName = "slide4.xml" Then
                                 picct = picct Or 1
                             ElseIf linkSlideName = "slide8.xml" Then

@@ -18,7 +18,7 @@ Public Class Q5_13 : Inherits Q5Base
         If isTask Then
             Dim desktopPath = Path.Combine(
             Environment.GetFolderPath(System.Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
-            Dim historyPath = Path.Combine(clsMosBase.GetHistoyFolderPath, "backup")
+            Dim historyPath = Path.Combine(clsMosBase.GetHistoryFolderPath, "backup")
             Dim bkName = "settingBackup.xml"
 
             Dim prs = _PowerPoint.App.ActivePresentation
@@ -87,7 +87,7 @@ Public Class Q5_13 : Inherits Q5Base
             viewMode = _PowerPoint.App.ActiveWindow.ViewType
 
             Dim bKName = "settingBackup.xml"
-            Dim historyPath = Path.Combine(clsMosBase.GetHistoyFolderPath, "backup")
+            Dim historyPath = Path.Combine(clsMosBase.GetHistoryFolderPath, "backup")
             Dim backupPath = Path.Combine(historyPath, bKName)
             Dim bkXML As New XmlDocument
             Dim projectCommandsNd As XmlNode = Nothing
@@ -185,7 +185,7 @@ Public Class Q5_13 : Inherits Q5Base
         ' starts in normal view.
         _App.CloseOffice(False)
 
-        Dim historyPath = Path.Combine(clsMosBase.GetHistoyFolderPath, "backup")
+        Dim historyPath = Path.Combine(clsMosBase.GetHistoryFolderPath, "backup")
         Dim bkName = "settingBackup.xml"
         Dim backupPath = Path.Combine(historyPath, bkName)
         Dim bkXML As New XmlDocument
@@ -228,7 +228,7 @@ Public Class Q5_13 : Inherits Q5Base
             viewMode = _PowerPoint.App.ActiveWindow.ViewType
 
             Dim bKName = "settingBackup.xml"
-            Dim historyPath = Path.Combine(clsMosBase.GetHistoyFolderPath, "backup")
+            Dim historyPath = Path.Combine(clsMosBase.GetHistoryFolderPath, "backup")
             Dim backupPath = Path.Combine(historyPath, bKName)
             Dim bkXML As New XmlDocument
             Dim projectCommandsNd As XmlNode = Nothing

@@ -16,7 +16,7 @@ Public Class Q5_01
 
         If Not isTask Then
             Dim strFolderPath As String = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
-            Dim strBackupFolder As String = IO.Path.Combine(clsMosBase.GetHistoyFolderPath(), "backup")
+            Dim strBackupFolder As String = IO.Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
             Dim strFileName As String = "settingBackup.xml"
             Dim myPres As PowerPoint.Presentation = _PowerPoint.App.ActivePresentation
             Dim strLoadPath As String = ""
@@ -152,7 +152,7 @@ Public Class Q5_01
             End If
 
             Dim strFileName As String = "settingBackup.xml"
-            Dim strBackupFolder As String = IO.Path.Combine(clsMosBase.GetHistoyFolderPath(), "backup")
+            Dim strBackupFolder As String = IO.Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
             Dim strBackupPath As String = IO.Path.Combine(strBackupFolder, strFileName)
             Dim xDoc As New Xml.XmlDocument
             Dim rootNode As Xml.XmlNode
@@ -307,7 +307,7 @@ Public Class Q5_01
             Dim strFolderPath As String = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
             _App.CloseOffice(False)
 
-            Dim strBackupFolder As String = IO.Path.Combine(clsMosBase.GetHistoyFolderPath(), "backup")
+            Dim strBackupFolder As String = IO.Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
             Dim strFileName As String = "settingBackup.xml"
             Dim strBackupPath As String = IO.Path.Combine(strBackupFolder, strFileName)
             Dim xDoc As New Xml.XmlDocument

@@ -19,7 +19,7 @@ Public Class Q5_07
         _PowerPoint.App.ActiveWindow.ViewType = PpViewType.ppViewNormal
         If isTask = True Then
             Dim StudyFolder As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
-            Dim BackupFolder As String = Path.Combine(clsMosBase.GetHistoyFolderPath, "backup")
+            Dim BackupFolder As String = Path.Combine(clsMosBase.GetHistoryFolderPath, "backup")
             Dim settingFileName As String = "settingBackup.xml"
             Dim presen As Presentation = _PowerPoint.App.ActivePresentation
             Dim FullName As String = ""
@@ -183,7 +183,7 @@ Public Class Q5_07
             End Select
 
             Dim settingFileName As String = "settingBackup.xml"
-            Dim BackupFolder As String = Path.Combine(clsMosBase.GetHistoyFolderPath, "backup")
+            Dim BackupFolder As String = Path.Combine(clsMosBase.GetHistoryFolderPath, "backup")
             Dim settingHistory As String = Path.Combine(BackupFolder, settingFileName)
             Dim settingsXmlDocument As XmlDocument = New XmlDocument()
             Dim isSaved As Boolean = False
@@ -362,7 +362,7 @@ Public Class Q5_07
         ' PowerPoint is closed first, and the rest of this method works only on the backup file.
         _App.CloseOffice(False)
 
-        Dim BackupFolder As String = Path.Combine(clsMosBase.GetHistoyFolderPath, "backup")
+        Dim BackupFolder As String = Path.Combine(clsMosBase.GetHistoryFolderPath, "backup")
         Dim settingFileName As String = "settingBackup.xml"
         Dim settingXml As String = Path.Combine(BackupFolder, settingFileName)
         Dim settingsXmlDocument As XmlDocument = New XmlDocument()
@@ -473,7 +473,7 @@ Public Class Q5_07
 
             Dim sName As String = "settingBackup.xml"
             Dim sFolder As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
-            Dim sHoliday As String = Path.Combine(clsMosBase.GetHistoyFolderPath, "backup")
+            Dim sHoliday As String = Path.Combine(clsMosBase.GetHistoryFolderPath, "backup")
             Dim sHPath As String = Path.Combine(sHoliday, sName)
             Dim xmlDoc As XmlDocument = New XmlDocument()
             Dim bSave As Boolean = False

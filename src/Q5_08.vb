@@ -21,7 +21,7 @@ Public Class Q5_08
             Dim desktopFolderPath = System.IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
 
             'Esc時に保存しない値を保存する
-            Dim bakFolder = System.IO.Path.Combine(clsMosBase.GetHistoyFolderPath(), "backup")
+            Dim bakFolder = System.IO.Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
             Dim bakFileName = "settingBackup.xml"
 
             Dim oPre = _PowerPoint.App.ActivePresentation
@@ -96,7 +96,7 @@ Public Class Q5_08
             set_view_type = _PowerPoint.App.ActiveWindow.ViewType
             'Esc時に保存しない値を保存する
             Dim bakFileName = "settingBackup.xml"
-            Dim bakFolder = System.IO.Path.Combine(clsMosBase.GetHistoyFolderPath(), "backup")
+            Dim bakFolder = System.IO.Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
             Dim bakFilePath = System.IO.Path.Combine(bakFolder, bakFileName)
 
             Dim doc = New System.Xml.XmlDocument
@@ -197,7 +197,7 @@ Public Class Q5_08
             _App.CloseOffice(False)
 
             'Esc時に保存しない値を保存する
-            Dim bakFolder = System.IO.Path.Combine(clsMosBase.GetHistoyFolderPath(), "backup")
+            Dim bakFolder = System.IO.Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
             Dim bakFileName = "settingBackup.xml"
             Dim bakFilePath = System.IO.Path.Combine(bakFolder, bakFileName)
             Dim doc = New System.Xml.XmlDocument

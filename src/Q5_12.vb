@@ -59,7 +59,7 @@ Public Class Q5_12
 
                         Dim docR As New XmlDocument
                         docR.LoadXml(My.Computer.FileSystem.ReadAllText(System.IO.Path.Combine(baseFolder, "ppt\slides\_rels\slide" & s & ".xml.rels")))
-                        imgName = clsPowerPointQuest._GetXmlTargetalue(docR, imgIndex)
+                        imgName = clsPowerPointQuest._GetXmlTargetValue(docR, imgIndex)
 
                         If imgName.Length > 0 Then
                             ' The target is a relative path, so only the part after the last "/"

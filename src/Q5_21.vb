@@ -46,7 +46,7 @@ Public Class Q5_21
                                 Dim xmlRels As New XmlDocument
                                 Dim str1 As String = ""
                                 xmlRels.LoadXml(My.Computer.FileSystem.ReadAllText(IO.Path.Combine(str, "ppt\slides\_rels\" & "slide" & iSlideNumber & ".xml.rels")))
-                                str1 = clsPowerPointQuest._GetXmlTargetalue(xmlRels, id)
+                                str1 = clsPowerPointQuest._GetXmlTargetValue(xmlRels, id)
                                 ' Matches are counted and not deduplicated, so two links to the
                                 ' same allowed target count twice.
                                 If str1 = "slide3.xml" Then

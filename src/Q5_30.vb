@@ -18,7 +18,7 @@ Public Class Q5_30
             _PowerPoint.App.CommandBars("Custom Animation").Visible = False
 
             Dim docFolder As String = System.IO.Path.Combine(System.Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
-            Dim backupFolderPath As String = System.IO.Path.Combine(clsMosBase.GetHistoyFolderPath, "backup")
+            Dim backupFolderPath As String = System.IO.Path.Combine(clsMosBase.GetHistoryFolderPath, "backup")
             Dim fileName As String = "settingBackup.xml"
             Dim pptPres As Microsoft.Office.Interop.PowerPoint.Presentation
             pptPres = _PowerPoint.App.ActivePresentation
@@ -117,7 +117,7 @@ Public Class Q5_30
             End With
 
             Dim fileName As String = "settingBackup.xml"
-            Dim backupFolderPath As String = System.IO.Path.Combine(clsMosBase.GetHistoyFolderPath, "backup")
+            Dim backupFolderPath As String = System.IO.Path.Combine(clsMosBase.GetHistoryFolderPath, "backup")
             Dim backupFilePath As String = System.IO.Path.Combine(backupFolderPath, fileName)
             Dim doc As New System.Xml.XmlDocument()
             Dim nd As System.Xml.XmlNode
@@ -229,7 +229,7 @@ Public Class Q5_30
         If fomExam.ReviewMode = fomExam.ReviewModes.None OrElse fomExam.ReviewMode = fomExam.ReviewModes.Project Then
             Dim docFolder As String = System.IO.Path.Combine(System.Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
             _App.CloseOffice(False)
-            Dim backupFolderPath As String = System.IO.Path.Combine(clsMosBase.GetHistoyFolderPath, "backup")
+            Dim backupFolderPath As String = System.IO.Path.Combine(clsMosBase.GetHistoryFolderPath, "backup")
             Dim fileName As String = "settingBackup.xml"
             Dim backupFilePath As String = System.IO.Path.Combine(backupFolderPath, fileName)
             Dim doc As New System.Xml.XmlDocument()

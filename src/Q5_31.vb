@@ -17,7 +17,7 @@ Public Class Q5_31
             _PowerPoint.App.CommandBars("Custom Animation").Visible = False
 
             Dim docFolder As String = System.IO.Path.Combine(System.Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
-            Dim backupFolderPath As String = System.IO.Path.Combine(clsMosBase.GetHistoyFolderPath, "backup")
+            Dim backupFolderPath As String = System.IO.Path.Combine(clsMosBase.GetHistoryFolderPath, "backup")
             Dim fileName As String = "settingBackup.xml"
             Dim pptPres As Microsoft.Office.Interop.PowerPoint.Presentation
             pptPres = _PowerPoint.App.ActivePresentation
@@ -111,7 +111,7 @@ Public Class Q5_31
 
             Dim fileName As String = "settingBackup.xml"
             Dim docFolder As String = System.IO.Path.Combine(System.Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
-            Dim backupFolderPath As String = System.IO.Path.Combine(clsMosBase.GetHistoyFolderPath, "backup")
+            Dim backupFolderPath As String = System.IO.Path.Combine(clsMosBase.GetHistoryFolderPath, "backup")
             Dim backupFilePath As String = System.IO.Path.Combine(backupFolderPath, fileName)
             Dim doc As New System.Xml.XmlDocument()
             Dim nd As System.Xml.XmlNode
@@ -214,7 +214,7 @@ Public Class Q5_31
     Public Overrides Sub AfterClose()
         Dim docFolder As String = System.IO.Path.Combine(System.Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
         _App.CloseOffice(False)
-        Dim backupFolderPath As String = System.IO.Path.Combine(clsMosBase.GetHistoyFolderPath, "backup")
+        Dim backupFolderPath As String = System.IO.Path.Combine(clsMosBase.GetHistoryFolderPath, "backup")
         Dim fileName As String = "settingBackup.xml"
         Dim backupFilePath As String = System.IO.Path.Combine(backupFolderPath, fileName)
         Dim doc As New System.Xml.XmlDocument()
@@ -261,7 +261,7 @@ Public Class Q5_31
             ' that were just graded.
             Dim fileName = "settingBackup.xml"
             Dim docFolder As String = System.IO.Path.Combine(System.Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
-            Dim backupFolderPath As String = System.IO.Path.Combine(clsMosBase.GetHistoyFolderPath, "backup")
+            Dim backupFolderPath As String = System.IO.Path.Combine(clsMosBase.GetHistoryFolderPath, "backup")
             Dim backupFilePath As String = System.IO.Path.Combine(backupFolderPath, fileName)
             Dim doc As New System.Xml.XmlDocument()
             Dim nd As System.Xml.XmlNode

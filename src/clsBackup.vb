@@ -9,7 +9,7 @@ Imports System.IO
 ''' </summary>
 Public Class clsBackup
   Private xmlDoc As XmlDocument = Nothing
-  Private Shared _FilePath As String = Path.Combine(clsMosBase.GetHistoyFolderPath(), "backup.xml")
+  Private Shared _FilePath As String = Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup.xml")
   Private logger As log4net.ILog = log4net.LogManager.GetLogger("LC06")
 
   Sub New()
@@ -166,19 +166,19 @@ Public Class clsBackup
       Dim resultNode As XmlElement = exam.GetResultXml(xmlDoc, True)
       rootNode.AppendChild(resultNode)
 
-      Dim contanerListNode As XmlElement = xmlDoc.CreateElement("questContainer")
-      contanerListNode.SetAttribute("reviewMode", CType(reviewMode, Integer))
-      contanerListNode.SetAttribute("questContainerIndex", questContainerIndex)
+      Dim containerListNode As XmlElement = xmlDoc.CreateElement("questContainer")
+      containerListNode.SetAttribute("reviewMode", CType(reviewMode, Integer))
+      containerListNode.SetAttribute("questContainerIndex", questContainerIndex)
       ' These three attributes are the ones the ReadBackup...Xml methods read back.
-      contanerListNode.SetAttribute("randomMode", exam.IsRandom)
+      containerListNode.SetAttribute("randomMode", exam.IsRandom)
 
       For i As Int32 = 0 To questContainerList.Count - 1
         Dim containerNode As XmlElement = questContainerList(i).GetResultXml(xmlDoc)
         ' idx is 1-based, so the first container is written with idx="1".
         containerNode.SetAttribute("idx", i + 1)
-        contanerListNode.AppendChild(containerNode)
+        containerListNode.AppendChild(containerNode)
       Next
-      rootNode.AppendChild(contanerListNode)
+      rootNode.AppendChild(containerListNode)
 
       ' Overwrites the backup file with the new content.
       xmlDoc.Save(_FilePath)

@@ -115,7 +115,7 @@ Public Class clsCommon
         NativeMethods.RemoveMenu(menu, NativeMethods.SC_CLOSE, NativeMethods.MF_BYCOMMAND)
     End Sub
 
-    Public Shared Sub ClipboadClear()
+    Public Shared Sub ClipboardClear()
         Try
             Clipboard.Clear()
         Catch ex As Exception

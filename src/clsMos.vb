@@ -55,14 +55,14 @@ Public Class clsMos
   ''' Each dictionary is one alternative pattern. Keys within a pattern must be distinct, because a
   ''' Dictionary initializer throws on a duplicate key.
   ''' </summary>
-  Public Shared ReadOnly _RamdomQuestPatterns As New List(Of Dictionary(Of Integer, Integer)) From {
+  Public Shared ReadOnly _RandomQuestPatterns As New List(Of Dictionary(Of Integer, Integer)) From {
     New Dictionary(Of Integer, Integer) From {{5, 2}, {6, 3}, {7, 1}},
     New Dictionary(Of Integer, Integer) From {{1, 1}, {5, 2}, {6, 4}}
   }
   ''' <summary>
   ''' Left empty, so no must-select patterns are defined for this product.
   ''' </summary>
-  Public Shared ReadOnly _RamdomMustSelectQuestPatterns As New List(Of Tuple(Of Integer, List(Of Tuple(Of Integer, Integer))))
+  Public Shared ReadOnly _RandomMustSelectQuestPatterns As New List(Of Tuple(Of Integer, List(Of Tuple(Of Integer, Integer))))
 
   ''' <summary>
   ''' Five skill areas, kept in the declared order.

@@ -34,7 +34,7 @@ Public MustInherit Class clsMosBase
     ''' <summary>
     ''' Creates the folder on first use, so callers always get a path that exists.
     ''' </summary>
-    Shared Function GetHistoyFolderPath() As String
+    Shared Function GetHistoryFolderPath() As String
         Dim _path As String
         _path = System.IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), clsMos.HistoryFolderName)
 
@@ -134,7 +134,7 @@ Public MustInherit Class clsMosBase
     Shared Function ExamTempFolderPath(ByVal examNo As Short, ByVal questNo As Short) As String
 
 
-        Dim _path = System.IO.Path.Combine(GetHistoyFolderPath(), "temp")
+        Dim _path = System.IO.Path.Combine(GetHistoryFolderPath(), "temp")
 
         Return System.IO.Path.Combine(_path, String.Format("{0}-{1:D2}", examNo, questNo))
 

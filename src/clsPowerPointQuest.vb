@@ -300,7 +300,7 @@ Public MustInherit Class clsPowerPointQuest
     Public Shared Sub CloseFolderWindow(innerTitle As String)
 
         Dim target As IntPtr = Nothing
-        Dim sTitol As String = Space(256)
+        Dim sTitle As String = Space(256)
 
         Try
 
@@ -319,9 +319,9 @@ Public MustInherit Class clsPowerPointQuest
                     ' PostMessage does not wait, so windows may still be open when this returns.
                     NativeMethods.PostMessage(target, NativeMethods.WM_CLOSE, 0, 0)
                 Else
-                    NativeMethods.GetWindowText(target, sTitol, Len(sTitol))
+                    NativeMethods.GetWindowText(target, sTitle, Len(sTitle))
 
-                    If sTitol.IndexOf(innerTitle) >= 0 Then
+                    If sTitle.IndexOf(innerTitle) >= 0 Then
                         NativeMethods.PostMessage(target, NativeMethods.WM_CLOSE, 0, 0)
                     End If
                 End If
@@ -432,7 +432,7 @@ Public MustInherit Class clsPowerPointQuest
         Return True
     End Function
 
-    Protected Shared Function _GetXmlTargetalue(xmlDoc As XmlDocument, embed As String) As String
+    Protected Shared Function _GetXmlTargetValue(xmlDoc As XmlDocument, embed As String) As String
         Dim strVal As String = ""
 
         For Each chldNode As System.Xml.XmlNode In xmlDoc.ChildNodes
@@ -468,7 +468,7 @@ Public MustInherit Class clsPowerPointQuest
         slideDoc.LoadXml(My.Computer.FileSystem.ReadAllText(Path.Combine(xmlPath, $"ppt\slides\slide{targetSlide}.xml")))
         relsDoc.LoadXml(My.Computer.FileSystem.ReadAllText(Path.Combine(xmlPath, $"ppt\slides\_rels\slide{targetSlide}.xml.rels")))
         Dim chartId As String = slideDoc.SelectSingleNode("//p:graphicFrame[p:nvGraphicFramePr/p:cNvPr/@name='" & shapeName & "']//c:chart/@r:id", manager).Value
-        Return Path.Combine(xmlPath, "ppt\slides", _GetXmlTargetalue(relsDoc, chartId))
+        Return Path.Combine(xmlPath, "ppt\slides", _GetXmlTargetValue(relsDoc, chartId))
     End Function
     Protected Shared Function GetInkFile(xmlPath As String, targetSlide As Integer, targetId As String) As String
         Try

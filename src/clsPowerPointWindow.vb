@@ -151,7 +151,7 @@ Public Class clsPowerPointWindow
             _EndMacro()
 
             'クリップボードをクリアする
-            clsCommon.ClipboadClear()
+            clsCommon.ClipboardClear()
 
             Visible = False
             If _PowerPoint Is Nothing Then

@@ -11,11 +11,11 @@ Public Class clsRadarChart
     Public Grid As Integer = 5
     Public Radius As Integer = 64
     Public ThumbnailSpan As Integer = 0
-    Public IsLergeThumbnail As Boolean = False
+    Public IsLargeThumbnail As Boolean = False
     Protected _PointRadius As Integer = 2
 
     Protected _ThumbnailImageList As Image()
-    Protected _ThumbnailLergeImageList As Image()
+    Protected _ThumbnailLargeImageList As Image()
 
     Public Sub New(ByVal canvas As PictureBox)
 
@@ -23,10 +23,10 @@ Public Class clsRadarChart
 
         ' Eight icons, indexes 0 to 7, loaded from img_standard1 to img_standard8.
         ReDim _ThumbnailImageList(0 To 7)
-        ReDim _ThumbnailLergeImageList(0 To 7)
+        ReDim _ThumbnailLargeImageList(0 To 7)
         For ii As Integer = 0 To _ThumbnailImageList.Length - 1
             _ThumbnailImageList(ii) = clsCommon.GetImageFromFile(String.Format("img_standard{0}.png", ii + 1))
-            _ThumbnailLergeImageList(ii) = clsCommon.GetImageFromFile(String.Format("img_standard{0}_large.png", ii + 1))
+            _ThumbnailLargeImageList(ii) = clsCommon.GetImageFromFile(String.Format("img_standard{0}_large.png", ii + 1))
         Next
 
     End Sub
@@ -47,7 +47,7 @@ Public Class clsRadarChart
 
         g.Clear(BackgroundColor)
 
-        Dim defatultFont As Font = Control.DefaultFont
+        Dim defaultFont As Font = Control.DefaultFont
         Dim brushPen As Brush = Brushes.Black
 
         'ペン
@@ -65,8 +65,8 @@ Public Class clsRadarChart
         Dim size As Integer = rateList.Length
 
         Dim thumbnailImageList As Image()
-        If IsLergeThumbnail Then
-            thumbnailImageList = _ThumbnailLergeImageList
+        If IsLargeThumbnail Then
+            thumbnailImageList = _ThumbnailLargeImageList
 
         Else
             thumbnailImageList = _ThumbnailImageList

@@ -77,7 +77,7 @@ Public Class fomExam
         ' A new exam leaves behind the one that was left in the middle, with its files and the
         ' settings the graders kept for it.
         clsBackup.DeleteBackupXml()
-        Dim settingFolder As String = Path.Combine(clsMosBase.GetHistoyFolderPath(), "backup")
+        Dim settingFolder As String = Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
         If Directory.Exists(settingFolder) Then
             clsMosBase.DeleteInnerFiles(settingFolder)
         End If
@@ -180,11 +180,11 @@ Public Class fomExam
         Dim filePath As String = Path.Combine(_StudyFolder.Path, fileName)
         If ExamEnd Then
             ' A review opens the user's own answer and the settings saved with it.
-            Dim reviewPath As String = Path.Combine(clsMosBase.GetHistoyFolderPath(), clsMosBase.ExamReviewFileName(first.ExamNo, first.ProjectNo, _StartDate))
+            Dim reviewPath As String = Path.Combine(clsMosBase.GetHistoryFolderPath(), clsMosBase.ExamReviewFileName(first.ExamNo, first.ProjectNo, _StartDate))
             If File.Exists(reviewPath) Then
                 clsCommon.CopyFile(reviewPath, filePath)
             End If
-            Dim settingPath As String = Path.Combine(clsMosBase.GetHistoyFolderPath(), "backup", "settingBackup.xml")
+            Dim settingPath As String = Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup", "settingBackup.xml")
             If File.Exists(settingPath) Then
                 clsCommon.CopyFile(settingPath, Path.Combine(_StudyFolder.Path, "settingBackup.xml"))
             End If
@@ -299,7 +299,7 @@ Public Class fomExam
             For Each quest As clsExamQuest In _Exam.QuestList.GroupBy(Function(q) q.ProjectNo).Select(Function(g) g.First())
                 Dim filePath As String = Path.Combine(_StudyFolder.Path, _ExamFileName(quest))
                 If File.Exists(filePath) Then
-                    clsCommon.CopyFile(filePath, Path.Combine(clsMosBase.GetHistoyFolderPath(), clsMosBase.ExamReviewFileName(quest.ExamNo, quest.ProjectNo, _StartDate)))
+                    clsCommon.CopyFile(filePath, Path.Combine(clsMosBase.GetHistoryFolderPath(), clsMosBase.ExamReviewFileName(quest.ExamNo, quest.ProjectNo, _StartDate)))
                 End If
             Next
         End If

@@ -3,7 +3,7 @@
 ''' or disabled state.
 ''' </summary>
 Public Class ucPictureButtonPanel
-    Private _imgNomal As Image = Nothing
+    Private _imgNormal As Image = Nothing
     Private _imgHover As Image = Nothing
     Private _imgClick As Image = Nothing
     Private _imgDisable As Image = Nothing
@@ -24,26 +24,26 @@ Public Class ucPictureButtonPanel
 
     Public Sub SetImageFiles(ByRef imageFileName As String, ByRef hoverImageFileName As String, ByRef clickImageFileName As String, ByRef disableImageFileName As String, Optional ByVal isTransparent As Boolean = False)
         Try
-            _imgNomal = clsCommon.GetImageFromFile(imageFileName)
+            _imgNormal = clsCommon.GetImageFromFile(imageFileName)
             _imgHover = clsCommon.GetImageFromFile(hoverImageFileName)
             _imgClick = clsCommon.GetImageFromFile(clickImageFileName)
             _imgDisable = clsCommon.GetImageFromFile(disableImageFileName)
         Catch ex As Exception
-            _imgNomal = Nothing
+            _imgNormal = Nothing
             _imgHover = Nothing
             _imgClick = Nothing
             _imgDisable = Nothing
         End Try
 
-        If Not IsNothing(_imgNomal) Then
+        If Not IsNothing(_imgNormal) Then
             ' Scale relative to 96 DPI, e.g. 120 DPI gives 1.25. At 100, 125 or 150 percent the
             ' control is resized to the image. At other scales the size is kept and Tile is
             ' changed to Stretch.
             Dim dpiPercent As Double = (clsCommon.GetDpi.x / 96)
             If dpiPercent = 1.5 OrElse dpiPercent = 1.25 OrElse dpiPercent = 1 Then
-                Me.Width = _imgNomal.Width
-                Me.Height = _imgNomal.Height
-                Me.pnlButton.BackgroundImage = _imgNomal
+                Me.Width = _imgNormal.Width
+                Me.Height = _imgNormal.Height
+                Me.pnlButton.BackgroundImage = _imgNormal
                 Me.pnlButton.BackgroundImageLayout = Me.BackgroundImageLayout
             Else
                 If Me.BackgroundImageLayout = ImageLayout.Tile Then
@@ -51,7 +51,7 @@ Public Class ucPictureButtonPanel
                 Else
                     pnlButton.BackgroundImageLayout = Me.BackgroundImageLayout
                 End If
-                Me.pnlButton.BackgroundImage = _imgNomal
+                Me.pnlButton.BackgroundImage = _imgNormal
             End If
         End If
 
@@ -61,7 +61,7 @@ Public Class ucPictureButtonPanel
     End Sub
 
     Public Sub ChangeNormal()
-        Me.pnlButton.BackgroundImage = _imgNomal
+        Me.pnlButton.BackgroundImage = _imgNormal
     End Sub
 
     Public Sub ChangeHover()
@@ -86,8 +86,8 @@ Public Class ucPictureButtonPanel
 
     Private Sub pnlButton_MouseLeave(sender As Object, e As EventArgs) Handles pnlButton.MouseLeave
         If Me.Enabled Then
-            If Not IsNothing(_imgNomal) Then
-                Me.pnlButton.BackgroundImage = _imgNomal
+            If Not IsNothing(_imgNormal) Then
+                Me.pnlButton.BackgroundImage = _imgNormal
             End If
         End If
         MyBase.OnMouseLeave(e)
@@ -104,8 +104,8 @@ Public Class ucPictureButtonPanel
     Private Sub ucPictureButtonPanel_EnabledChanged(sender As Object, e As EventArgs) Handles MyBase.EnabledChanged
         ' A Nothing image for the new state leaves the current background unchanged.
         If Me.Enabled Then
-            If Not IsNothing(_imgNomal) Then
-                Me.pnlButton.BackgroundImage = _imgNomal
+            If Not IsNothing(_imgNormal) Then
+                Me.pnlButton.BackgroundImage = _imgNormal
             End If
         Else
             If Not IsNothing(_imgDisable) Then

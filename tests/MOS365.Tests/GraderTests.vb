@@ -24,7 +24,7 @@ Public Class GraderTests
     ''' </summary>
     <Fact>
     Public Sub SettingsTasksRunWithNoSettingsBackupWritten()
-        Dim backupFile As String = IO.Path.Combine(clsMosBase.GetHistoyFolderPath(), "backup", "settingBackup.xml")
+        Dim backupFile As String = IO.Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup", "settingBackup.xml")
         ExamRun.ExamForm.ReviewMode = fomExam.ReviewModes.None
         For Each task As Short() In {New Short() {1, 18}, New Short() {2, 3}, New Short() {5, 1}, New Short() {2, 12}, New Short() {5, 31}}
             If IO.File.Exists(backupFile) Then IO.File.Delete(backupFile)
