@@ -46,7 +46,7 @@ Public Class clsBackup
       For Each node As XmlNode In rootNode
         If node.Name = "exam" Then
           exam = New clsExam
-          If Not exam.SetResultQuestList(node) Then
+          If Not exam.SetResultExamInfo(node) Then
             Return Nothing
           End If
 

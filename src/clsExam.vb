@@ -36,7 +36,7 @@ Public Class clsExam
     ''' <summary>
     ''' Reads the exam's number and kind from an "exam" element written by GetResultXml.
     ''' </summary>
-    Public Function SetResultQuestList(ByVal examNode As XmlNode) As Boolean
+    Public Function SetResultExamInfo(ByVal examNode As XmlNode) As Boolean
         Try
             Me.ExamNo = CShort(examNode.Attributes("examNo").Value)
             Me.IsRandom = CBool(examNode.Attributes("isRandom").Value)

@@ -167,15 +167,15 @@ Public MustInherit Class clsPowerPointQuest
         End Try
     End Sub
 
-    Protected Sub _ActiveSlideMaster(slideName As String)
+    Protected Sub _ActiveSlideMaster(layoutName As String)
         Try
             Dim objPresentation As PowerPoint.Presentation = _PowerPoint.App.ActivePresentation
 
             ' Selects the first layout whose name matches exactly. With no match, nothing is
             ' selected.
-            For Each objSlideMaster As PowerPoint.CustomLayout In objPresentation.SlideMaster.CustomLayouts
-                If objSlideMaster.Name = slideName Then
-                    objSlideMaster.Select()
+            For Each objCustomLayout As PowerPoint.CustomLayout In objPresentation.SlideMaster.CustomLayouts
+                If objCustomLayout.Name = layoutName Then
+                    objCustomLayout.Select()
                     Exit For
                 End If
             Next
@@ -213,17 +213,17 @@ Public MustInherit Class clsPowerPointQuest
             ' the extracted parts.
             Dim strFolderPath As String = System.IO.Path.Combine(app.ActivePresentation.Path, "__" & app.ActivePresentation.Name)
 
-            Dim strXMLPath As String = System.IO.Path.Combine(strFolderPath, "temp.zip")
+            Dim strZipPath As String = System.IO.Path.Combine(strFolderPath, "temp.zip")
 
             ' The file on disk is copied, so unsaved edits are not in the extracted XML. The copy
             ' is read as a zip because a .pptx is an Open XML package.
             My.Computer.FileSystem.CreateDirectory(strFolderPath)
 
             'zipコピー
-            My.Computer.FileSystem.CopyFile(app.ActivePresentation.FullName, strXMLPath, True)
+            My.Computer.FileSystem.CopyFile(app.ActivePresentation.FullName, strZipPath, True)
 
 
-            Using zip = ZipFile.Read(strXMLPath)
+            Using zip = ZipFile.Read(strZipPath)
                 ' Overwriting lets a later call extract into a folder left behind by an earlier
                 ' one.
                 zip.ExtractExistingFile = ExtractExistingFileAction.OverwriteSilently
@@ -403,10 +403,10 @@ Public MustInherit Class clsPowerPointQuest
         End If
 
         ' 先頭から比較
-        For March As Integer = targetIdx - 1 To 0 Step -1
+        For idx As Integer = targetIdx - 1 To 0 Step -1
 
             ' Each lookup scans all slides, so the cost grows with list length times slide count.
-            Dim slideNumber As Integer = findSlideNumber(titleList(March))
+            Dim slideNumber As Integer = findSlideNumber(titleList(idx))
 
             If slideNumber > 0 AndAlso targetslideNo < slideNumber Then
 
@@ -416,9 +416,9 @@ Public MustInherit Class clsPowerPointQuest
 
         Next
 
-        For March As Integer = targetIdx + 1 To titleList.Length - 1
+        For idx As Integer = targetIdx + 1 To titleList.Length - 1
 
-            Dim slideNumber As Integer = findSlideNumber(titleList(March))
+            Dim slideNumber As Integer = findSlideNumber(titleList(idx))
 
             If slideNumber > 0 AndAlso targetslideNo > slideNumber Then
 
@@ -435,14 +435,14 @@ Public MustInherit Class clsPowerPointQuest
     Protected Shared Function _GetXmlTargetValue(xmlDoc As XmlDocument, embed As String) As String
         Dim strVal As String = ""
 
-        For Each chldNode As System.Xml.XmlNode In xmlDoc.ChildNodes
+        For Each childNode As System.Xml.XmlNode In xmlDoc.ChildNodes
             ' Only the top-level Relationships element is searched. The first Relationship whose
             ' Id equals embed gives its Target; otherwise the result is "".
-            If chldNode.Name = "Relationships" Then
-                For Each cchdNode As System.Xml.XmlNode In chldNode.ChildNodes
-                    If cchdNode.Name = "Relationship" Then
-                        Dim idAttribute As XmlAttribute = cchdNode.Attributes("Id")
-                        Dim targetAttribute As XmlAttribute = cchdNode.Attributes("Target")
+            If childNode.Name = "Relationships" Then
+                For Each relationshipNode As System.Xml.XmlNode In childNode.ChildNodes
+                    If relationshipNode.Name = "Relationship" Then
+                        Dim idAttribute As XmlAttribute = relationshipNode.Attributes("Id")
+                        Dim targetAttribute As XmlAttribute = relationshipNode.Attributes("Target")
 
                         If Not IsNothing(idAttribute) And idAttribute.Value = embed And Not IsNothing(targetAttribute) Then
                             strVal = targetAttribute.Value

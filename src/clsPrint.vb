@@ -7,8 +7,8 @@ Imports System.Windows.Forms
 Public Class clsPrint
 
     Private _MemoryImage As Bitmap
-    Private Shared ReadOnly _PaperSize As PaperKind = Drawing.Printing.PaperKind.A4
-    Private Shared ReadOnly _Power As Single = 0.8
+    Private Shared ReadOnly _PaperKind As PaperKind = Drawing.Printing.PaperKind.A4
+    Private Shared ReadOnly _Scale As Single = 0.8
 
     Public Sub New()
     End Sub
@@ -33,7 +33,7 @@ Public Class clsPrint
         For Each item As PaperSize In prdCtrl.PrinterSettings.PaperSizes
             ' There is no early exit, so the last A4 entry in the list wins; if there is none, a
             ' message is shown and nothing prints.
-            If item.Kind = _PaperSize Then
+            If item.Kind = _PaperKind Then
                 prdCtrl.DefaultPageSettings.PaperSize = item
                 prdCtrl.DefaultPageSettings.Landscape = False
                 ' Margins are in hundredths of an inch, and OriginAtMargins puts the drawing
@@ -46,7 +46,7 @@ Public Class clsPrint
 
         If findSize Then
             ' Captured before the dialog opens, so the print shows the control as it was then.
-            _MemoryImage = _CaptureForm(printControl)
+            _MemoryImage = _CaptureControl(printControl)
             AddHandler prdCtrl.PrintPage, AddressOf prdCtrl_PrintPage
             Using dlgPrint As New PrintDialog() With {.UseEXDialog = True, .Document = prdCtrl}
                 Try
@@ -72,7 +72,7 @@ Public Class clsPrint
     ''' </summary>
     ''' <param name="ctrl">画像化するコントロール</param>
     ''' <returns>コントロールの描画イメージ</returns>
-    Private Function _CaptureForm(ByVal ctrl As Control) As Bitmap
+    Private Function _CaptureControl(ByVal ctrl As Control) As Bitmap
 
         Dim g As Graphics = ctrl.CreateGraphics()
         Dim bmp As New Bitmap(ctrl.ClientRectangle.Width, ctrl.ClientRectangle.Height, g)
@@ -91,7 +91,7 @@ Public Class clsPrint
 
         ' Drawn at 80% scale, 20 units in from the margin origin. For example, a 1000×700 capture
         ' prints at 800×560.
-        e.Graphics.DrawImage(_MemoryImage, 20, 20, CInt(_MemoryImage.Width * _Power), CInt(_MemoryImage.Height * _Power))
+        e.Graphics.DrawImage(_MemoryImage, 20, 20, CInt(_MemoryImage.Width * _Scale), CInt(_MemoryImage.Height * _Scale))
 
     End Sub
 

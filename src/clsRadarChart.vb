@@ -48,7 +48,7 @@ Public Class clsRadarChart
         g.Clear(BackgroundColor)
 
         Dim defaultFont As Font = Control.DefaultFont
-        Dim brushPen As Brush = Brushes.Black
+        Dim brush As Brush = Brushes.Black
 
         'ペン
         Dim gridPen As New Pen(GridColor, 1)

@@ -17,7 +17,7 @@ Public Class dlgMessage
         Me.Icon = clsMosBase.GetMainIcon()
     End Sub
 
-    Private Sub dlgStop_Load(sender As Object, e As EventArgs) Handles Me.Load
+    Private Sub dlgMessage_Load(sender As Object, e As EventArgs) Handles Me.Load
         Me.Text = clsMos.AppConstName
 
         picIcon.SizeMode = PictureBoxSizeMode.StretchImage
@@ -43,7 +43,7 @@ Public Class dlgMessage
         buttons(0) = _GetNewButton(buttonText, DialogResult.OK)
 
         pnlFooter.Controls.Clear()
-        ' Array order is left-to-right order: pnlFooterSizeChanged places buttons by their index
+        ' Array order is left-to-right order: _CenterFooterButtons places buttons by their index
         ' in pnlFooter.Controls.
         pnlFooter.Controls.AddRange(buttons)
 
@@ -193,7 +193,7 @@ Public Class dlgMessage
 
         ' Must run after the buttons are added, because their positions are set by hand from
         ' pnlFooter.Width.
-        pnlFooterSizeChanged()
+        _CenterFooterButtons()
 
         pnlFooter.ResumeLayout(False)
         Me.ResumeLayout(False)
@@ -208,7 +208,7 @@ Public Class dlgMessage
     End Function
 
     Private Shared Function _GetNewButton(text As String, dialogResult As System.Windows.Forms.DialogResult) As System.Windows.Forms.Button
-        ' The margin has no effect on layout inside the Panel. Only pnlFooterSizeChanged reads it,
+        ' The margin has no effect on layout inside the Panel. Only _CenterFooterButtons reads it,
         ' for the gaps between buttons and the top offset.
         Return New System.Windows.Forms.Button With {.Text = text, .DialogResult = dialogResult,
             .Width = 86, .Height = 30, .Margin = New System.Windows.Forms.Padding(10, 10, 10, 10)}
@@ -219,7 +219,7 @@ Public Class dlgMessage
     ''' 182. On a 386px footer the first starts at (386-182)/2 = 102 and the second at 198, both
     ''' with Top 10.
     ''' </summary>
-    Private Sub pnlFooterSizeChanged()
+    Private Sub _CenterFooterButtons()
         'フッターのサイズが変化した時の処理
         'ボタンを中心に寄せる
         Dim totalWidth As Integer = 0

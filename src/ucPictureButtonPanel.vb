@@ -39,8 +39,8 @@ Public Class ucPictureButtonPanel
             ' Scale relative to 96 DPI, e.g. 120 DPI gives 1.25. At 100, 125 or 150 percent the
             ' control is resized to the image. At other scales the size is kept and Tile is
             ' changed to Stretch.
-            Dim dpiPercent As Double = (clsCommon.GetDpi.x / 96)
-            If dpiPercent = 1.5 OrElse dpiPercent = 1.25 OrElse dpiPercent = 1 Then
+            Dim dpiScale As Double = (clsCommon.GetDpi.x / 96)
+            If dpiScale = 1.5 OrElse dpiScale = 1.25 OrElse dpiScale = 1 Then
                 Me.Width = _imgNormal.Width
                 Me.Height = _imgNormal.Height
                 Me.pnlButton.BackgroundImage = _imgNormal

@@ -72,7 +72,7 @@ Public Class RuleTests
             texts.Add(clsXml.GetRootNode(clsXml.LoadXml(clsMosBase.GetExamTextFilePath(examNo), False)))
         Next
         Dim readBack As New clsExam
-        Assert.True(readBack.SetResultQuestList(examNode))
+        Assert.True(readBack.SetResultExamInfo(examNode))
         Assert.True(readBack.SetQuestXml(texts, examNode))
 
         Assert.Equal(3, readBack.ExamNo)
