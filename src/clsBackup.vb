@@ -37,8 +37,7 @@ Public Class clsBackup
       Dim xmlDocList As List(Of XmlNode) = New List(Of XmlNode)
       ' Exam text files are numbered from 1, so exam number n is found at list index n - 1 below.
       For i As Int16 = 1 To clsMosBase.ExamQty
-        Dim _xmlDoc = clsXml.LoadXml(clsMosBase.GetExamTextFilePath(i), False)
-        xmlDocList.Add(clsXml.GetRootNode(_xmlDoc))
+        xmlDocList.Add(clsXml.GetRootNode(clsXml.LoadXml(clsMosBase.GetExamTextFilePath(i), False)))
       Next
 
       Dim rootNode As XmlNode = clsXml.GetRootNode(xmlDoc)
@@ -163,8 +162,7 @@ Public Class clsBackup
       ' Clears the earlier backup so each save replaces the whole content instead of appending to
       ' it.
       rootNode.RemoveAll()
-      Dim resultNode As XmlElement = exam.GetResultXml(xmlDoc, True)
-      rootNode.AppendChild(resultNode)
+      rootNode.AppendChild(exam.GetResultXml(xmlDoc, True))
 
       Dim containerListNode As XmlElement = xmlDoc.CreateElement("questContainer")
       containerListNode.SetAttribute("reviewMode", CType(reviewMode, Integer))

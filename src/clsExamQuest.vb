@@ -124,11 +124,10 @@ Public Class clsExamQuest
             End If
 
 
-            Dim TypeName As Type = Me.GetType()
             ' The name is built from this type's namespace, ExamNo and QuestNo, for example
             ' "{namespace}.Q1_05". If no such type exists, CreateInstance throws, and the error is
             ' logged and False returned.
-            Dim questType As Type = Type.GetType(String.Format("{0}.Q{1}_{2:00}", TypeName.Namespace, Me.ExamNo, Me.QuestNo))
+            Dim questType As Type = Type.GetType(String.Format("{0}.Q{1}_{2:00}", Me.GetType().Namespace, Me.ExamNo, Me.QuestNo))
             Me.OfficeResult = Activator.CreateInstance(questType)
 
 

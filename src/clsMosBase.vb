@@ -26,9 +26,7 @@ Public MustInherit Class clsMosBase
     Public Shared ReadOnly InternetExplorerKey As String = "Software\Microsoft\Internet Explorer"
 
     Shared Function GetMainIcon() As Icon
-        Dim _assembly As System.Reflection.Assembly = System.Reflection.Assembly.GetExecutingAssembly
-        Dim _icon As New Icon(_assembly.GetManifestResourceStream(clsMos._IconName))
-        Return _icon
+        Return New Icon(System.Reflection.Assembly.GetExecutingAssembly.GetManifestResourceStream(clsMos._IconName))
     End Function
 
     ''' <summary>
@@ -67,13 +65,7 @@ Public MustInherit Class clsMosBase
     ''' <param name="examNo">試験番号</param>
     ''' <returns>試験用ファイル名を返します</returns>
     Shared Function ExamFileName(ByVal sourceFileName As String, ByVal examNo As Short) As String
-        Dim _fileName As String
-        Dim _extension As String
-
-        _extension = Path.GetExtension(sourceFileName)
-        _fileName = String.Format("mogi{0}{1}", examNo, _extension)
-
-        Return _fileName
+        Return String.Format("mogi{0}{1}", examNo, Path.GetExtension(sourceFileName))
     End Function
 
     ''' <summary>
@@ -81,37 +73,24 @@ Public MustInherit Class clsMosBase
     ''' </summary>
     Shared Function ExamFileName(ByVal sourceFileName As String, ByVal examNo As Short, ByVal categoryNo As Short) As String
 
-        Dim _fileName As String
-        Dim _extension As String
-
         Dim questNo = My.Forms.fomStartMenu.Exam
         Dim categoryName As String
 
         categoryName = String.Format("{0}-{0:D2}", examNo, categoryNo)
 
-        _extension = Path.GetExtension(sourceFileName)
-        _fileName = String.Format("mogi{0}-{1:D2}{2}", examNo, categoryNo, _extension)
-
-        Return _fileName
+        Return String.Format("mogi{0}-{1:D2}{2}", examNo, categoryNo, Path.GetExtension(sourceFileName))
     End Function
 
     ''' <summary>
     ''' The category is not padded here. For example, ("a.pptx", 2, 3) gives "mogi2-project3.pptx".
     ''' </summary>
     Shared Function ExamFileNameNew(ByVal sourceFileName As String, ByVal examNo As Short, ByVal categoryNo As Short) As String
-        Dim _fileName As String
-
-        Dim _extension As String
-
         Dim questNo = My.Forms.fomStartMenu.Exam
         Dim categoryName As String
 
         categoryName = String.Format("{0}-{0:D2}", examNo, categoryNo)
 
-        _extension = Path.GetExtension(sourceFileName)
-        _fileName = String.Format("mogi{0}-project{1}{2}", examNo, categoryNo, _extension)
-
-        Return _fileName
+        Return String.Format("mogi{0}-project{1}{2}", examNo, categoryNo, Path.GetExtension(sourceFileName))
     End Function
 
     ''' <summary>
@@ -119,12 +98,8 @@ Public MustInherit Class clsMosBase
     ''' </summary>
     ''' <returns>レビュー用ファイル名を返します</returns>
     Shared Function ExamReviewFileName(ByVal examNo As Short, ByVal categoryNo As Short, ByVal startDateStr As String) As String
-        Dim _fullFileName As String
-
         ' Both numbers are unpadded. For example, ("S", 2, 3) gives "S-2-3.bk".
-        _fullFileName = String.Format("{0}-{1}-{2}.bk", startDateStr, examNo, categoryNo)
-
-        Return _fullFileName
+        Return String.Format("{0}-{1}-{2}.bk", startDateStr, examNo, categoryNo)
     End Function
 
     ''' <summary>
@@ -134,9 +109,7 @@ Public MustInherit Class clsMosBase
     Shared Function ExamTempFolderPath(ByVal examNo As Short, ByVal questNo As Short) As String
 
 
-        Dim _path = System.IO.Path.Combine(GetHistoryFolderPath(), "temp")
-
-        Return System.IO.Path.Combine(_path, String.Format("{0}-{1:D2}", examNo, questNo))
+        Return System.IO.Path.Combine(System.IO.Path.Combine(GetHistoryFolderPath(), "temp"), String.Format("{0}-{1:D2}", examNo, questNo))
 
 
     End Function

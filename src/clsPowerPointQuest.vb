@@ -149,8 +149,7 @@ Public MustInherit Class clsPowerPointQuest
     ''' <param name="value">対象文字列</param>
     ''' <returns>整形された文字列</returns>
     Private Shared Function _NormalizeInputStr(value As String) As String
-        value = _ToWideKana(value)
-        Return value
+        Return _ToWideKana(value)
     End Function
 
     Protected Sub _ActiveSlide(slideIndex As Integer)
