@@ -110,10 +110,10 @@ Public Class clsPowerPointWindow
             If IO.File.Exists(fileName) Then
 
                 ' Any existing file is deleted first, so SaveAs never meets a file already at the
-                ' target path; the format is passed as a number.
+                ' target path; the format is ppSaveAsDefault, PowerPoint's default save format.
                 IO.File.Delete(fileName)
             End If
-            _PowerPoint.ActivePresentation.SaveAs(fileName, 11)
+            _PowerPoint.ActivePresentation.SaveAs(fileName, PowerPoint.PpSaveAsFileType.ppSaveAsDefault)
             _PowerPoint.ActivePresentation.Close()
         Catch ex As Exception
             _ReturnValue = False
