@@ -80,7 +80,7 @@ Public MustInherit Class clsPowerPointQuest
     End Sub
 
     ''' <summary>
-    ''' 問題画面起動後処理
+    ''' 採点する（結果は MyBase.SetMark が記録する）
     ''' </summary>
     ''' <param name="isTimeOut"></param>
     Public Overrides Sub SetMark(isTimeOut As Boolean)
@@ -96,7 +96,7 @@ Public MustInherit Class clsPowerPointQuest
         ' Any exception is swallowed, because sending Escape is only a best effort. A HWND of 0
         ' means there is no window to send to.
         Try
-            'イメージダイアログにフォーカスが移っている場合のダイアログ閉じる動作 20230406
+            'イメージダイアログにフォーカスが移っている場合のダイアログ閉じる動作
             If _PowerPoint.App.HWND <> 0 Then
                 NativeMethods.VALVITIXUtilSendEsc(_PowerPoint.App.HWND)
             End If
@@ -110,9 +110,9 @@ Public MustInherit Class clsPowerPointQuest
 
 
     ''' <summary>
-    ''' 外部起動対象アプリケーションのカスタム化定義ファイル（officeUI）が格納されているフォルダパス取得
+    ''' 外部起動対象アプリケーションのカスタム化定義ファイル（officeUI）のパス取得
     ''' </summary>
-    ''' <returns>フォルダパス</returns>
+    ''' <returns>ファイルパス</returns>
     Public Shared Function GetCustomUiFileName() As String
         Return Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "Microsoft", "Office", "PowerPoint.officeUI")
     End Function
@@ -132,11 +132,11 @@ Public MustInherit Class clsPowerPointQuest
     End Sub
 
     ''' <summary>
-    ''' 文字列の一致確認（全角半角無視）
+    ''' 文字列を含むかの確認（半角カナは全角にそろえる）
     ''' </summary>
     ''' <param name="baseString">基準文字列</param>
     ''' <param name="innerString">含まれているか確認する文字列</param>
-    ''' <returns>一致した場合、True</returns>
+    ''' <returns>含まれている場合、True</returns>
     Public Shared Function IsInnerInputStr(baseString As String, innerString As String) As Boolean
         ' Tests containment, not equality. It is True when innerString occurs anywhere in
         ' baseString after both are normalised the same way. An empty innerString always matches.
@@ -401,7 +401,7 @@ Public MustInherit Class clsPowerPointQuest
             End If
         End If
 
-        ' 先頭から比較
+        ' 前にあるべきタイトルと比較（直前から先頭へ）
         For idx As Integer = targetIdx - 1 To 0 Step -1
 
             ' Each lookup scans all slides, so the cost grows with list length times slide count.

@@ -147,7 +147,7 @@ Public Class clsPowerPointWindow
         Dim _ReturnValue As Boolean = True
         Try
 
-            '終了前の操作内容(途中で終わったマクロ等)をキャンセル。
+            '終了前の操作内容(途中で終わったマクロ等)をキャンセルする場所（_EndMacro は現在空）。
             _EndMacro()
 
             'クリップボードをクリアする

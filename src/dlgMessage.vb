@@ -220,7 +220,6 @@ Public Class dlgMessage
     ''' with Top 10.
     ''' </summary>
     Private Sub _CenterFooterButtons()
-        'フッターのサイズが変化した時の処理
         'ボタンを中心に寄せる
         Dim totalWidth As Integer = 0
         ' With no buttons this is -1 and neither loop runs.

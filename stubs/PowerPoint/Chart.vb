@@ -1,6 +1,7 @@
 ' Stand-in for the PowerPoint interop object model (charts), so the program builds and runs where
 ' PowerPoint cannot. As in PowerPoint, Axes, SeriesCollection, ChartGroups, LegendEntries and
-' DataLabels return Object: the whole collection without an index, else one item.
+' DataLabels return Object. Without an index SeriesCollection, ChartGroups, LegendEntries and
+' DataLabels give the whole collection, else one item; Axes always gives one axis.
 Option Strict Off
 Imports Microsoft.Office.Core
 
