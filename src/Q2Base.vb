@@ -21,10 +21,10 @@ Public Class Q2Base
         ' Quests up to 35 keep bits 0 and 2 of the saved value, clear bit 1 and set bit 0. For
         ' example, saved 6 gives (6 And 5) Or 1 = 5.
         If _ExamQuest.QuestNo <= 35 Then
-            Dim langId As Integer = CInt(_EscPowerPointSpellingOptions.EscapeValue)
-            langId = (langId And 5) Or 1
+            Dim spellingOptions As Integer = CInt(_EscPowerPointSpellingOptions.EscapeValue)
+            spellingOptions = (spellingOptions And 5) Or 1
             clsCommon.SetRegValue(_EscPowerPointSpellingOptions.EscapeKey, _EscPowerPointSpellingOptions.EscapeName, _
-                langId, RegistryValueKind.DWord)
+                spellingOptions, RegistryValueKind.DWord)
         Else
             ' Later quests keep every saved bit and set bits 0 and 1. For example, saved 4 gives
             ' 7.

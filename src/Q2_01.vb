@@ -72,9 +72,9 @@ Public Class Q2_01
             Dim colorType As Integer = 0
             Dim startPage As Integer = 1
             Dim endPage As Integer = 1
-            Dim ProprintOptions2_1_3_P As String = ""
+            Dim printOptions2_1_3_P As String = ""
             Dim printPageList As String() = Nothing
-            Dim ProprintOutputType2_1_3 As Integer = 0
+            Dim printOutputType2_1_3 As Integer = 0
 
             If File.Exists(settingFilePath) Then
                 xml.LoadXml(My.Computer.FileSystem.ReadAllText(settingFilePath))
@@ -90,10 +90,10 @@ Public Class Q2_01
                             endPage = CType(readNode.InnerText, Integer)
                         End If
                         If name = "PrintOptions2_1_3_P" Then '複数スライド印刷有無
-                            ProprintOptions2_1_3_P = readNode.InnerText
+                            printOptions2_1_3_P = readNode.InnerText
                         End If
                         If name = "PrintOutputType2_1_3" Then '印刷内容
-                            ProprintOutputType2_1_3 = CInt(readNode.InnerText)
+                            printOutputType2_1_3 = CInt(readNode.InnerText)
                         End If
                         If name = "PrintOptions2_1_3_PList" Then '複数スライド印刷スライド番号一覧
                             printPageList = readNode.InnerText.Split(","c)
@@ -104,14 +104,14 @@ Public Class Q2_01
                     Next
                 End If
             End If
-            If ProprintOptions2_1_3_P <> "" Then
+            If printOptions2_1_3_P <> "" Then
                 ' "hyphen" adds one range from startPage to endPage. "comma" adds one single-slide
                 ' range per list entry, so "2,5" gives 2–2 and 5–5. "comma" needs the PList node,
                 ' which AfterProject always writes alongside it.
-                If ProprintOptions2_1_3_P = "hyphen" Then
+                If printOptions2_1_3_P = "hyphen" Then
                     activePresen.PrintOptions.RangeType = PpPrintRangeType.ppPrintSlideRange  '複数スライド印刷有無
                     activePresen.PrintOptions.Ranges.Add(startPage, endPage) '開始スライド終了スライド
-                ElseIf ProprintOptions2_1_3_P = "comma" Then
+                ElseIf printOptions2_1_3_P = "comma" Then
                     Dim pageNumber As Integer
                     activePresen.PrintOptions.RangeType = PpPrintRangeType.ppPrintSlideRange  '複数スライド印刷有無
                     For j As Integer = 1 To printPageList.Length
@@ -121,7 +121,7 @@ Public Class Q2_01
                 End If
             End If
             ' Left as it is when no output type was read, since 0 is no valid value.
-            If ProprintOutputType2_1_3 <> 0 Then activePresen.PrintOptions.OutputType = CType(ProprintOutputType2_1_3, PpPrintOutputType) '印刷内容
+            If printOutputType2_1_3 <> 0 Then activePresen.PrintOptions.OutputType = CType(printOutputType2_1_3, PpPrintOutputType) '印刷内容
             If colorType <> 0 Then '色指定が白黒でない場合、印刷プレビュー画面に
                 ' The colour type is applied while the window is in print preview. PowerPoint is
                 ' then brought forward and window 1 activated, and only after that does focus
@@ -153,15 +153,15 @@ Public Class Q2_01
             'defaultSetting
             Dim startPage As String = ""
             Dim endPage As String = ""
-            Dim ProprintOptions2_1_3_P As String = ""
-            Dim ProprintOptions2_1_3_PList As String = ""
-            Dim ProprintOutputType2_1_3 As Integer = 0
+            Dim printOptions2_1_3_P As String = ""
+            Dim printOptions2_1_3_PList As String = ""
+            Dim printOutputType2_1_3 As Integer = 0
             Dim printPageList As New List(Of String)
             Dim colorSetup As Integer = 0
 
             colorSetup = CInt(activePresen.PrintOptions.PrintColorType)
             Dim rangeType As String = activePresen.PrintOptions.RangeType.ToString()
-            ProprintOutputType2_1_3 = CInt(activePresen.PrintOptions.OutputType)
+            printOutputType2_1_3 = CInt(activePresen.PrintOptions.OutputType)
 
             ' The range type is compared by enum name. Any other type, or a slide range with no
             ' entries, leaves the page and P/PList values empty, so none of those nodes is
@@ -173,13 +173,13 @@ Public Class Q2_01
                     If activePresen.PrintOptions.Ranges.Count = 1 Then  '複数スライド印刷無しの場合
                         startPage = CType(activePresen.PrintOptions.Ranges.Item(1).Start, String)
                         endPage = CType(activePresen.PrintOptions.Ranges.Item(1).End, String)
-                        ProprintOptions2_1_3_P = "hyphen"
+                        printOptions2_1_3_P = "hyphen"
                     Else
                         For j As Integer = 1 To activePresen.PrintOptions.Ranges.Count
                             printPageList.Add(CType(activePresen.PrintOptions.Ranges.Item(j).Start, String))
                         Next
-                        ProprintOptions2_1_3_PList = String.Join(",", printPageList.ToArray)
-                        ProprintOptions2_1_3_P = "comma"
+                        printOptions2_1_3_PList = String.Join(",", printPageList.ToArray)
+                        printOptions2_1_3_P = "comma"
                     End If
                 End If
             End If
@@ -215,21 +215,21 @@ Public Class Q2_01
                         xn.AppendChild(xe)
                         xe.AppendChild(xtext)
                     End If
-                    If ProprintOptions2_1_3_P <> "" Then   '指定対象ページ
+                    If printOptions2_1_3_P <> "" Then   '指定対象ページ
                         xe = xml.CreateElement("PrintOptions2_1_3_P")
-                        xtext = xml.CreateTextNode(ProprintOptions2_1_3_P)
+                        xtext = xml.CreateTextNode(printOptions2_1_3_P)
                         xn.AppendChild(xe)
                         xe.AppendChild(xtext)
                     End If
-                    If ProprintOutputType2_1_3 <> 0 Then
+                    If printOutputType2_1_3 <> 0 Then
                         xe = xml.CreateElement("PrintOutputType2_1_3")
-                        xtext = xml.CreateTextNode(CStr(ProprintOutputType2_1_3))
+                        xtext = xml.CreateTextNode(CStr(printOutputType2_1_3))
                         xn.AppendChild(xe)
                         xe.AppendChild(xtext)
                     End If
-                    If ProprintOptions2_1_3_PList <> "" Then   '複数スライド印刷スライド番号一覧
+                    If printOptions2_1_3_PList <> "" Then   '複数スライド印刷スライド番号一覧
                         xe = xml.CreateElement("PrintOptions2_1_3_PList")
-                        xtext = xml.CreateTextNode(ProprintOptions2_1_3_PList)
+                        xtext = xml.CreateTextNode(printOptions2_1_3_PList)
                         xn.AppendChild(xe)
                         xe.AppendChild(xtext)
                     End If
@@ -276,23 +276,23 @@ Public Class Q2_01
                         xe.AppendChild(xtext)
                         updateSetting = True
                     End If
-                    If ProprintOptions2_1_3_P <> "" Then   '指定対象ページ
+                    If printOptions2_1_3_P <> "" Then   '指定対象ページ
                         xe = xml.CreateElement("PrintOptions2_1_3_P")
-                        xtext = xml.CreateTextNode(ProprintOptions2_1_3_P)
+                        xtext = xml.CreateTextNode(printOptions2_1_3_P)
                         xn.AppendChild(xe)
                         xe.AppendChild(xtext)
                         updateSetting = True
                     End If
-                    If ProprintOptions2_1_3_PList <> "" Then   '複数スライド印刷スライド番号一覧
+                    If printOptions2_1_3_PList <> "" Then   '複数スライド印刷スライド番号一覧
                         xe = xml.CreateElement("PrintOptions2_1_3_PList")
-                        xtext = xml.CreateTextNode(ProprintOptions2_1_3_PList)
+                        xtext = xml.CreateTextNode(printOptions2_1_3_PList)
                         xn.AppendChild(xe)
                         xe.AppendChild(xtext)
                         updateSetting = True
                     End If
-                    If ProprintOutputType2_1_3 <> 0 Then
+                    If printOutputType2_1_3 <> 0 Then
                         xe = xml.CreateElement("PrintOutputType2_1_3")
-                        xtext = xml.CreateTextNode(CStr(ProprintOutputType2_1_3))
+                        xtext = xml.CreateTextNode(CStr(printOutputType2_1_3))
                         xn.AppendChild(xe)
                         xe.AppendChild(xtext)
                         updateSetting = True

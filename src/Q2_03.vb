@@ -71,13 +71,13 @@ Public Class Q2_03 : Inherits Q2Base
             End If
 
             Dim xmlDoc As New XmlDocument
-            Dim xmlRoot As XmlNode = Nothing
+            Dim projectNode As XmlNode = Nothing
             Dim startPage As Integer = 1
             Dim endPage As Integer = 1
 
             Dim sOption As String = ""
 
-            Dim slideNo As Integer = 0
+            Dim colorType As Integer = 0
             Dim xmlNodeOutputColor As XmlNode = Nothing
             Dim xmlTextOutputColor As XmlText = Nothing
             Dim slideNoStr As String = ""
@@ -88,12 +88,12 @@ Public Class Q2_03 : Inherits Q2Base
 
             If (File.Exists(xmlPath)) Then
                 xmlDoc.LoadXml(My.Computer.FileSystem.ReadAllText(xmlPath))
-                xmlRoot = xmlDoc.SelectSingleNode("root").SelectSingleNode("Exam2_Project1")
-                If (Not IsNothing(xmlRoot)) Then
+                projectNode = xmlDoc.SelectSingleNode("root").SelectSingleNode("Exam2_Project1")
+                If (Not IsNothing(projectNode)) Then
 
                     ' Unknown child names are ignored. If a name appears twice, the later value
                     ' wins.
-                    For Each xmlNode1 As XmlNode In xmlRoot
+                    For Each xmlNode1 As XmlNode In projectNode
 
 
                         Select Case xmlNode1.LocalName
@@ -108,10 +108,9 @@ Public Class Q2_03 : Inherits Q2Base
                             Case "PrintOptions2_1_3_PList"
                                 outputRangeList = xmlNode1.InnerText.Split(","c)
                             Case "PrintColorType2_1_3"
-                                ' slideNo holds the PrintColorType value, not a slide number. It
-                                ' stays 0 when no PrintColorType2_1_3 node was read, and then the
-                                ' color setting is not touched.
-                                slideNo = CInt(xmlNode1.InnerText)
+                                ' colorType stays 0 when no PrintColorType2_1_3 node was read, and
+                                ' then the color setting is not touched.
+                                colorType = CInt(xmlNode1.InnerText)
                         End Select
 
                     Next
@@ -142,13 +141,13 @@ Public Class Q2_03 : Inherits Q2Base
             ' Left as it is when no output type was read, since 0 is no valid value.
             If outputMode <> 0 Then myPresen.PrintOptions.OutputType = outputMode
 
-            If (slideNo <> 0) Then
+            If (colorType <> 0) Then
 
                 ' The view is switched to print preview before the color type is set. Focus then
                 ' goes back to the exam form and SendEsc is called.
                 App.ActiveWindow.ViewType = Microsoft.Office.Interop.PowerPoint.PpViewType.ppViewPrintPreview
 
-                myPresen.PrintOptions.PrintColorType = slideNo
+                myPresen.PrintOptions.PrintColorType = colorType
 
                 _PowerPoint.SetForeground()
                 App.Windows(1).Activate()
@@ -179,14 +178,14 @@ Public Class Q2_03 : Inherits Q2Base
             Dim sOption As String = ""
             Dim sColorMode As String = ""
 
-            Dim slideNo As Integer = 0
+            Dim colorType As Integer = 0
             Dim slideNoStr As String = ""
             Dim outputMode As Integer = 0
             Dim outputRangeStr As String = ""
             Dim outputRangeLists As New List(Of String)
             Dim outputRangeNo As Integer = 0
 
-            slideNo = myPresen.PrintOptions.PrintColorType
+            colorType = myPresen.PrintOptions.PrintColorType
             outputMode = myPresen.PrintOptions.OutputType
 
             ' Only a slide-range selection is recorded. For any other range type, or for zero
@@ -221,8 +220,8 @@ Public Class Q2_03 : Inherits Q2Base
             Dim xmlDoc As New XmlDocument
             Dim isUpdate As Boolean = False
 
-            Dim xmlElement As XmlNode = Nothing
-            Dim xmlRoot As XmlNode = Nothing
+            Dim rootNode As XmlNode = Nothing
+            Dim projectNode As XmlNode = Nothing
 
             Dim startMenu As MOS365.fomStartMenu = My.Forms.fomStartMenu
             Dim fomExam As MOS365.fomExam = My.Forms.fomExam
@@ -233,10 +232,10 @@ Public Class Q2_03 : Inherits Q2Base
             If Not File.Exists(backXmlPath) AndAlso fomExam.ExamEnd = False Then
 
                 xmlDoc.AppendChild(xmlDoc.CreateProcessingInstruction("xml", "version=""1.0"" encoding=""Shift_JIS"""))
-                xmlElement = xmlDoc.CreateElement("root")
-                xmlDoc.AppendChild(xmlElement)
-                xmlRoot = xmlDoc.CreateElement("Exam2_Project1")
-                xmlElement.AppendChild(xmlRoot)
+                rootNode = xmlDoc.CreateElement("root")
+                xmlDoc.AppendChild(rootNode)
+                projectNode = xmlDoc.CreateElement("Exam2_Project1")
+                rootNode.AppendChild(projectNode)
 
                 Dim xmlNode As XmlNode = Nothing
                 Dim xmlText As XmlText = Nothing
@@ -244,21 +243,21 @@ Public Class Q2_03 : Inherits Q2Base
                 If (sStartPage <> "") Then
                     xmlNode = xmlDoc.CreateElement("PrintOptions2_1_3_S")
                     xmlText = xmlDoc.CreateTextNode(sStartPage)
-                    xmlRoot.AppendChild(xmlNode)
+                    projectNode.AppendChild(xmlNode)
                     xmlNode.AppendChild(xmlText)
                 End If
 
                 If (sEndPage <> "") Then
                     xmlNode = xmlDoc.CreateElement("PrintOptions2_1_3_E")
                     xmlText = xmlDoc.CreateTextNode(sEndPage)
-                    xmlRoot.AppendChild(xmlNode)
+                    projectNode.AppendChild(xmlNode)
                     xmlNode.AppendChild(xmlText)
                 End If
 
                 If (sOption <> "") Then
                     xmlNode = xmlDoc.CreateElement("PrintOptions2_1_3_P")
                     xmlText = xmlDoc.CreateTextNode(sOption)
-                    xmlRoot.AppendChild(xmlNode)
+                    projectNode.AppendChild(xmlNode)
                     xmlNode.AppendChild(xmlText)
                 End If
 
@@ -268,21 +267,21 @@ Public Class Q2_03 : Inherits Q2Base
                     ' conversion to String (Option Strict Off). The same holds for every
                     ' output-type and color-type node below.
                     xmlText = xmlDoc.CreateTextNode(outputMode)
-                    xmlRoot.AppendChild(xmlNode)
+                    projectNode.AppendChild(xmlNode)
                     xmlNode.AppendChild(xmlText)
                 End If
 
                 If (outputRangeStr <> "") Then
                     xmlNode = xmlDoc.CreateElement("PrintOptions2_1_3_PList")
                     xmlText = xmlDoc.CreateTextNode(outputRangeStr)
-                    xmlRoot.AppendChild(xmlNode)
+                    projectNode.AppendChild(xmlNode)
                     xmlNode.AppendChild(xmlText)
                 End If
 
-                If (slideNo <> 0) Then
+                If (colorType <> 0) Then
                     xmlNode = xmlDoc.CreateElement("PrintColorType2_1_3")
-                    xmlText = xmlDoc.CreateTextNode(slideNo)
-                    xmlRoot.AppendChild(xmlNode)
+                    xmlText = xmlDoc.CreateTextNode(colorType)
+                    projectNode.AppendChild(xmlNode)
                     xmlNode.AppendChild(xmlText)
                 End If
 
@@ -291,9 +290,9 @@ Public Class Q2_03 : Inherits Q2Base
             ElseIf fomExam.ExamEnd = False Then
 
                 xmlDoc.LoadXml(My.Computer.FileSystem.ReadAllText(backXmlPath))
-                xmlElement = xmlDoc.SelectSingleNode("root")
-                xmlRoot = xmlElement.SelectSingleNode("Exam2_Project1")
-                Dim nodeElem = xmlElement.ChildNodes
+                rootNode = xmlDoc.SelectSingleNode("root")
+                projectNode = rootNode.SelectSingleNode("Exam2_Project1")
+                Dim nodeElem = rootNode.ChildNodes
 
                 Dim xmlNode As XmlNode = Nothing
                 Dim xmlText As XmlText = Nothing
@@ -301,14 +300,14 @@ Public Class Q2_03 : Inherits Q2Base
                 ' the new values go in. A setting that is empty now, such as no slide range, is
                 ' therefore not carried over from the previous save. Appending the node again
                 ' moves it to the end of root.
-                If Not IsNothing(xmlRoot) Then
-                    xmlRoot.RemoveAll()
+                If Not IsNothing(projectNode) Then
+                    projectNode.RemoveAll()
                     xmlDoc.Save(backXmlPath)
-                    xmlElement.AppendChild(xmlRoot)
+                    rootNode.AppendChild(projectNode)
                 Else
-                    xmlDoc.AppendChild(xmlElement)
-                    xmlRoot = xmlDoc.CreateElement("Exam2_Project1")
-                    xmlElement.AppendChild(xmlRoot)
+                    xmlDoc.AppendChild(rootNode)
+                    projectNode = xmlDoc.CreateElement("Exam2_Project1")
+                    rootNode.AppendChild(projectNode)
                 End If
 
                 xmlDoc.Save(backXmlPath)
@@ -316,7 +315,7 @@ Public Class Q2_03 : Inherits Q2Base
                 If (sStartPage <> "") Then
                     xmlNode = xmlDoc.CreateElement("PrintOptions2_1_3_S")
                     xmlText = xmlDoc.CreateTextNode(sStartPage)
-                    xmlRoot.AppendChild(xmlNode)
+                    projectNode.AppendChild(xmlNode)
                     xmlNode.AppendChild(xmlText)
                     isUpdate = True
                 End If
@@ -324,7 +323,7 @@ Public Class Q2_03 : Inherits Q2Base
                 If (sEndPage <> "") Then
                     xmlNode = xmlDoc.CreateElement("PrintOptions2_1_3_E")
                     xmlText = xmlDoc.CreateTextNode(sEndPage)
-                    xmlRoot.AppendChild(xmlNode)
+                    projectNode.AppendChild(xmlNode)
                     xmlNode.AppendChild(xmlText)
                     isUpdate = True
                 End If
@@ -332,7 +331,7 @@ Public Class Q2_03 : Inherits Q2Base
                 If (sOption <> "") Then
                     xmlNode = xmlDoc.CreateElement("PrintOptions2_1_3_P")
                     xmlText = xmlDoc.CreateTextNode(sOption)
-                    xmlRoot.AppendChild(xmlNode)
+                    projectNode.AppendChild(xmlNode)
                     xmlNode.AppendChild(xmlText)
                     isUpdate = True
                 End If
@@ -340,7 +339,7 @@ Public Class Q2_03 : Inherits Q2Base
                 If (outputMode <> 0) Then
                     xmlNode = xmlDoc.CreateElement("PrintOutputType2_1_3")
                     xmlText = xmlDoc.CreateTextNode(outputMode)
-                    xmlRoot.AppendChild(xmlNode)
+                    projectNode.AppendChild(xmlNode)
                     xmlNode.AppendChild(xmlText)
                     isUpdate = True
                 End If
@@ -348,15 +347,15 @@ Public Class Q2_03 : Inherits Q2Base
                 If (outputRangeStr <> "") Then
                     xmlNode = xmlDoc.CreateElement("PrintOptions2_1_3_PList")
                     xmlText = xmlDoc.CreateTextNode(outputRangeStr)
-                    xmlRoot.AppendChild(xmlNode)
+                    projectNode.AppendChild(xmlNode)
                     xmlNode.AppendChild(xmlText)
                     isUpdate = True
                 End If
 
-                If (slideNo <> 0) Then
+                If (colorType <> 0) Then
                     xmlNode = xmlDoc.CreateElement("PrintColorType2_1_3")
-                    xmlText = xmlDoc.CreateTextNode(slideNo)
-                    xmlRoot.AppendChild(xmlNode)
+                    xmlText = xmlDoc.CreateTextNode(colorType)
+                    projectNode.AppendChild(xmlNode)
                     xmlNode.AppendChild(xmlText)
                     isUpdate = True
                 End If
@@ -388,18 +387,18 @@ Public Class Q2_03 : Inherits Q2Base
         Dim filePath As String = Path.Combine(wfolderBackup, "settingBackup.xml")
 
         Dim xmlDoc As New Xml.XmlDocument
-        Dim xmlRoot As XmlNode = Nothing
+        Dim projectNode As XmlNode = Nothing
         If IO.File.Exists(filePath) Then
             xmlDoc.LoadXml(My.Computer.FileSystem.ReadAllText(filePath))
 
             ' The saved settings are cleared after the task closes, so the next BeforeProject that
             ' reads this file finds an empty Exam2_Project1 and restores nothing. RemoveAll also drops
             ' any attributes on the node.
-            xmlRoot = xmlDoc.SelectSingleNode("root").SelectSingleNode("Exam2_Project1")
+            projectNode = xmlDoc.SelectSingleNode("root").SelectSingleNode("Exam2_Project1")
 
-            If Not IsNothing(xmlRoot) Then
+            If Not IsNothing(projectNode) Then
 
-                xmlRoot.RemoveAll()
+                projectNode.RemoveAll()
                 xmlDoc.Save(filePath)
             End If
         End If
@@ -463,14 +462,14 @@ Public Class Q2_03 : Inherits Q2Base
             Dim sOption As String = ""
             Dim sColorMode As String = ""
 
-            Dim slideNo As Integer = 0
+            Dim colorType As Integer = 0
             Dim slideNoStr As String = ""
             Dim outputMode As Integer = 0
             Dim outputRangeStr As String = ""
             Dim outputRangeLists As New List(Of String)
             Dim outputRangeNo As Integer = 0
 
-            slideNo = myPresen.PrintOptions.PrintColorType
+            colorType = myPresen.PrintOptions.PrintColorType
             outputMode = myPresen.PrintOptions.OutputType
 
             Select Case myPresen.PrintOptions.RangeType.ToString
@@ -505,8 +504,8 @@ Public Class Q2_03 : Inherits Q2Base
             Dim isUpdate As Boolean = False
 
 
-            Dim xmlElement As XmlNode = Nothing
-            Dim xmlRoot As XmlNode = Nothing
+            Dim rootNode As XmlNode = Nothing
+            Dim projectNode As XmlNode = Nothing
 
             Dim startMenu As MOS365.fomStartMenu = My.Forms.fomStartMenu
             Dim fomExam As MOS365.fomExam = My.Forms.fomExam
@@ -516,10 +515,10 @@ Public Class Q2_03 : Inherits Q2Base
             If Not File.Exists(backXmlPath) AndAlso fomExam.ExamEnd = False Then
 
                 xmlDoc.AppendChild(xmlDoc.CreateProcessingInstruction("xml", "version=""1.0"" encoding=""Shift_JIS"""))
-                xmlElement = xmlDoc.CreateElement("root")
-                xmlDoc.AppendChild(xmlElement)
-                xmlRoot = xmlDoc.CreateElement("Exam2_Project1")
-                xmlElement.AppendChild(xmlRoot)
+                rootNode = xmlDoc.CreateElement("root")
+                xmlDoc.AppendChild(rootNode)
+                projectNode = xmlDoc.CreateElement("Exam2_Project1")
+                rootNode.AppendChild(projectNode)
 
                 Dim xmlNode As XmlNode = Nothing
                 Dim xmlText As XmlText = Nothing
@@ -527,42 +526,42 @@ Public Class Q2_03 : Inherits Q2Base
                 If (sStartPage <> "") Then
                     xmlNode = xmlDoc.CreateElement("PrintOptions2_1_3_S")
                     xmlText = xmlDoc.CreateTextNode(sStartPage)
-                    xmlRoot.AppendChild(xmlNode)
+                    projectNode.AppendChild(xmlNode)
                     xmlNode.AppendChild(xmlText)
                 End If
 
                 If (sEndPage <> "") Then
                     xmlNode = xmlDoc.CreateElement("PrintOptions2_1_3_E")
                     xmlText = xmlDoc.CreateTextNode(sEndPage)
-                    xmlRoot.AppendChild(xmlNode)
+                    projectNode.AppendChild(xmlNode)
                     xmlNode.AppendChild(xmlText)
                 End If
 
                 If (sOption <> "") Then
                     xmlNode = xmlDoc.CreateElement("PrintOptions2_1_3_P")
                     xmlText = xmlDoc.CreateTextNode(sOption)
-                    xmlRoot.AppendChild(xmlNode)
+                    projectNode.AppendChild(xmlNode)
                     xmlNode.AppendChild(xmlText)
                 End If
 
                 If (outputMode <> 0) Then
                     xmlNode = xmlDoc.CreateElement("PrintOutputType2_1_3")
                     xmlText = xmlDoc.CreateTextNode(outputMode)
-                    xmlRoot.AppendChild(xmlNode)
+                    projectNode.AppendChild(xmlNode)
                     xmlNode.AppendChild(xmlText)
                 End If
 
                 If (outputRangeStr <> "") Then
                     xmlNode = xmlDoc.CreateElement("PrintOptions2_1_3_PList")
                     xmlText = xmlDoc.CreateTextNode(outputRangeStr)
-                    xmlRoot.AppendChild(xmlNode)
+                    projectNode.AppendChild(xmlNode)
                     xmlNode.AppendChild(xmlText)
                 End If
 
-                If (slideNo <> 0) Then
+                If (colorType <> 0) Then
                     xmlNode = xmlDoc.CreateElement("PrintColorType2_1_3")
-                    xmlText = xmlDoc.CreateTextNode(slideNo)
-                    xmlRoot.AppendChild(xmlNode)
+                    xmlText = xmlDoc.CreateTextNode(colorType)
+                    projectNode.AppendChild(xmlNode)
                     xmlNode.AppendChild(xmlText)
                 End If
 
@@ -571,22 +570,22 @@ Public Class Q2_03 : Inherits Q2Base
             ElseIf fomExam.ExamEnd = False Then
 
                 xmlDoc.LoadXml(My.Computer.FileSystem.ReadAllText(backXmlPath))
-                xmlElement = xmlDoc.SelectSingleNode("root")
-                xmlRoot = xmlElement.SelectSingleNode("Exam2_Project1")
-                Dim nodeElem = xmlElement.ChildNodes
+                rootNode = xmlDoc.SelectSingleNode("root")
+                projectNode = rootNode.SelectSingleNode("Exam2_Project1")
+                Dim nodeElem = rootNode.ChildNodes
 
                 Dim xmlNode As XmlNode = Nothing
                 Dim xmlText As XmlText = Nothing
                 ' As in AfterProject, the old values are cleared and saved before the current ones
                 ' are added.
-                If Not IsNothing(xmlRoot) Then
-                    xmlRoot.RemoveAll()
+                If Not IsNothing(projectNode) Then
+                    projectNode.RemoveAll()
                     xmlDoc.Save(backXmlPath)
-                    xmlElement.AppendChild(xmlRoot)
+                    rootNode.AppendChild(projectNode)
                 Else
-                    xmlDoc.AppendChild(xmlElement)
-                    xmlRoot = xmlDoc.CreateElement("Exam2_Project1")
-                    xmlElement.AppendChild(xmlRoot)
+                    xmlDoc.AppendChild(rootNode)
+                    projectNode = xmlDoc.CreateElement("Exam2_Project1")
+                    rootNode.AppendChild(projectNode)
                 End If
 
                 xmlDoc.Save(backXmlPath)
@@ -594,7 +593,7 @@ Public Class Q2_03 : Inherits Q2Base
                 If (sStartPage <> "") Then
                     xmlNode = xmlDoc.CreateElement("PrintOptions2_1_3_S")
                     xmlText = xmlDoc.CreateTextNode(sStartPage)
-                    xmlRoot.AppendChild(xmlNode)
+                    projectNode.AppendChild(xmlNode)
                     xmlNode.AppendChild(xmlText)
                     isUpdate = True
                 End If
@@ -602,7 +601,7 @@ Public Class Q2_03 : Inherits Q2Base
                 If (sEndPage <> "") Then
                     xmlNode = xmlDoc.CreateElement("PrintOptions2_1_3_E")
                     xmlText = xmlDoc.CreateTextNode(sEndPage)
-                    xmlRoot.AppendChild(xmlNode)
+                    projectNode.AppendChild(xmlNode)
                     xmlNode.AppendChild(xmlText)
                     isUpdate = True
                 End If
@@ -610,7 +609,7 @@ Public Class Q2_03 : Inherits Q2Base
                 If (sOption <> "") Then
                     xmlNode = xmlDoc.CreateElement("PrintOptions2_1_3_P")
                     xmlText = xmlDoc.CreateTextNode(sOption)
-                    xmlRoot.AppendChild(xmlNode)
+                    projectNode.AppendChild(xmlNode)
                     xmlNode.AppendChild(xmlText)
                     isUpdate = True
                 End If
@@ -618,7 +617,7 @@ Public Class Q2_03 : Inherits Q2Base
                 If (outputMode <> 0) Then
                     xmlNode = xmlDoc.CreateElement("PrintOutputType2_1_3")
                     xmlText = xmlDoc.CreateTextNode(outputMode)
-                    xmlRoot.AppendChild(xmlNode)
+                    projectNode.AppendChild(xmlNode)
                     xmlNode.AppendChild(xmlText)
                     isUpdate = True
                 End If
@@ -626,15 +625,15 @@ Public Class Q2_03 : Inherits Q2Base
                 If (outputRangeStr <> "") Then
                     xmlNode = xmlDoc.CreateElement("PrintOptions2_1_3_PList")
                     xmlText = xmlDoc.CreateTextNode(outputRangeStr)
-                    xmlRoot.AppendChild(xmlNode)
+                    projectNode.AppendChild(xmlNode)
                     xmlNode.AppendChild(xmlText)
                     isUpdate = True
                 End If
 
-                If (slideNo <> 0) Then
+                If (colorType <> 0) Then
                     xmlNode = xmlDoc.CreateElement("PrintColorType2_1_3")
-                    xmlText = xmlDoc.CreateTextNode(slideNo)
-                    xmlRoot.AppendChild(xmlNode)
+                    xmlText = xmlDoc.CreateTextNode(colorType)
+                    projectNode.AppendChild(xmlNode)
                     xmlNode.AppendChild(xmlText)
                     isUpdate = True
                 End If

@@ -66,35 +66,35 @@ Public Class Q2_06
 
 				Dim ActivePresentation = _PowerPoint.App.ActivePresentation
 				Dim oSlide As PowerPoint.Slide = ActivePresentation.Slides(iTarget)
-				Dim upTop As Single = 0
-				Dim downTop As Single = 0
+				Dim maxTop As Single = 0
+				Dim maxBottom As Single = 0
 				Dim pageWidth As Single = 0
 				With ActivePresentation
 					pageWidth = .PageSetup.SlideWidth
 					' The limits allow the model to run past the slide's bottom edge. With a 540
 					' pt slide, Top may reach 560 and the bottom edge 590.
-					upTop = .PageSetup.SlideHeight + 20
-					downTop = upTop + 30
+					maxTop = .PageSetup.SlideHeight + 20
+					maxBottom = maxTop + 30
 				End With
 
 				' With no shapes, no result is added.
 				If Not oSlide.Shapes.Count = 0 Then
-					Dim iTableNo As Integer = 0
+					Dim iModelNo As Integer = 0
 					' If there are several 3D models, the last one is graded.
 					For j As Integer = 1 To oSlide.Shapes.Count
 						If oSlide.Shapes(j).Type = MsoShapeType.mso3DModel Then
-							iTableNo = j
+							iModelNo = j
 						End If
 					Next j
-					If iTableNo > 0 Then
-						oResult.AddResult(oSlide.Shapes(iTableNo).Left >= 466)
-						oResult.AddResult(oSlide.Shapes(iTableNo).Top >= -50.82677F AndAlso oSlide.Shapes(iTableNo).Top <= upTop)
+					If iModelNo > 0 Then
+						oResult.AddResult(oSlide.Shapes(iModelNo).Left >= 466)
+						oResult.AddResult(oSlide.Shapes(iModelNo).Top >= -50.82677F AndAlso oSlide.Shapes(iModelNo).Top <= maxTop)
 						' Edges are compared in thousandths of a point after CInt rounding, so
 						' tiny Single errors do not fail an exact fit. For example, 700.0004
 						' becomes 700000.
-						oResult.AddResult(CInt((oSlide.Shapes(iTableNo).Left + oSlide.Shapes(iTableNo).Width) * 1000) <= CInt(pageWidth * 1000))
-						oResult.AddResult(CInt((oSlide.Shapes(iTableNo).Top + oSlide.Shapes(iTableNo).Height) * 1000) <= CInt(downTop * 1000))
-						oResult.AddResult(oSlide.Shapes(iTableNo).Width = 230.740158F)
+						oResult.AddResult(CInt((oSlide.Shapes(iModelNo).Left + oSlide.Shapes(iModelNo).Width) * 1000) <= CInt(pageWidth * 1000))
+						oResult.AddResult(CInt((oSlide.Shapes(iModelNo).Top + oSlide.Shapes(iModelNo).Height) * 1000) <= CInt(maxBottom * 1000))
+						oResult.AddResult(oSlide.Shapes(iModelNo).Width = 230.740158F)
 					Else
 						oResult.AddResult(False)
 					End If

@@ -35,10 +35,10 @@ Public Class Q2_07
 			Next
 			Dim backupFileName As String = "settingBackup.xml"
 			Dim datapath As String = System.IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
-			Dim oFilePath As String = System.IO.Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
+			Dim oBackupFolderPath As String = System.IO.Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
 			' The backup sits in the history folder's backup subfolder. AfterClose clears the same
 			' path.
-			Dim Setting2_2_6 As String = System.IO.Path.Combine(oFilePath, backupFileName)
+			Dim Setting2_2_6 As String = System.IO.Path.Combine(oBackupFolderPath, backupFileName)
 
 			Dim oDoc As XmlDocument = New XmlDocument()
 			Dim flg As Boolean = False
@@ -109,8 +109,8 @@ Public Class Q2_07
 
 			' The backup folder is created only when there is something to save.
 			If flg Then
-				If System.IO.Directory.Exists(oFilePath) = False Then
-					System.IO.Directory.CreateDirectory(oFilePath)
+				If System.IO.Directory.Exists(oBackupFolderPath) = False Then
+					System.IO.Directory.CreateDirectory(oBackupFolderPath)
 				End If
 				oDoc.Save(Setting2_2_6)
 			End If
@@ -142,9 +142,9 @@ Public Class Q2_07
 			Dim studyFolderPath As String = System.IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
 			_App.CloseOffice(False)
 
-			Dim oFilePath As String = System.IO.Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
+			Dim oBackupFolderPath As String = System.IO.Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
 			Dim backupFileName As String = "settingBackup.xml"
-			Dim Setting2_2_6 As String = System.IO.Path.Combine(oFilePath, backupFileName)
+			Dim Setting2_2_6 As String = System.IO.Path.Combine(oBackupFolderPath, backupFileName)
 
 
 			Dim oDoc As XmlDocument = New XmlDocument()

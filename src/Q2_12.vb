@@ -26,10 +26,10 @@ Public Class Q2_12
             ' around it.
             Dim intSlideNum As Integer = 5
 
-            Dim objLMTSlide As Slide = objPre.Slides(intSlideNum)
+            Dim objSlide As Slide = objPre.Slides(intSlideNum)
             Dim strResamplingStatus2_2_6 As String = ""
 
-            For Each objShape As Shape In objLMTSlide.Shapes
+            For Each objShape As Shape In objSlide.Shapes
                 ' Only the first media shape is read. Its status is stored as the enum member
                 ' name, such as "ppMediaTaskStatusDone".
                 If objShape.Type = Microsoft.Office.Core.MsoShapeType.msoMedia Then
@@ -39,30 +39,30 @@ Public Class Q2_12
             Next
 
             Dim backupFileName As String = "settingBackup.xml"
-            Dim strFilePath As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), _StudyDocumentsFolderName, _StudyFolderName)
+            Dim strStudyFolderPath As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), _StudyDocumentsFolderName, _StudyFolderName)
             Dim backupPath = Path.Combine(clsMosBase.GetHistoryFolderPath, "backup")
             Dim settingXmlPath = Path.Combine(backupPath, backupFileName)
 
             Dim objDom As XmlDocument = New XmlDocument()
             Dim blnWriteFlag As Boolean = False
-            Dim objXmlElELROOT As XmlNode = Nothing
-            Dim objXmlElELChild As XmlNode = Nothing
-            Dim objexamdefine As fomExam = Nothing
+            Dim objXmlRoot As XmlNode = Nothing
+            Dim objXmlChild As XmlNode = Nothing
+            Dim objExamForm As fomExam = Nothing
 
-            objexamdefine = fomExam
+            objExamForm = fomExam
             ' Once ExamEnd is True, the file is neither read nor written.
-            If IO.File.Exists(settingXmlPath) = False And objexamdefine.ExamEnd = False Then
+            If IO.File.Exists(settingXmlPath) = False And objExamForm.ExamEnd = False Then
                 'xmlファイルがない場合
 
                 'xmlファイル作成
                 objDom.AppendChild(objDom.CreateProcessingInstruction("xml", "version=""1.0"" encoding=""Shift_JIS"""))
 
                 'rootノードを作成
-                objXmlElELROOT = objDom.CreateElement("root")
-                objDom.AppendChild(objXmlElELROOT)
+                objXmlRoot = objDom.CreateElement("root")
+                objDom.AppendChild(objXmlRoot)
 
-                objXmlElELChild = objDom.CreateElement("Exam2_Project2")
-                objXmlElELROOT.AppendChild(objXmlElELChild)
+                objXmlChild = objDom.CreateElement("Exam2_Project2")
+                objXmlRoot.AppendChild(objXmlChild)
 
                 Dim objResamplingStatus2_2_6 As XmlNode = Nothing
                 Dim objResamplingStatus2_2_6_value As XmlText = Nothing
@@ -72,40 +72,40 @@ Public Class Q2_12
                 If strResamplingStatus2_2_6 = "ppMediaTaskStatusDone" Then
                     objResamplingStatus2_2_6 = objDom.CreateElement("ResamplingStatus2_2_6")
                     objResamplingStatus2_2_6_value = objDom.CreateTextNode(strResamplingStatus2_2_6)
-                    objXmlElELChild.AppendChild(objResamplingStatus2_2_6)
+                    objXmlChild.AppendChild(objResamplingStatus2_2_6)
                     objResamplingStatus2_2_6.AppendChild(objResamplingStatus2_2_6_value)
                     blnWriteFlag = True
                 End If
 
-            ElseIf (objexamdefine.ExamEnd = False) Then
+            ElseIf (objExamForm.ExamEnd = False) Then
                 ' For an existing file, a new status element is appended rather than replaced, so
                 ' repeated runs can leave several of them.
                 objDom.LoadXml(My.Computer.FileSystem.ReadAllText(settingXmlPath))
 
                 'rootノードを取得
-                objXmlElELROOT = objDom.SelectSingleNode("root")
+                objXmlRoot = objDom.SelectSingleNode("root")
                 ' A file without a root element makes this line throw.
-                objXmlElELChild = objXmlElELROOT.SelectSingleNode("Exam2_Project2")
-                Dim objelarray As XmlNodeList = objXmlElELROOT.ChildNodes
+                objXmlChild = objXmlRoot.SelectSingleNode("Exam2_Project2")
+                Dim objelarray As XmlNodeList = objXmlRoot.ChildNodes
 
                 Dim objResamplingStatus2_2_6 As XmlNode = Nothing
                 Dim objResamplingStatus2_2_6_value As XmlText = Nothing
 
 
-                If Not IsNothing(objXmlElELChild) Then
-                    objXmlElELROOT.AppendChild(objXmlElELChild)
+                If Not IsNothing(objXmlChild) Then
+                    objXmlRoot.AppendChild(objXmlChild)
 
                 Else
-                    objDom.AppendChild(objXmlElELROOT)
-                    objXmlElELChild = objDom.CreateElement("Exam2_Project2")
-                    objXmlElELROOT.AppendChild(objXmlElELChild)
+                    objDom.AppendChild(objXmlRoot)
+                    objXmlChild = objDom.CreateElement("Exam2_Project2")
+                    objXmlRoot.AppendChild(objXmlChild)
 
                 End If
 
                 If strResamplingStatus2_2_6 = "ppMediaTaskStatusDone" Then
                     objResamplingStatus2_2_6 = objDom.CreateElement("ResamplingStatus2_2_6")
                     objResamplingStatus2_2_6_value = objDom.CreateTextNode(strResamplingStatus2_2_6)
-                    objXmlElELChild.AppendChild(objResamplingStatus2_2_6)
+                    objXmlChild.AppendChild(objResamplingStatus2_2_6)
                     objResamplingStatus2_2_6.AppendChild(objResamplingStatus2_2_6_value)
                     blnWriteFlag = True
                 End If
@@ -129,7 +129,7 @@ Public Class Q2_12
     ''' ReadAllText throws otherwise and there is no Try.
     ''' </summary>
     Public Overrides Sub AfterClose()
-        Dim strFilePath As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), _StudyDocumentsFolderName, _StudyFolderName)
+        Dim strStudyFolderPath As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), _StudyDocumentsFolderName, _StudyFolderName)
 
         _App.CloseOffice(False)
 
@@ -139,19 +139,19 @@ Public Class Q2_12
         Dim settingXmlPath = Path.Combine(backupPath, backupFileName)
 
         Dim objDom As XmlDocument = New XmlDocument()
-        Dim objXmlElELROOT As XmlNode = Nothing
+        Dim objXmlRoot As XmlNode = Nothing
 
         If IO.File.Exists(settingXmlPath) Then
             objDom.LoadXml(My.Computer.FileSystem.ReadAllText(settingXmlPath))
 
             'rootノードを取得
-            objXmlElELROOT = objDom.SelectSingleNode("root")
+            objXmlRoot = objDom.SelectSingleNode("root")
 
-            Dim objXmlElELChild As XmlNode = objXmlElELROOT.SelectSingleNode("Exam2_Project2")
-            If Not IsNothing(objXmlElELChild) Then
+            Dim objXmlChild As XmlNode = objXmlRoot.SelectSingleNode("Exam2_Project2")
+            If Not IsNothing(objXmlChild) Then
                 ' RemoveAll empties Exam2_Project2 but keeps the element, so a stale Done status
                 ' cannot pass the next attempt.
-                objXmlElELChild.RemoveAll()
+                objXmlChild.RemoveAll()
 
                 objDom.Save(settingXmlPath)
             End If
@@ -170,7 +170,7 @@ Public Class Q2_12
         logger.Info("QE01")
 
         Try
-            Dim strFilePath As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), _StudyDocumentsFolderName, _StudyFolderName)
+            Dim strStudyFolderPath As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), _StudyDocumentsFolderName, _StudyFolderName)
             Dim backupPath = Path.Combine(clsMosBase.GetHistoryFolderPath, "backup")
             Dim backupFileName As String = "settingBackup.xml"
 
@@ -186,24 +186,24 @@ Public Class Q2_12
             ' After the exam ends, the backup is read from the study folder instead of the history
             ' backup folder.
             If objexamdefine.ExamEnd Then
-                xmlPath = Path.Combine(strFilePath, backupFileName)
+                xmlPath = Path.Combine(strStudyFolderPath, backupFileName)
             Else
                 xmlPath = Path.Combine(backupPath, backupFileName)
             End If
 
             Dim objDom As XmlDocument = New XmlDocument()
-            Dim objXmlElELROOT As XmlNode = Nothing
+            Dim objXmlRoot As XmlNode = Nothing
             ' Without a file the stored status stays empty, so the shape itself must then report
             ' Done.
             If (File.Exists(xmlPath)) Then
                 objDom.LoadXml(My.Computer.FileSystem.ReadAllText(xmlPath))
 
-                objXmlElELROOT = objDom.SelectSingleNode("root")
-                Dim objXmlElELChild As XmlNode = objXmlElELROOT.SelectSingleNode("Exam2_Project2")
+                objXmlRoot = objDom.SelectSingleNode("root")
+                Dim objXmlChild As XmlNode = objXmlRoot.SelectSingleNode("Exam2_Project2")
 
-                If Not IsNothing(objXmlElELChild) Then
+                If Not IsNothing(objXmlChild) Then
                     ' When several status elements exist, the last one read wins.
-                    For Each xnode As XmlNode In objXmlElELChild
+                    For Each xnode As XmlNode In objXmlChild
                         If xnode.LocalName = "ResamplingStatus2_2_6" Then
                             strResamplingStatus2_2_6_val = xnode.InnerText
                         End If

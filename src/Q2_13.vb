@@ -29,21 +29,21 @@ Public Class Q2_13
                 If .ExamEnd = False AndAlso IO.Directory.Exists(bakFolder) = False Then
                     IO.Directory.CreateDirectory(bakFolder)
                 End If
-                Dim settingTgtRoot As String = IO.Path.Combine(tgtFolder, settingBakName)
-                Dim settingBakRoot As String = IO.Path.Combine(bakFolder, settingBakName)
+                Dim settingTgtPath As String = IO.Path.Combine(tgtFolder, settingBakName)
+                Dim settingBakPath As String = IO.Path.Combine(bakFolder, settingBakName)
                 ' An existing backup is deleted first because File.Copy without overwrite throws
                 ' when the target exists. Copy followed by Delete moves the file.
-                If .ExamEnd = False AndAlso IO.File.Exists(settingTgtRoot) Then
-                    If IO.File.Exists(settingBakRoot) Then
-                        IO.File.Delete(settingBakRoot)
+                If .ExamEnd = False AndAlso IO.File.Exists(settingTgtPath) Then
+                    If IO.File.Exists(settingBakPath) Then
+                        IO.File.Delete(settingBakPath)
                     End If
-                    IO.File.Copy(settingTgtRoot, settingBakRoot)
-                    IO.File.Delete(settingTgtRoot)
+                    IO.File.Copy(settingTgtPath, settingBakPath)
+                    IO.File.Delete(settingTgtPath)
                 End If
                 If .ExamEnd Then
-                    loadFile = settingTgtRoot
+                    loadFile = settingTgtPath
                 Else
-                    loadFile = settingBakRoot
+                    loadFile = settingBakPath
                 End If
                 Dim settingXml As XmlDocument = New XmlDocument
                 Dim settingXRoot As XmlNode = Nothing
@@ -51,8 +51,8 @@ Public Class Q2_13
                 ' orientation, and 1 for collate. AfterProject never writes a value equal to its
                 ' marker, so the two methods must keep the same markers.
                 Dim seniID As Integer = 0
-                Dim nameID As Integer = 0
-                Dim peopleID As Integer = 1
+                Dim notesOrientationID As Integer = 0
+                Dim collateID As Integer = 1
                 Dim buikiID As Integer = 0
 
                 If IO.File.Exists(loadFile) = True Then
@@ -65,9 +65,9 @@ Public Class Q2_13
                             Dim name As String = item.LocalName
                             ' CInt throws on non-numeric text. No Catch surrounds it here.
                             If name = "PrintOutputType2_3_7" Then seniID = CInt(item.InnerText)
-                            If name = "PrintCollate2_3_7" Then peopleID = CInt(item.InnerText)
+                            If name = "PrintCollate2_3_7" Then collateID = CInt(item.InnerText)
                             If name = "PrintNumber2_3_7" Then buikiID = item.InnerText
-                            If name = "PrintNotesOrientation2_3_7" Then nameID = item.InnerText
+                            If name = "PrintNotesOrientation2_3_7" Then notesOrientationID = item.InnerText
                         Next
                     End If
                 End If
@@ -75,14 +75,14 @@ Public Class Q2_13
                 If seniID <> 0 Then
                     activePresentation.PrintOptions.OutputType = seniID
                 End If
-                If peopleID <> 1 Then
-                    activePresentation.PrintOptions.Collate = peopleID
+                If collateID <> 1 Then
+                    activePresentation.PrintOptions.Collate = collateID
                 End If
                 If buikiID <> 0 Then
                     activePresentation.PrintOptions.NumberOfCopies = buikiID
                 End If
-                If nameID <> 0 Then
-                    activePresentation.PageSetup.NotesOrientation = nameID
+                If notesOrientationID <> 0 Then
+                    activePresentation.PageSetup.NotesOrientation = notesOrientationID
                 End If
             End With
         End If
@@ -96,17 +96,17 @@ Public Class Q2_13
         If Not isTask Then
             Dim activePresentation As Presentation = _PowerPoint.App.ActivePresentation
             Dim seniID As Integer = 0
-            Dim peopleID As Integer = 1
+            Dim collateID As Integer = 1
             Dim buikiID As Integer = 0
-            Dim nameID As Integer = 0
+            Dim notesOrientationID As Integer = 0
             seniID = activePresentation.PrintOptions.OutputType
-            nameID = activePresentation.PageSetup.NotesOrientation
-            peopleID = activePresentation.PrintOptions.Collate
+            notesOrientationID = activePresentation.PageSetup.NotesOrientation
+            collateID = activePresentation.PrintOptions.Collate
             buikiID = activePresentation.PrintOptions.NumberOfCopies
 
             Dim settingBakName As String = "settingBackup.xml" '操作を行っても保存しない設定周りを「settingBackup.xml」に保存する事にする。
             Dim bakFolder As String = IO.Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup") '②バックアップ置き場
-            Dim settingBakRoot As String = IO.Path.Combine(bakFolder, settingBakName)
+            Dim settingBakPath As String = IO.Path.Combine(bakFolder, settingBakName)
             Dim settingXml As XmlDocument = New XmlDocument
             Dim settingXRoot As XmlNode
             Dim bChanged As Boolean = False
@@ -116,7 +116,7 @@ Public Class Q2_13
                 With fomExam
                     ' The first write builds a new document with a Shift_JIS declaration. bChanged
                     ' is set even when no option differs, so an empty group is still saved.
-                    If IO.File.Exists(settingBakRoot) = False AndAlso .ExamEnd = False Then
+                    If IO.File.Exists(settingBakPath) = False AndAlso .ExamEnd = False Then
 
                         settingXml.AppendChild(settingXml.CreateProcessingInstruction("xml", "version=""1.0"" encoding=""Shift_JIS"""))
                         settingXRoot = settingXml.CreateElement("root")
@@ -125,47 +125,47 @@ Public Class Q2_13
                         settingXRoot.AppendChild(tgroup)
 
                         Dim tElement As XmlNode = Nothing
-                        Dim tTextAttr As XmlText = Nothing
+                        Dim tText As XmlText = Nothing
                         If seniID <> 0 Then
                             tElement = settingXml.CreateElement("PrintOutputType2_3_7")
-                            tTextAttr = settingXml.CreateTextNode(seniID)
+                            tText = settingXml.CreateTextNode(seniID)
                             tgroup.AppendChild(tElement)
-                            tElement.AppendChild(tTextAttr)
+                            tElement.AppendChild(tText)
                         End If
-                        If peopleID <> 1 Then
+                        If collateID <> 1 Then
                             tElement = settingXml.CreateElement("PrintCollate2_3_7")
-                            tTextAttr = settingXml.CreateTextNode(peopleID)
+                            tText = settingXml.CreateTextNode(collateID)
                             tgroup.AppendChild(tElement)
-                            tElement.AppendChild(tTextAttr)
+                            tElement.AppendChild(tText)
                         End If
                         If buikiID <> 0 Then
                             tElement = settingXml.CreateElement("PrintNumber2_3_7")
-                            tTextAttr = settingXml.CreateTextNode(buikiID)
+                            tText = settingXml.CreateTextNode(buikiID)
                             tgroup.AppendChild(tElement)
-                            tElement.AppendChild(tTextAttr)
+                            tElement.AppendChild(tText)
                         End If
-                        If nameID <> 0 Then
+                        If notesOrientationID <> 0 Then
                             tElement = settingXml.CreateElement("PrintNotesOrientation2_3_7")
-                            tTextAttr = settingXml.CreateTextNode(nameID)
+                            tText = settingXml.CreateTextNode(notesOrientationID)
                             tgroup.AppendChild(tElement)
-                            tElement.AppendChild(tTextAttr)
+                            tElement.AppendChild(tText)
                         End If
                         bChanged = True
                     ' With an existing file the group is emptied and refilled. A setting returned
                     ' to its marker therefore drops out instead of keeping an earlier value.
                     ElseIf .ExamEnd = False Then
-                        settingXml.LoadXml(My.Computer.FileSystem.ReadAllText(settingBakRoot))
+                        settingXml.LoadXml(My.Computer.FileSystem.ReadAllText(settingBakPath))
                         settingXRoot = settingXml.SelectSingleNode("root")
                         tgroup = settingXRoot.SelectSingleNode("Exam2_Project3")
                         Dim clist As XmlNodeList = settingXRoot.ChildNodes
 
                         Dim tElement As XmlNode = Nothing
-                        Dim tTextAttr As XmlText = Nothing
+                        Dim tText As XmlText = Nothing
                         If IsNothing(tgroup) = False Then
                             tgroup.RemoveAll()
                             ' Saving here and at 355 leaves the emptied group on disk even when no
                             ' value differs and bChanged stays False.
-                            settingXml.Save(settingBakRoot)
+                            settingXml.Save(settingBakPath)
                             ' Appending a node already in the tree moves it, so the group becomes
                             ' the last child of root.
                             settingXRoot.AppendChild(tgroup)
@@ -174,34 +174,34 @@ Public Class Q2_13
                             tgroup = settingXml.CreateElement("Exam2_Project3")
                             settingXRoot.AppendChild(tgroup)
                         End If
-                        settingXml.Save(settingBakRoot)
+                        settingXml.Save(settingBakPath)
 
                         If seniID <> 0 Then
                             tElement = settingXml.CreateElement("PrintOutputType2_3_7")
-                            tTextAttr = settingXml.CreateTextNode(seniID)
+                            tText = settingXml.CreateTextNode(seniID)
                             tgroup.AppendChild(tElement)
-                            tElement.AppendChild(tTextAttr)
+                            tElement.AppendChild(tText)
                             bChanged = True
                         End If
-                        If peopleID <> 1 Then
+                        If collateID <> 1 Then
                             tElement = settingXml.CreateElement("PrintCollate2_3_7")
-                            tTextAttr = settingXml.CreateTextNode(peopleID)
+                            tText = settingXml.CreateTextNode(collateID)
                             tgroup.AppendChild(tElement)
-                            tElement.AppendChild(tTextAttr)
+                            tElement.AppendChild(tText)
                             bChanged = True
                         End If
                         If buikiID <> 0 Then
                             tElement = settingXml.CreateElement("PrintNumber2_3_7")
-                            tTextAttr = settingXml.CreateTextNode(buikiID)
+                            tText = settingXml.CreateTextNode(buikiID)
                             tgroup.AppendChild(tElement)
-                            tElement.AppendChild(tTextAttr)
+                            tElement.AppendChild(tText)
                             bChanged = True
                         End If
-                        If nameID <> 0 Then
+                        If notesOrientationID <> 0 Then
                             tElement = settingXml.CreateElement("PrintNotesOrientation2_3_7")
-                            tTextAttr = settingXml.CreateTextNode(nameID)
+                            tText = settingXml.CreateTextNode(notesOrientationID)
                             tgroup.AppendChild(tElement)
-                            tElement.AppendChild(tTextAttr)
+                            tElement.AppendChild(tText)
                             bChanged = True
                         End If
                     End If
@@ -212,16 +212,16 @@ Public Class Q2_13
                         If IO.Directory.Exists(bakFolder) = False Then
                             IO.Directory.CreateDirectory(bakFolder)
                         End If
-                        settingXml.Save(settingBakRoot)
+                        settingXml.Save(settingBakPath)
                     End If
 
 
                     Dim resultFolder As String = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, "Result")
                     Dim settingfile As String = "settingBackup.xml"
-                    Dim settingResultRoot As String = IO.Path.Combine(resultFolder, settingfile)
+                    Dim settingResultPath As String = IO.Path.Combine(resultFolder, settingfile)
                     If .ExamEnd Then
-                        If IO.File.Exists(settingResultRoot) Then
-                            IO.File.Delete(settingResultRoot)
+                        If IO.File.Exists(settingResultPath) Then
+                            IO.File.Delete(settingResultPath)
                         End If
                     End If
                 End With
@@ -241,17 +241,17 @@ Public Class Q2_13
             _App.CloseOffice(False)
             Dim bakFolder As String = IO.Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup") '②バックアップ置き場
             Dim settingBakName As String = "settingBackup.xml" '操作を行っても保存しない設定周りを「settingBackup.xml」に保存する事にする。
-            Dim settingBakRoot As String = IO.Path.Combine(bakFolder, settingBakName)
+            Dim settingBakPath As String = IO.Path.Combine(bakFolder, settingBakName)
             Dim settingXml As XmlDocument = New XmlDocument
             Dim settingXRoot As XmlNode = Nothing
-            If IO.File.Exists(settingBakRoot) Then
-                settingXml.LoadXml(My.Computer.FileSystem.ReadAllText(settingBakRoot))
+            If IO.File.Exists(settingBakPath) Then
+                settingXml.LoadXml(My.Computer.FileSystem.ReadAllText(settingBakPath))
                 settingXRoot = settingXml.SelectSingleNode("root").SelectSingleNode("Exam2_Project3") 'このプロジェクターのルートに相当する所
                 If Not IsNothing(settingXRoot) Then
                     ' RemoveAll also drops the group's attributes. The empty element stays so
                     ' later loads still find it.
                     settingXRoot.RemoveAll()
-                    settingXml.Save(settingBakRoot)
+                    settingXml.Save(settingBakPath)
                 End If
             End If
         End If
@@ -272,18 +272,18 @@ Public Class Q2_13
 
             Dim slideNO As Integer = findSlideNumber("アレンジコース")
             Dim activePresentation As Presentation = _PowerPoint.App.ActivePresentation
-            Dim isPicture8FullFill As Boolean = False
+            Dim isPicture8Found As Boolean = False
             If slideNO > 0 Then
                 Dim slide = activePresentation.Slides(slideNO)
                 For Each shape As PowerPoint.Shape In slide.Shapes
                     ' Interop sees the English name, while the XML check at 467 matches the
                     ' Japanese prefix.
                     If shape.Type = Microsoft.Office.Core.MsoShapeType.msoPicture AndAlso shape.Name = "Picture 8" Then
-                        isPicture8FullFill = True
+                        isPicture8Found = True
                     End If
                 Next
             End If
-            If isPicture8FullFill Then
+            If isPicture8Found Then
 
                 Dim xmlDom As New XmlDocument
                 Dim nt As XmlNameTable = xmlDom.NameTable

@@ -25,10 +25,10 @@ Public Class Q2_14
                 Dim fulltxt As String = ""
                 Dim fulltxt2 As String = ""
 
-                Dim isAccess1Find As Boolean = False
-                Dim isAccess2Find As Boolean = False
-                Dim isUnderline1 As Boolean = False
-                Dim isUnderline2 As Boolean = False
+                Dim isAccess1Found As Boolean = False
+                Dim isAccess2Found As Boolean = False
+                Dim isAccess1Done As Boolean = False
+                Dim isAccess2Done As Boolean = False
 
                 Dim xmlDom As New XmlDocument
                 Dim nt As XmlNameTable = xmlDom.NameTable
@@ -72,10 +72,10 @@ Public Class Q2_14
                         For Each tmp As XmlNode In rNodes
                             Dim tnode = tmp.SelectSingleNode("./a:t", ns)
                             Dim rnode = tmp.SelectSingleNode("./a:rPr", ns)
-                            If Not isUnderline1 Then
+                            If Not isAccess1Done Then
                                 ' Runs before the first line starts must carry no underline, no
                                 ' underline fill and no character spacing.
-                                If Not tnode.InnerText.StartsWith("山") AndAlso Not isAccess1Find Then
+                                If Not tnode.InnerText.StartsWith("山") AndAlso Not isAccess1Found Then
                                     result.AddResult(IsNothing(rnode.Attributes("u")))
                                     result.AddResult(IsNothing(tmp.SelectSingleNode("./a:rPr/a:uFill", ns)))
                                     result.AddResult(IsNothing(rnode.Attributes("spc")))
@@ -89,8 +89,8 @@ Public Class Q2_14
                                 ' The run starting with 山 opens the first line. It needs a single
                                 ' underline filled with accent2 with no lumMod and no spc
                                 ' attribute.
-                                If tnode.InnerText.StartsWith("山") AndAlso Not isAccess1Find Then
-                                    isAccess1Find = True
+                                If tnode.InnerText.StartsWith("山") AndAlso Not isAccess1Found Then
+                                    isAccess1Found = True
                                     targetTxt.Add(tnode.InnerText)
                                     If IsNothing(rnode.Attributes("u")) = False Then
                                         result.AddResult(rnode.Attributes("u").Value = "sng")
@@ -105,7 +105,7 @@ Public Class Q2_14
                                         ' and closes it. P1 skips the remaining first-line checks
                                         ' for this run, and the second-line block there does
                                         ' nothing with it.
-                                        isUnderline1 = tnode.InnerText.EndsWith("分")
+                                        isAccess1Done = tnode.InnerText.EndsWith("分")
                                         GoTo P1
                                     Else
                                         Return False
@@ -114,9 +114,9 @@ Public Class Q2_14
                                 ' A run ending with 分 closes the first line. The runs are joined
                                 ' and must equal the whole line, so a line split into several runs
                                 ' still passes, e.g. "山王線：" + "西赤沢駅から徒歩5分".
-                                If tnode.InnerText.EndsWith("分") AndAlso Not isUnderline1 Then
-                                    If isAccess1Find Then
-                                        isUnderline1 = True
+                                If tnode.InnerText.EndsWith("分") AndAlso Not isAccess1Done Then
+                                    If isAccess1Found Then
+                                        isAccess1Done = True
                                         targetTxt.Add(tnode.InnerText)
                                         If IsNothing(rnode.Attributes("u")) = False Then
                                             result.AddResult(rnode.Attributes("u").Value = "sng")
@@ -140,7 +140,7 @@ Public Class Q2_14
                                 ' Middle runs of the first line must carry the same underline as
                                 ' its first and last runs.
                                 If Not tnode.InnerText.StartsWith("地") Then
-                                    If isAccess1Find Then
+                                    If isAccess1Found Then
                                         targetTxt.Add(tnode.InnerText)
                                         If IsNothing(rnode.Attributes("u")) = False Then
                                             result.AddResult(rnode.Attributes("u").Value = "sng")
@@ -162,9 +162,9 @@ P1:
                             ' The second line is only checked after the first has closed. Its runs
                             ' must also have spc="-80", which is condensed spacing in hundredths
                             ' of a point.
-                            If isUnderline1 AndAlso Not isUnderline2 Then
-                                If tnode.InnerText.StartsWith("地") AndAlso Not isAccess2Find Then
-                                    isAccess2Find = True
+                            If isAccess1Done AndAlso Not isAccess2Done Then
+                                If tnode.InnerText.StartsWith("地") AndAlso Not isAccess2Found Then
+                                    isAccess2Found = True
                                     targetTxt2.Add(tnode.InnerText)
                                     If IsNothing(rnode.Attributes("u")) = False Then
                                         result.AddResult(rnode.Attributes("u").Value = "sng")
@@ -184,8 +184,8 @@ P1:
                                 End If
                                 ' A run ending with 分 closes the second line. The joined runs must
                                 ' equal the full second line.
-                                If tnode.InnerText.EndsWith("分") AndAlso Not isUnderline2 AndAlso isAccess2Find Then
-                                    isUnderline2 = True
+                                If tnode.InnerText.EndsWith("分") AndAlso Not isAccess2Done AndAlso isAccess2Found Then
+                                    isAccess2Done = True
                                     targetTxt2.Add(tnode.InnerText)
                                     If IsNothing(rnode.Attributes("u")) = False Then
                                         result.AddResult(rnode.Attributes("u").Value = "sng")
@@ -199,7 +199,7 @@ P1:
                                     fulltxt2 = String.Join("", targetTxt2.ToArray)
                                     result.AddResult(fulltxt2 = "地下鉄みなと線：赤沢駅から徒歩9分")
                                 ElseIf Not tnode.InnerText.EndsWith("分") Then
-                                    If isAccess2Find Then
+                                    If isAccess2Found Then
                                         targetTxt2.Add(tnode.InnerText)
                                         If IsNothing(rnode.Attributes("u")) = False Then
                                             result.AddResult(rnode.Attributes("u").Value = "sng")

@@ -12,13 +12,13 @@ Public Class Q2_15
         Try
 
 
-            ' When this slide is not found, valg stays 0 and the task fails.
+            ' When this slide is not found, matchCount stays 0 and the task fails.
             Dim pageNum = findSlideNumber("アクセス ")
             'オブジェクト用のスライドを取得
             Dim presentation = _PowerPoint.App.ActivePresentation
             Dim flg As Boolean
             flg = False
-            Dim valg As Integer = 0
+            Dim matchCount As Integer = 0
             If pageNum > 0 Then
                 Dim slide = presentation.Slides(pageNum)
                 For Each shape As Microsoft.Office.Interop.PowerPoint.Shape In slide.Shapes
@@ -29,18 +29,18 @@ Public Class Q2_15
                         result.AddResult(shape.GroupItems.Count = 2)
                         For i As Integer = 1 To shape.GroupItems.Count
                             If shape.GroupItems(i).Name = "四角形: メモ 3" Then
-                                valg = valg + 1
+                                matchCount = matchCount + 1
                             ElseIf shape.GroupItems(i).Name = "グラフィックス 4" Then
-                                valg = valg + 1
+                                matchCount = matchCount + 1
                             End If
                         Next
-                        ' Set by any group. valg totals name matches across all groups, so two
+                        ' Set by any group. matchCount totals name matches across all groups, so two
                         ' matches are needed overall.
                         flg = True
                     End If
                 Next
             End If
-            result.AddResult(valg = 2)
+            result.AddResult(matchCount = 2)
             result.AddResult(flg)
         Catch ex As Exception
             logger.Warn("QE03")

@@ -31,10 +31,10 @@ Public Class Q2_17
                 Dim _NameTable As XmlNameTable = _XmlDocument.NameTable
                 Dim _XmlNamespaceManager As New XmlNamespaceManager(_NameTable)
                 Call clsXml.AddNamespace(_XmlNamespaceManager)
-                Dim hLinkpath As String
-                hLinkpath = ""
-                Dim slidecout As Integer
-                slidecout = 0
+                Dim hLinkId As String
+                hLinkId = ""
+                Dim linkedSlideBits As Integer
+                linkedSlideBits = 0
                 ' An empty path means no XML was written. The Finally deletes the output in every
                 ' case.
                 path = clsPowerPointQuest.WritePowerPointXML(_PowerPoint.App)
@@ -43,17 +43,17 @@ Public Class Q2_17
                     _XmlDocument.LoadXml(My.Computer.FileSystem.ReadAllText((System.IO.Path.Combine(path, "ppt\slides\slide" & pageNum & ".xml"))))
 
 
-                    Dim relsLink = _XmlDocument.SelectNodes("//p:pic/p:nvPicPr/p:cNvPr", _XmlNamespaceManager)
+                    Dim picNodes = _XmlDocument.SelectNodes("//p:pic/p:nvPicPr/p:cNvPr", _XmlNamespaceManager)
 
                     ' Exactly two pictures must be on the slide. Any other count fails without
                     ' reading links.
-                    If relsLink.Count = 2 Then
-                        For Each node As XmlNode In relsLink
+                    If picNodes.Count = 2 Then
+                        For Each node As XmlNode In picNodes
                             ' Only a click hyperlink written as the first child counts. Its first
                             ' attribute is looked up in the slide's rels file to get the target
                             ' part.
                             If node.FirstChild.Name = "a:hlinkClick" Then
-                                hLinkpath = node.FirstChild.Attributes(0).Value
+                                hLinkId = node.FirstChild.Attributes(0).Value
                                 ' Get sourcelink string value from rels.xml.
                                 Dim xmlDoc1 As XmlDocument = New XmlDocument()
 
@@ -61,18 +61,18 @@ Public Class Q2_17
                                 _pathname = ""
                                 xmlDoc1.LoadXml(My.Computer.FileSystem.ReadAllText((System.IO.Path.Combine(path, "ppt\slides\_rels\slide" & pageNum & ".xml.rels"))))
 
-                                _pathname = clsPowerPointQuest._GetXmlTargetValue(xmlDoc1, hLinkpath)
+                                _pathname = clsPowerPointQuest._GetXmlTargetValue(xmlDoc1, hLinkId)
 
                                 If _pathname = "slide3.xml" Then
-                                    slidecout = slidecout Or 1
+                                    linkedSlideBits = linkedSlideBits Or 1
                                 ElseIf _pathname = "slide7.xml" Then
-                                    slidecout = slidecout Or 2
+                                    linkedSlideBits = linkedSlideBits Or 2
                                 End If
 
                             End If
                         Next
                         ' A link to slide3.xml sets bit 1 and one to slide7.xml bit 2, and both are needed.
-                        result.AddResult(slidecout = 3)
+                        result.AddResult(linkedSlideBits = 3)
 
                         ' Section names are indexed from 1, so this is the second section.
                         result.AddResult(presentation.SectionProperties.Name(2) = "サマリー セクション")

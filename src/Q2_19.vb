@@ -29,8 +29,8 @@ Public Class Q2_19
             Dim xmlName As String = "settingBackup.xml"
 
             Dim presentation = _PowerPoint.App.ActivePresentation
-            Dim dir As String
-            dir = ""
+            Dim settingFilePath As String
+            settingFilePath = ""
             Dim exam = My.Forms.fomExam
             ' The backup folder is only needed while the exam is running.
             If Not exam.ExamEnd Then
@@ -59,30 +59,30 @@ Public Class Q2_19
             ' After the exam, settings are read from the study folder. During it, they come from
             ' the backup.
             If exam.ExamEnd Then
-                dir = fnF '回答のあるファイルたち
+                settingFilePath = fnF '回答のあるファイルたち
             Else
-                dir = fnF2 'バックアップ側から確認する。
+                settingFilePath = fnF2 'バックアップ側から確認する。
             End If
 
             Dim _XmlDocument1 As New XmlDocument
 
             Dim xmlSecL1 As XmlNode = Nothing
-            Dim pht As Integer
-            Dim phto As Integer
+            Dim printOutputType As Integer
+            Dim printNotesOrientation As Integer
             ' These defaults mean "nothing stored": 0 for output type, copies and orientation, and
             ' 1 for collate. Only values that differ from them are applied below.
-            Dim phl As Integer = 1
-            Dim phn As Integer = 0
+            Dim printCollate As Integer = 1
+            Dim printCopies As Integer = 0
 
-            pht = 0
-            phto = 0
-            phl = 1
-            phn = 0
+            printOutputType = 0
+            printNotesOrientation = 0
+            printCollate = 1
+            printCopies = 0
 
-            If IO.File.Exists(dir) Then
+            If IO.File.Exists(settingFilePath) Then
                 ' CInt on a non-numeric entry throws, and this method has no Try, so the error
                 ' reaches the caller.
-                _XmlDocument1.LoadXml(My.Computer.FileSystem.ReadAllText(dir))
+                _XmlDocument1.LoadXml(My.Computer.FileSystem.ReadAllText(settingFilePath))
 
 
                 xmlSecL1 = _XmlDocument1.SelectSingleNode("root").SelectSingleNode("Exam2_Project3")
@@ -92,13 +92,13 @@ Public Class Q2_19
                         Dim k As String = n3.LocalName
                         Select Case k
                             Case "PrintOutputType2_3_7"
-                                pht = CInt(n3.InnerText)
+                                printOutputType = CInt(n3.InnerText)
                             Case "PrintCollate2_3_7"
-                                phl = CInt(n3.InnerText)
+                                printCollate = CInt(n3.InnerText)
                             Case "PrintNumber2_3_7"
-                                phn = CInt(n3.InnerText)
+                                printCopies = CInt(n3.InnerText)
                             Case "PrintNotesOrientation2_3_7"
-                                phto = CInt(n3.InnerText)
+                                printNotesOrientation = CInt(n3.InnerText)
                         End Select
                     Next
                 End If
@@ -106,22 +106,22 @@ Public Class Q2_19
             End If
 
 
-            If pht <> 0 Then
-                presentation.PrintOptions.OutputType = pht
+            If printOutputType <> 0 Then
+                presentation.PrintOptions.OutputType = printOutputType
             End If
 
             ' Only 1 is treated as absent, so a stored Collate of 0 is still applied.
-            If phl <> 1 Then
-                presentation.PrintOptions.Collate = phl
+            If printCollate <> 1 Then
+                presentation.PrintOptions.Collate = printCollate
             End If
 
-            If phn <> 0 Then
-                presentation.PrintOptions.NumberOfCopies = phn
+            If printCopies <> 0 Then
+                presentation.PrintOptions.NumberOfCopies = printCopies
             End If
 
 
-            If phto <> 0 Then
-                presentation.PageSetup.NotesOrientation = phto
+            If printNotesOrientation <> 0 Then
+                presentation.PageSetup.NotesOrientation = printNotesOrientation
             End If
 
         End If
@@ -137,20 +137,20 @@ Public Class Q2_19
         If isTask Then
 
             Dim presentation = _PowerPoint.App.ActivePresentation
-            Dim pht As Integer
-            pht = 0
-            Dim phl As Integer
-            phl = 1
-            Dim phn As Integer
-            phn = 0
-            Dim phto As Integer
-            phto = 0
+            Dim printOutputType As Integer
+            printOutputType = 0
+            Dim printCollate As Integer
+            printCollate = 1
+            Dim printCopies As Integer
+            printCopies = 0
+            Dim printNotesOrientation As Integer
+            printNotesOrientation = 0
             ' These reads overwrite the defaults above. The defaults only matter as the "skip"
             ' values in the checks below.
-            pht = presentation.PrintOptions.OutputType
-            phto = presentation.PageSetup.NotesOrientation
-            phl = presentation.PrintOptions.Collate
-            phn = presentation.PrintOptions.NumberOfCopies
+            printOutputType = presentation.PrintOptions.OutputType
+            printNotesOrientation = presentation.PageSetup.NotesOrientation
+            printCollate = presentation.PrintOptions.Collate
+            printCopies = presentation.PrintOptions.NumberOfCopies
             Dim xmlName As String = "settingBackup.xml"
             Dim backupFolderPath = Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
             Dim xmlpath As String
@@ -158,7 +158,7 @@ Public Class Q2_19
 
             Dim _XmlDocument1 As New XmlDocument
 
-            Dim _sEnv As XmlNode
+            Dim xmlRootNode As XmlNode
             Dim Entry As Boolean
             Entry = False
             Dim xmlSecL1 As XmlNode
@@ -172,44 +172,44 @@ Public Class Q2_19
             ' still written.
             If (Not File.Exists(xmlpath) AndAlso Not exam.ExamEnd()) Then
                 _XmlDocument1.AppendChild(_XmlDocument1.CreateProcessingInstruction("xml", "version=""1.0"" encoding=""Shift_JIS"""))
-                _sEnv = _XmlDocument1.CreateElement("root")
-                _XmlDocument1.AppendChild(_sEnv)
+                xmlRootNode = _XmlDocument1.CreateElement("root")
+                _XmlDocument1.AppendChild(xmlRootNode)
 
                 Dim xmlNode1 As XmlNode = Nothing
                 Dim xmltext As XmlText = Nothing
 
                 xmlSecL1 = _XmlDocument1.CreateElement("Exam2_Project3")
-                _sEnv.AppendChild(xmlSecL1)
+                xmlRootNode.AppendChild(xmlSecL1)
 
-                If pht <> 0 Then
+                If printOutputType <> 0 Then
 
                     xmlNode1 = _XmlDocument1.CreateElement("PrintOutputType2_3_7")
                     ' The Integer becomes its decimal text, e.g. 2 becomes "2", which
                     ' BeforeProject reads back with CInt.
-                    xmltext = _XmlDocument1.CreateTextNode(pht)
+                    xmltext = _XmlDocument1.CreateTextNode(printOutputType)
                     xmlSecL1.AppendChild(xmlNode1)
                     xmlNode1.AppendChild(xmltext)
                 End If
 
-                If phl <> 1 Then
+                If printCollate <> 1 Then
 
                     xmlNode1 = _XmlDocument1.CreateElement("PrintCollate2_3_7")
-                    xmltext = _XmlDocument1.CreateTextNode(phl)
+                    xmltext = _XmlDocument1.CreateTextNode(printCollate)
                     xmlSecL1.AppendChild(xmlNode1)
                     xmlNode1.AppendChild(xmltext)
                 End If
-                If phn <> 0 Then
+                If printCopies <> 0 Then
 
                     xmlNode1 = _XmlDocument1.CreateElement("PrintNumber2_3_7")
-                    xmltext = _XmlDocument1.CreateTextNode(phn)
+                    xmltext = _XmlDocument1.CreateTextNode(printCopies)
                     xmlSecL1.AppendChild(xmlNode1)
                     xmlNode1.AppendChild(xmltext)
                 End If
 
-                If phto <> 0 Then
+                If printNotesOrientation <> 0 Then
 
                     xmlNode1 = _XmlDocument1.CreateElement("PrintNotesOrientation2_3_7")
-                    xmltext = _XmlDocument1.CreateTextNode(phto)
+                    xmltext = _XmlDocument1.CreateTextNode(printNotesOrientation)
                     xmlSecL1.AppendChild(xmlNode1)
                     xmlNode1.AppendChild(xmltext)
                 End If
@@ -218,10 +218,10 @@ Public Class Q2_19
                 ' After the exam nothing is written, and Entry stays False.
                 If Not exam.ExamEnd Then
                     _XmlDocument1.LoadXml(My.Computer.FileSystem.ReadAllText(xmlpath))
-                    _sEnv = _XmlDocument1.SelectSingleNode("root")
-                    xmlSecL1 = _sEnv.SelectSingleNode("Exam2_Project3")
+                    xmlRootNode = _XmlDocument1.SelectSingleNode("root")
+                    xmlSecL1 = xmlRootNode.SelectSingleNode("Exam2_Project3")
                     Dim _NodeList1 As XmlNodeList
-                    _NodeList1 = _sEnv.ChildNodes
+                    _NodeList1 = xmlRootNode.ChildNodes
                     Dim xmlNode1 As XmlNode = Nothing
                     Dim xmltext As XmlText = Nothing
                     If Not IsNothing(xmlSecL1) Then
@@ -231,43 +231,43 @@ Public Class Q2_19
                         xmlSecL1.RemoveAll()
                         _XmlDocument1.Save(xmlpath)
                         ' AppendChild on a node already in the tree moves it to the end of root.
-                        _sEnv.AppendChild(xmlSecL1)
+                        xmlRootNode.AppendChild(xmlSecL1)
                     Else
-                        _XmlDocument1.AppendChild(_sEnv)
+                        _XmlDocument1.AppendChild(xmlRootNode)
                         xmlSecL1 = _XmlDocument1.CreateElement("Exam2_Project3")
-                        _sEnv.AppendChild(xmlSecL1)
+                        xmlRootNode.AppendChild(xmlSecL1)
                     End If
                     _XmlDocument1.Save(xmlpath)
-                    If pht <> 0 Then
+                    If printOutputType <> 0 Then
 
                         xmlNode1 = _XmlDocument1.CreateElement("PrintOutputType2_3_7")
-                        xmltext = _XmlDocument1.CreateTextNode(pht)
+                        xmltext = _XmlDocument1.CreateTextNode(printOutputType)
                         xmlSecL1.AppendChild(xmlNode1)
                         xmlNode1.AppendChild(xmltext)
                         Entry = True
                     End If
 
-                    If phl <> 1 Then
+                    If printCollate <> 1 Then
 
                         xmlNode1 = _XmlDocument1.CreateElement("PrintCollate2_3_7")
-                        xmltext = _XmlDocument1.CreateTextNode(phl)
+                        xmltext = _XmlDocument1.CreateTextNode(printCollate)
                         xmlSecL1.AppendChild(xmlNode1)
                         xmlNode1.AppendChild(xmltext)
                         Entry = True
                     End If
-                    If phn <> 0 Then
+                    If printCopies <> 0 Then
 
                         xmlNode1 = _XmlDocument1.CreateElement("PrintNumber2_3_7")
-                        xmltext = _XmlDocument1.CreateTextNode(phn)
+                        xmltext = _XmlDocument1.CreateTextNode(printCopies)
                         xmlSecL1.AppendChild(xmlNode1)
                         xmlNode1.AppendChild(xmltext)
                         Entry = True
                     End If
 
-                    If phto <> 0 Then
+                    If printNotesOrientation <> 0 Then
 
                         xmlNode1 = _XmlDocument1.CreateElement("PrintNotesOrientation2_3_7")
-                        xmltext = _XmlDocument1.CreateTextNode(phto)
+                        xmltext = _XmlDocument1.CreateTextNode(printNotesOrientation)
                         xmlSecL1.AppendChild(xmlNode1)
                         xmlNode1.AppendChild(xmltext)
                         Entry = True
@@ -309,7 +309,7 @@ Public Class Q2_19
         xmlpath = Path.Combine(backupFolderPath, xmlName)
 
         Dim _XmlDocument1 As New XmlDocument
-        Dim _sEnv As XmlNode
+        Dim xmlRootNode As XmlNode
         Dim xmlSecL1 As XmlNode
         xmlSecL1 = Nothing
 
@@ -321,8 +321,8 @@ Public Class Q2_19
             If (_ExamQuest.QuestNo = 19 _
                 AndAlso File.Exists(xmlpath)) Then
                 _XmlDocument1.LoadXml(My.Computer.FileSystem.ReadAllText(xmlpath))
-                _sEnv = _XmlDocument1.SelectSingleNode("root")
-                xmlSecL1 = _sEnv.SelectSingleNode("Exam2_Project3")
+                xmlRootNode = _XmlDocument1.SelectSingleNode("root")
+                xmlSecL1 = xmlRootNode.SelectSingleNode("Exam2_Project3")
                 If Not IsNothing(xmlSecL1) Then
                     xmlSecL1.RemoveAll()
                     _XmlDocument1.Save(xmlpath)
@@ -351,20 +351,20 @@ Public Class Q2_19
             result.AddResult(presentation.PrintOptions.OutputType = PpPrintOutputType.ppPrintOutputNotesPages)
             result.AddResult(presentation.PrintOptions.Collate = MsoTriState.msoTrue)
 
-            Dim pht As Integer
-            pht = 0
-            Dim phl As Integer
-            phl = 1
-            Dim phn As Integer
-            phn = 0
-            Dim phto As Integer
-            phto = 0
+            Dim printOutputType As Integer
+            printOutputType = 0
+            Dim printCollate As Integer
+            printCollate = 1
+            Dim printCopies As Integer
+            printCopies = 0
+            Dim printNotesOrientation As Integer
+            printNotesOrientation = 0
             ' The settings are stored whatever the checks found, so a wrong answer is also
             ' restored on reopen.
-            pht = presentation.PrintOptions.OutputType
-            phl = presentation.PrintOptions.Collate
-            phn = presentation.PrintOptions.NumberOfCopies
-            phto = presentation.PageSetup.NotesOrientation
+            printOutputType = presentation.PrintOptions.OutputType
+            printCollate = presentation.PrintOptions.Collate
+            printCopies = presentation.PrintOptions.NumberOfCopies
+            printNotesOrientation = presentation.PageSetup.NotesOrientation
             Dim xmlName As String = "settingBackup.xml"
             Dim backupFolderPath = Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
             Dim xmlpath As String
@@ -372,7 +372,7 @@ Public Class Q2_19
 
             Dim _XmlDocument1 As New XmlDocument
 
-            Dim _sEnv As XmlNode
+            Dim xmlRootNode As XmlNode
             Dim Entry As Boolean
             Entry = False
             Dim xmlSecL1 As XmlNode
@@ -383,42 +383,42 @@ Public Class Q2_19
             Dim exam = My.Forms.fomExam
             If (Not File.Exists(xmlpath) AndAlso Not exam.ExamEnd()) Then
                 _XmlDocument1.AppendChild(_XmlDocument1.CreateProcessingInstruction("xml", "version=""1.0"" encoding=""Shift_JIS"""))
-                _sEnv = _XmlDocument1.CreateElement("root")
-                _XmlDocument1.AppendChild(_sEnv)
+                xmlRootNode = _XmlDocument1.CreateElement("root")
+                _XmlDocument1.AppendChild(xmlRootNode)
 
                 Dim xmlNode1 As XmlNode = Nothing
                 Dim xmltext As XmlText = Nothing
 
                 xmlSecL1 = _XmlDocument1.CreateElement("Exam2_Project3")
-                _sEnv.AppendChild(xmlSecL1)
+                xmlRootNode.AppendChild(xmlSecL1)
 
-                If pht <> 0 Then
+                If printOutputType <> 0 Then
 
                     xmlNode1 = _XmlDocument1.CreateElement("PrintOutputType2_3_7")
-                    xmltext = _XmlDocument1.CreateTextNode(pht)
+                    xmltext = _XmlDocument1.CreateTextNode(printOutputType)
                     xmlSecL1.AppendChild(xmlNode1)
                     xmlNode1.AppendChild(xmltext)
                 End If
 
-                If phl <> 1 Then
+                If printCollate <> 1 Then
 
                     xmlNode1 = _XmlDocument1.CreateElement("PrintCollate2_3_7")
-                    xmltext = _XmlDocument1.CreateTextNode(phl)
+                    xmltext = _XmlDocument1.CreateTextNode(printCollate)
                     xmlSecL1.AppendChild(xmlNode1)
                     xmlNode1.AppendChild(xmltext)
                 End If
-                If phn <> 0 Then
+                If printCopies <> 0 Then
 
                     xmlNode1 = _XmlDocument1.CreateElement("PrintNumber2_3_7")
-                    xmltext = _XmlDocument1.CreateTextNode(phn)
+                    xmltext = _XmlDocument1.CreateTextNode(printCopies)
                     xmlSecL1.AppendChild(xmlNode1)
                     xmlNode1.AppendChild(xmltext)
                 End If
 
-                If phto <> 0 Then
+                If printNotesOrientation <> 0 Then
 
                     xmlNode1 = _XmlDocument1.CreateElement("PrintNotesOrientation2_3_7")
-                    xmltext = _XmlDocument1.CreateTextNode(phto)
+                    xmltext = _XmlDocument1.CreateTextNode(printNotesOrientation)
                     xmlSecL1.AppendChild(xmlNode1)
                     xmlNode1.AppendChild(xmltext)
                 End If
@@ -426,52 +426,52 @@ Public Class Q2_19
             Else
                 If Not exam.ExamEnd Then
                     _XmlDocument1.LoadXml(My.Computer.FileSystem.ReadAllText(xmlpath))
-                    _sEnv = _XmlDocument1.SelectSingleNode("root")
-                    xmlSecL1 = _sEnv.SelectSingleNode("Exam2_Project3")
+                    xmlRootNode = _XmlDocument1.SelectSingleNode("root")
+                    xmlSecL1 = xmlRootNode.SelectSingleNode("Exam2_Project3")
                     Dim _NodeList1 As XmlNodeList
-                    _NodeList1 = _sEnv.ChildNodes
+                    _NodeList1 = xmlRootNode.ChildNodes
                     Dim xmlNode1 As XmlNode = Nothing
                     Dim xmltext As XmlText = Nothing
                     If Not IsNothing(xmlSecL1) Then
                         xmlSecL1.RemoveAll()
                         _XmlDocument1.Save(xmlpath)
-                        _sEnv.AppendChild(xmlSecL1)
+                        xmlRootNode.AppendChild(xmlSecL1)
                     Else
-                        _XmlDocument1.AppendChild(_sEnv)
+                        _XmlDocument1.AppendChild(xmlRootNode)
                         xmlSecL1 = _XmlDocument1.CreateElement("Exam2_Project3")
-                        _sEnv.AppendChild(xmlSecL1)
+                        xmlRootNode.AppendChild(xmlSecL1)
                     End If
                     _XmlDocument1.Save(xmlpath)
-                    If pht <> 0 Then
+                    If printOutputType <> 0 Then
 
                         xmlNode1 = _XmlDocument1.CreateElement("PrintOutputType2_3_7")
-                        xmltext = _XmlDocument1.CreateTextNode(pht)
+                        xmltext = _XmlDocument1.CreateTextNode(printOutputType)
                         xmlSecL1.AppendChild(xmlNode1)
                         xmlNode1.AppendChild(xmltext)
                         Entry = True
                     End If
 
-                    If phl <> 1 Then
+                    If printCollate <> 1 Then
 
                         xmlNode1 = _XmlDocument1.CreateElement("PrintCollate2_3_7")
-                        xmltext = _XmlDocument1.CreateTextNode(phl)
+                        xmltext = _XmlDocument1.CreateTextNode(printCollate)
                         xmlSecL1.AppendChild(xmlNode1)
                         xmlNode1.AppendChild(xmltext)
                         Entry = True
                     End If
-                    If phn <> 0 Then
+                    If printCopies <> 0 Then
 
                         xmlNode1 = _XmlDocument1.CreateElement("PrintNumber2_3_7")
-                        xmltext = _XmlDocument1.CreateTextNode(phn)
+                        xmltext = _XmlDocument1.CreateTextNode(printCopies)
                         xmlSecL1.AppendChild(xmlNode1)
                         xmlNode1.AppendChild(xmltext)
                         Entry = True
                     End If
 
-                    If phto <> 0 Then
+                    If printNotesOrientation <> 0 Then
 
                         xmlNode1 = _XmlDocument1.CreateElement("PrintNotesOrientation2_3_7")
-                        xmltext = _XmlDocument1.CreateTextNode(phto)
+                        xmltext = _XmlDocument1.CreateTextNode(printNotesOrientation)
                         xmlSecL1.AppendChild(xmlNode1)
                         xmlNode1.AppendChild(xmltext)
                         Entry = True

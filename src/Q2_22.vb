@@ -30,8 +30,7 @@ Public Class Q2_22
                 Next
 
                 Dim mXML As New System.Xml.XmlDocument
-                Dim Mngr As System.Xml.XmlNameTable = mXML.NameTable
-                Dim nsmgr As New System.Xml.XmlNamespaceManager(Mngr)
+                Dim nsmgr As New System.Xml.XmlNamespaceManager(mXML.NameTable)
                 clsXml.AddNamespace(nsmgr)
 
                 ' Writes the presentation out as package files. An empty path means nothing was

@@ -24,10 +24,10 @@ Public Class Q2_24
             _PowerPoint.App.CommandBars("Custom Animation").Visible = False
 
             Dim folderPath As String = Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
-            Dim orgFilePath As String = clsMosBase.GetResourcesFolderPath(2)
+            Dim orgFolderPath As String = clsMosBase.GetResourcesFolderPath(2)
             Dim path1 As String = Path.Combine(folderPath, "イベント.pptx")
             ' The third argument overwrites a copy left from an earlier run instead of throwing.
-            File.Copy(Path.Combine(orgFilePath, "イベント.pptx"), path1, True)
+            File.Copy(Path.Combine(orgFolderPath, "イベント.pptx"), path1, True)
         End If
     End Sub
 

@@ -26,9 +26,9 @@ Public Class Q2_28
                 ' strictly between 295 and 570, and the left and right edges must be within 0
                 ' to 472.
                 Dim minTop As Single = 295
-                Dim maxTop As Single = 570
+                Dim maxBottom As Single = 570
                 Dim minLeft As Single = 0
-                Dim maxLeft As Single = 472
+                Dim maxRight As Single = 472
 
 
                 If ix > 0 Then
@@ -58,9 +58,9 @@ Public Class Q2_28
                                     ' For example, with height 100.34646, a heart at Top 300
                                     ' ends at about 400.3, which is inside 570.
                                     result.AddResult(minTop < .Top)
-                                    result.AddResult(maxTop > .Top + .Height)
+                                    result.AddResult(maxBottom > .Top + .Height)
                                     result.AddResult(minLeft <= .Left)
-                                    result.AddResult(maxLeft >= .Left + .Width)
+                                    result.AddResult(maxRight >= .Left + .Width)
                                 End If
                             End With
                         Next
