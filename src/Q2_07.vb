@@ -20,8 +20,7 @@ Public Class Q2_07
 	Public Overrides Sub AfterProject(isTask As Boolean)
 		If isTask = False Then
 			Dim oPres As PowerPoint.Presentation = _PowerPoint.App.ActivePresentation
-			Dim iTarget As Integer = 5
-			Dim oSlide As PowerPoint.Slide = oPres.Slides(iTarget)
+			Dim oSlide As PowerPoint.Slide = oPres.Slides(5)
 			Dim Status As String = ""
 			' Only the first media shape is read. With no media shape, Status stays empty, fails
 			' the Done check below, and no file is written.

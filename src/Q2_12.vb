@@ -24,9 +24,7 @@ Public Class Q2_12
 
             ' Slide 5 is fixed. A presentation with fewer slides throws here, and there is no Try
             ' around it.
-            Dim intSlideNum As Integer = 5
-
-            Dim objSlide As Slide = objPre.Slides(intSlideNum)
+            Dim objSlide As Slide = objPre.Slides(5)
             Dim strResamplingStatus2_2_6 As String = ""
 
             For Each objShape As Shape In objSlide.Shapes
@@ -182,10 +180,9 @@ Public Class Q2_12
             Dim blnmovieflg As Boolean = False
             Dim strResamplingStatus2_2_6_val As String = ""
 
-            Dim objexamdefine As fomExam = fomExam
             ' After the exam ends, the backup is read from the study folder instead of the history
             ' backup folder.
-            If objexamdefine.ExamEnd Then
+            If fomExam.ExamEnd Then
                 xmlPath = Path.Combine(strStudyFolderPath, backupFileName)
             Else
                 xmlPath = Path.Combine(backupPath, backupFileName)
@@ -233,9 +230,9 @@ Public Class Q2_12
                         objResult.AddResult(objppShape.MediaFormat.ResamplingStatus = PpMediaTaskStatus.ppMediaTaskStatusDone OrElse strResamplingStatus2_2_6_val = "ppMediaTaskStatusDone")
 
                         ''サイズ変更　横853
-                        objResult.AddResult(objppShape.MediaFormat.SampleWidth = CInt(853))
+                        objResult.AddResult(objppShape.MediaFormat.SampleWidth = 853)
                         ''サイズ変更　高さ480
-                        objResult.AddResult(objppShape.MediaFormat.SampleHeight = CInt(480))
+                        objResult.AddResult(objppShape.MediaFormat.SampleHeight = 480)
 
                         blnmovieflg = True
 

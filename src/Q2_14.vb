@@ -22,8 +22,6 @@ Public Class Q2_14
                 Dim slide = _PowerPoint.App.ActivePresentation.Slides(slideNo)
                 Dim targetTxt As New List(Of String)
                 Dim targetTxt2 As New List(Of String)
-                Dim fulltxt As String = ""
-                Dim fulltxt2 As String = ""
 
                 Dim isAccess1Found As Boolean = False
                 Dim isAccess2Found As Boolean = False
@@ -127,8 +125,7 @@ Public Class Q2_14
                                             result.AddResult(False)
                                         End If
 
-                                        fulltxt = String.Join("", targetTxt.ToArray)
-                                        result.AddResult(fulltxt = "山王線：西赤沢駅から徒歩5分")
+                                        result.AddResult(String.Join("", targetTxt.ToArray) = "山王線：西赤沢駅から徒歩5分")
                                         If result.IsRight Then
                                             GoTo P1
                                         Else
@@ -196,8 +193,7 @@ P1:
                                         result.AddResult(False)
                                     End If
 
-                                    fulltxt2 = String.Join("", targetTxt2.ToArray)
-                                    result.AddResult(fulltxt2 = "地下鉄みなと線：赤沢駅から徒歩9分")
+                                    result.AddResult(String.Join("", targetTxt2.ToArray) = "地下鉄みなと線：赤沢駅から徒歩9分")
                                 ElseIf Not tnode.InnerText.EndsWith("分") Then
                                     If isAccess2Found Then
                                         targetTxt2.Add(tnode.InnerText)

@@ -25,7 +25,7 @@ Public Class Q2_22
                 ' compared as an integer.
                 For Each Eff As PowerPoint.Effect In slide.TimeLine.MainSequence
                     If Eff.Shape.Name = "3D Model 3" Then
-                        result.AddResult(CBool(CInt(Eff.EffectType) = 152))
+                        result.AddResult(CInt(Eff.EffectType) = 152)
                     End If
                 Next
 

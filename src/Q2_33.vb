@@ -54,7 +54,7 @@ Public Class Q2_33
                                 For Each nd1 As Xml.XmlNode In nd
                                     If nd1.Name = "am3d:model3d" Then
                                         For Each nd2 As Xml.XmlNode In nd1.ChildNodes
-                                            If nd2.Name.ToString = "am3d:trans" Then
+                                            If nd2.Name = "am3d:trans" Then
                                                 ' The rotation element is taken by position as the
                                                 ' fourth child of am3d:trans. It is scored only when
                                                 ' it has exactly three attributes.
