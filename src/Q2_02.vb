@@ -19,13 +19,13 @@ Public Class Q2_02
                 ' Items 1 to 3 are read only when there are exactly three effects. Any other count
                 ' records a single False.
                 If slide.TimeLine.MainSequence.Count = 3 Then
-                    ret.AddResult(slide.TimeLine.MainSequence(1).EffectType = 22)
+                    ret.AddResult(slide.TimeLine.MainSequence(1).EffectType = PowerPoint.MsoAnimEffect.msoAnimEffectWipe)
                     ret.AddResult(slide.TimeLine.MainSequence(1).Timing.TriggerDelayTime = 0)
-                    ret.AddResult(slide.TimeLine.MainSequence(1).Timing.TriggerType = 1)
+                    ret.AddResult(slide.TimeLine.MainSequence(1).Timing.TriggerType = PowerPoint.MsoAnimTriggerType.msoAnimTriggerOnPageClick)
                     ret.AddResult(slide.TimeLine.MainSequence(1).DisplayName = "入会者数の伸び悩み")
                     ret.AddResult(slide.Shapes(4).Left <= 427)
 
-                    ret.AddResult(slide.TimeLine.MainSequence(2).EffectType = 22)
+                    ret.AddResult(slide.TimeLine.MainSequence(2).EffectType = PowerPoint.MsoAnimEffect.msoAnimEffectWipe)
                     ret.AddResult(slide.TimeLine.MainSequence(2).Timing.TriggerDelayTime = 1)
                     ret.AddResult(slide.TimeLine.MainSequence(2).Timing.TriggerType = 3)
                     ret.AddResult(slide.TimeLine.MainSequence(2).DisplayName = "退会者数の増加")
@@ -33,7 +33,7 @@ Public Class Q2_02
                     ' shapes 4 and 6.
                     ret.AddResult(slide.Shapes(5).Left <= 634 AndAlso slide.Shapes(5).Left > 490)
 
-                    ret.AddResult(slide.TimeLine.MainSequence(3).EffectType = 22)
+                    ret.AddResult(slide.TimeLine.MainSequence(3).EffectType = PowerPoint.MsoAnimEffect.msoAnimEffectWipe)
                     ret.AddResult(slide.TimeLine.MainSequence(3).Timing.TriggerDelayTime = 1)
                     ret.AddResult(slide.TimeLine.MainSequence(3).Timing.TriggerType = 3)
                     ret.AddResult(slide.TimeLine.MainSequence(3).DisplayName = "会員数の著しい減少")

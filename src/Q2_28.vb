@@ -51,9 +51,9 @@ Public Class Q2_28
                                     result.AddResult(.Height = 100.34646F)
                                     result.AddResult(.Width = 100.34646F)
 
-                                    result.AddResult(.Line.Visible = 0)
+                                    result.AddResult(.Line.Visible = MsoTriState.msoFalse)
 
-                                    result.AddResult(.Shadow.Visible = 0)
+                                    result.AddResult(.Shadow.Visible = MsoTriState.msoFalse)
 
                                     ' For example, with height 100.34646, a heart at Top 300
                                     ' ends at about 400.3, which is inside 570.

@@ -29,12 +29,12 @@ Public Class Q2_32
                     Dim cnt As Integer = 0
                     For Each shape As PowerPoint.Shape In .Shapes
                         ' The three target shapes are picked by the names they have in the
-                        ' exercise file. Every other shape on the slide must keep mode 1.
+                        ' exercise file. Every other shape on the slide must keep msoBlackWhiteAutomatic.
                         If shape.Name = "Snip Single Corner Rectangle 3" OrElse shape.Name = "Snip Single Corner Rectangle 5" OrElse shape.Name = "Snip Single Corner Rectangle 7" Then
-                            result.AddResult((shape.BlackWhiteMode = 3))
+                            result.AddResult((shape.BlackWhiteMode = MsoBlackWhiteMode.msoBlackWhiteLightGrayScale))
                             cnt = cnt + 1
                         Else
-                            result.AddResult((shape.BlackWhiteMode = 1))
+                            result.AddResult((shape.BlackWhiteMode = MsoBlackWhiteMode.msoBlackWhiteAutomatic))
                         End If
                     Next
                     ' cnt must be exactly 3. A deleted or renamed target gives fewer, and a
