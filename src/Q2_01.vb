@@ -122,7 +122,7 @@ Public Class Q2_01
             End If
             ' Left as it is when no output type was read, since 0 is no valid value.
             If printOutputType2_1_3 <> 0 Then activePresen.PrintOptions.OutputType = CType(printOutputType2_1_3, PpPrintOutputType) '印刷内容
-            If colorType <> 0 Then '色指定が白黒でない場合、印刷プレビュー画面に
+            If colorType <> 0 Then '色設定が保存されていた場合、印刷プレビュー画面に
                 ' The colour type is applied while the window is in print preview. PowerPoint is
                 ' then brought forward and window 1 activated, and only after that does focus
                 ' return to fomExam and SendEsc run.

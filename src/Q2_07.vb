@@ -15,7 +15,7 @@ Public Class Q2_07
 	Private logger As log4net.ILog = log4net.LogManager.GetLogger("LQ207")
 
 	''' <summary>
-	''' 採点前の操作（プロジェクト問題毎の処理）
+	''' 採点後の操作（プロジェクト問題毎の処理）
 	''' </summary>
 	Public Overrides Sub AfterProject(isTask As Boolean)
 		If isTask = False Then
@@ -56,7 +56,7 @@ Public Class Q2_07
 						'ノード：ドキュメントの最大（ルート）ノード
 						Dim oRoot As XmlNode = oDoc.CreateElement("root")
 						oDoc.AppendChild(oRoot)
-						'子ノード：workSheets
+						'子ノード：Exam2_Project2
 						oExam2_Project2 = oDoc.CreateElement("Exam2_Project2")
 						oRoot.AppendChild(oExam2_Project2)
 

@@ -123,8 +123,7 @@ Public Class Q2_12
     End Sub
 
     ''' <summary>
-    ''' Office is closed before the backup is cleared. The backup file must exist, because
-    ''' ReadAllText throws otherwise and there is no Try.
+    ''' Office is closed before the backup is cleared. The backup is read only when the file exists.
     ''' </summary>
     Public Overrides Sub AfterClose()
         Dim strStudyFolderPath As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), _StudyDocumentsFolderName, _StudyFolderName)

@@ -163,7 +163,7 @@ Public Class Q2_13
                         Dim tText As XmlText = Nothing
                         If IsNothing(tgroup) = False Then
                             tgroup.RemoveAll()
-                            ' Saving here and at 355 leaves the emptied group on disk even when no
+                            ' Saving here and again after this If leaves the emptied group on disk even when no
                             ' value differs and bChanged stays False.
                             settingXml.Save(settingBakPath)
                             ' Appending a node already in the tree moves it, so the group becomes
@@ -276,7 +276,7 @@ Public Class Q2_13
             If slideNO > 0 Then
                 Dim slide = activePresentation.Slides(slideNO)
                 For Each shape As PowerPoint.Shape In slide.Shapes
-                    ' Interop sees the English name, while the XML check at 467 matches the
+                    ' Interop sees the English name, while the XML check below matches the
                     ' Japanese prefix.
                     If shape.Type = Microsoft.Office.Core.MsoShapeType.msoPicture AndAlso shape.Name = "Picture 8" Then
                         isPicture8Found = True
@@ -298,7 +298,7 @@ Public Class Q2_13
                 xmlDom.LoadXml(My.Computer.FileSystem.ReadAllText(IO.Path.Combine(xmlfile, "ppt\slides\slide" & slideNO & ".xml")))
 
                 ' This selects the non-visual properties of every shape on the slide, not only
-                ' pictures. The name filter at 467 narrows it down.
+                ' pictures. The name filter below narrows it down.
                 nodes = xmlDom.SelectNodes("//p:cNvPr", ns)
 
                 For Each node As XmlNode In nodes

@@ -167,8 +167,8 @@ P1:
                                         result.AddResult(rnode.Attributes("u").Value = "sng")
                                         result.AddResult(tmp.SelectSingleNode("./a:rPr/a:uFill/a:solidFill/a:schemeClr", ns).Attributes("val").Value = "accent2")
                                         result.AddResult(IsNothing(tmp.SelectSingleNode("./a:rPr/a:uFill/a:solidFill/a:schemeClr/a:lumMod", ns)))
-                                        ' A run without spc makes this lookup throw. The Catch at
-                                        ' 192 then grades the task as wrong.
+                                        ' A run without spc makes this lookup throw. The Catch below
+                                        ' then grades the task as wrong.
                                         result.AddResult(rnode.Attributes("spc").Value = "-80")
                                     Else
                                         result.AddResult(False)

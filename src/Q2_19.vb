@@ -226,8 +226,8 @@ Public Class Q2_19
                     Dim xmltext As XmlText = Nothing
                     If Not IsNothing(xmlSecL1) Then
                         ' Clearing and saving first means a stored value is dropped when the user
-                        ' puts the setting back to its default. Entry stays False then, and this
-                        ' save is the only one.
+                        ' puts the setting back to its default. Entry stays False then, and the
+                        ' two saves in this branch are the only ones.
                         xmlSecL1.RemoveAll()
                         _XmlDocument1.Save(xmlpath)
                         ' AppendChild on a node already in the tree moves it to the end of root.

@@ -65,7 +65,7 @@ Public Class Q2_20
             result.AddResult(Prs.PageSetup.SlideWidth = 841.875)
 
             Dim iNo As Integer = findSlideNumber("イベントのご案内")
-            ' If no slide has this title, iNo is 0, Slides(0) raises and the catch fails the task.
+            ' If no slide has this title, iNo is -1, Slides(-1) raises and the catch fails the task.
             Dim Sl5 As PowerPoint.Slide = Prs.Slides(iNo)
             For Each Sh As PowerPoint.Shape In Sl5.Shapes
                 ' Only shapes with text are compared, identified by their full text. Shapes with

@@ -15,7 +15,7 @@ Public Class Q2_23
         logger.Info("QE01")
         Try
             Dim prs As PowerPoint.Presentation = _PowerPoint.App.ActivePresentation
-            ' Zero means no slide has this title, which fails the task.
+            ' -1 means no slide has this title, which fails the task.
             Dim iNo As Integer = findSlideNumber("過ごし方")
             If iNo > 0 Then
                 Dim sld = prs.Slides(iNo)

@@ -14,7 +14,7 @@ Public Class Q2_25
     ' 「イベント情報」 移動元スライド： 5～8スライド
 
     ''' <summary>
-    ''' マーキング処理（必ず実装してください）
+    ''' マーキング処理
     ''' </summary>
     Protected Overrides Function Mark() As Boolean
         Dim result As New clsResult()

@@ -14,7 +14,7 @@ Public Class Q2_26
     ' スライドの範囲外にある図形を削除してください。
 
     ''' <summary>
-    ''' マーキング処理（必ず実装してください）
+    ''' マーキング処理
     ''' </summary>
     Protected Overrides Function Mark() As Boolean
         Dim result As New clsResult()

@@ -11,7 +11,7 @@ Public Class Q2_27
 
 
     ''' <summary>
-    ''' マーキング処理（必ず実装してください）
+    ''' マーキング処理
     ''' </summary>
     Protected Overrides Function Mark() As Boolean
         Dim result As New clsResult()

@@ -12,7 +12,7 @@ Public Class Q2_29
     ' 「身近な収集活動」というタイトルの箇条書きの SmartArt グラフィックを基本ベン図に変換してください。
 
     ''' <summary>
-    ''' マーキング処理（必ず実装してください）
+    ''' マーキング処理
     ''' </summary>
     Protected Overrides Function Mark() As Boolean
         Dim result As New clsResult()

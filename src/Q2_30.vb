@@ -14,7 +14,7 @@ Public Class Q2_30
     ' 「会員募集」というタイトルのスライドのレイアウトをタイトルのみに変更してください。
 
     ''' <summary>
-    ''' マーキング処理（必ず実装してください）
+    ''' マーキング処理
     ''' </summary>
     Protected Overrides Function Mark() As Boolean
         Dim result As New clsResult()

@@ -13,7 +13,7 @@ Public Class Q2_31
     ' 「防災の日の由来」というタイトルのスライドにある内容のテキスト（「1 ～」の行から「…整備を呼びかけています。」の行まで）の段組を 1 段に設定してください。
 
     ''' <summary>
-    ''' マーキング処理（必ず実装してください）
+    ''' マーキング処理
     ''' </summary>
     Protected Overrides Function Mark() As Boolean
         Dim result As New clsResult()

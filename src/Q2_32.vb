@@ -16,7 +16,7 @@ Public Class Q2_32
     ' ・「玄関に履物の準備をしておく」
 
     ''' <summary>
-    ''' マーキング処理（必ず実装してください）
+    ''' マーキング処理
     ''' </summary>
     Protected Overrides Function Mark() As Boolean
         Dim result As New clsResult()

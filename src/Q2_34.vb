@@ -10,7 +10,7 @@ Public Class Q2_34
     ' 「食料・生活必需品の備蓄対策」というタイトルの設問です。
 
     ''' <summary>
-    ''' マーキング処理（必ず実装してください）
+    ''' マーキング処理
     ''' </summary>
     Protected Overrides Function Mark() As Boolean
         Dim result As New clsResult()
