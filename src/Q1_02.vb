@@ -17,11 +17,11 @@ Public Class Q1_02
 
             App.ActiveWindow.ViewType = PpViewType.ppViewNormal
 
-            Dim sResourceFolder As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory),
+            Dim sStudyFolder As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory),
                                           clsMos._StudyDocumentsFolderName,
                                           clsMos._StudyFolderName)
             Dim sFilenameT As String = Path.Combine(clsMosBase.GetResourcesFolderPath(1), "製菓コース.pptx")
-            Dim sFilename As String = Path.Combine(sResourceFolder, "製菓コース.pptx")
+            Dim sFilename As String = Path.Combine(sStudyFolder, "製菓コース.pptx")
             File.Copy(sFilenameT, sFilename, True)
         End If
     End Sub
@@ -35,10 +35,10 @@ Public Class Q1_02
             clsCommon.DeleteRegValue(clsMos.OfficeSlideLibraryKey, "Item 1")
             App.CommandBars("Reuse Slides").Visible = False
 
-            Dim sResourceFolder As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory),
+            Dim sStudyFolder As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory),
                                           clsMos._StudyDocumentsFolderName,
                                           clsMos._StudyFolderName)
-            Dim sFilename As String = Path.Combine(sResourceFolder, "製菓コース.pptx")
+            Dim sFilename As String = Path.Combine(sStudyFolder, "製菓コース.pptx")
             File.Delete(sFilename)
         End If
     End Sub
@@ -51,43 +51,43 @@ Public Class Q1_02
             Dim nCnt As Integer = 0
             ' 11枚 あるか？
             If ppp.Slides.Count = 11 Then
-                Dim oO As Slide
-                For Each oO In ppp.Slides
+                Dim sld As Slide
+                For Each sld In ppp.Slides
                     Dim nSlideNo As Integer
                     ' SlideNumber follows the presentation's first slide number setting, so a
                     ' changed start number shifts every case.
-                    nSlideNo = oO.SlideNumber
+                    nSlideNo = sld.SlideNumber
                     Select Case nSlideNo
                         Case 1
                             ' Shapes(1) is the backmost shape, and its text must equal the slide
                             ' title.
-                            gret.AddResult(oO.Shapes(1).TextFrame2.TextRange.Text = "FOMクッキングスクール")
+                            gret.AddResult(sld.Shapes(1).TextFrame2.TextRange.Text = "FOMクッキングスクール")
                         Case 2
-                            gret.AddResult(oO.Shapes(1).TextFrame2.TextRange.Text = "スクールの特長")
+                            gret.AddResult(sld.Shapes(1).TextFrame2.TextRange.Text = "スクールの特長")
                         Case 3
-                            gret.AddResult(oO.Shapes(1).TextFrame2.TextRange.Text = "コースのご案内")
+                            gret.AddResult(sld.Shapes(1).TextFrame2.TextRange.Text = "コースのご案内")
                         Case 4
-                            gret.AddResult(oO.Shapes(1).TextFrame2.TextRange.Text = "料理コース")
+                            gret.AddResult(sld.Shapes(1).TextFrame2.TextRange.Text = "料理コース")
                         Case 5
-                            gret.AddResult(oO.Shapes(1).TextFrame2.TextRange.Text = "日本料理コース")
+                            gret.AddResult(sld.Shapes(1).TextFrame2.TextRange.Text = "日本料理コース")
                         Case 6
-                            gret.AddResult(oO.Shapes(1).TextFrame2.TextRange.Text = "中華料理コース")
+                            gret.AddResult(sld.Shapes(1).TextFrame2.TextRange.Text = "中華料理コース")
                         Case 7
-                            gret.AddResult(oO.Shapes(1).TextFrame2.TextRange.Text = "製菓コース")
-                            gret.AddResult((oO.Shapes(1).TextFrame2.TextRange.Font.Name = "Calibri"))
-                            gret.AddResult((oO.Shapes(1).TextFrame2.TextRange.Font.Size = 72.0))
+                            gret.AddResult(sld.Shapes(1).TextFrame2.TextRange.Text = "製菓コース")
+                            gret.AddResult((sld.Shapes(1).TextFrame2.TextRange.Font.Name = "Calibri"))
+                            gret.AddResult((sld.Shapes(1).TextFrame2.TextRange.Font.Size = 72.0))
                         Case 8
-                            gret.AddResult(oO.Shapes(1).TextFrame2.TextRange.Text = "和菓子コース")
-                            gret.AddResult((oO.Shapes(1).TextFrame2.TextRange.Font.Name = "Calibri"))
-                            gret.AddResult((oO.Shapes(1).TextFrame2.TextRange.Font.Size = 44.0))
+                            gret.AddResult(sld.Shapes(1).TextFrame2.TextRange.Text = "和菓子コース")
+                            gret.AddResult((sld.Shapes(1).TextFrame2.TextRange.Font.Name = "Calibri"))
+                            gret.AddResult((sld.Shapes(1).TextFrame2.TextRange.Font.Size = 44.0))
                         Case 9
-                            gret.AddResult(oO.Shapes(1).TextFrame2.TextRange.Text = "洋菓子コース")
-                            gret.AddResult((oO.Shapes(1).TextFrame2.TextRange.Font.Name = "Calibri"))
-                            gret.AddResult((oO.Shapes(1).TextFrame2.TextRange.Font.Size = 44.0))
+                            gret.AddResult(sld.Shapes(1).TextFrame2.TextRange.Text = "洋菓子コース")
+                            gret.AddResult((sld.Shapes(1).TextFrame2.TextRange.Font.Name = "Calibri"))
+                            gret.AddResult((sld.Shapes(1).TextFrame2.TextRange.Font.Size = 44.0))
                         Case 10
-                            gret.AddResult(oO.Shapes(1).TextFrame2.TextRange.Text = "受講料")
+                            gret.AddResult(sld.Shapes(1).TextFrame2.TextRange.Text = "受講料")
                         Case 11
-                            For Each shp As Shape In oO.Shapes
+                            For Each shp As Shape In sld.Shapes
                                 ' Slide 11 finds its title by name rather than by position. If no
                                 ' shape is named "Title 1", no result is added.
                                 If shp.Name = "Title 1" Then

@@ -17,20 +17,20 @@ Public Class Q1_03
             Dim nSldNo As Integer = findSlideNumber("お問い合わせ")
             Dim IsFind As Boolean = False
             If nSldNo > 0 Then
-                Dim s3 As Slide = ppt.Slides(nSldNo)
+                Dim sld As Slide = ppt.Slides(nSldNo)
 
-                Dim nZO_MMP As Integer = 0
-                For Each shp As Shape In s3.Shapes
+                Dim nGraphicZOrder As Integer = 0
+                For Each shp As Shape In sld.Shapes
                     If shp.Type = MsoShapeType.msoGraphic AndAlso
                         shp.Name = "グラフィックス 3" Then
                         ' If several shapes match, the last one's position wins.
-                        nZO_MMP = shp.ZOrderPosition
+                        nGraphicZOrder = shp.ZOrderPosition
                     End If
                 Next
-                For Each shp As Shape In s3.Shapes
+                For Each shp As Shape In sld.Shapes
                     ' 0 means the graphic was not found. The picture is then never checked and
                     ' IsFind stays False.
-                    If nZO_MMP = 0 Then Exit For
+                    If nGraphicZOrder = 0 Then Exit For
                     If shp.Type = MsoShapeType.msoPicture AndAlso
                         shp.Name = "図 4" Then
                         IsFind = True
@@ -38,7 +38,7 @@ Public Class Q1_03
                         gret.AddResult(shp.Width = 425.19684F)
                         ' A lower ZOrderPosition is further back, so the picture must sit behind
                         ' the graphic.
-                        gret.AddResult(shp.ZOrderPosition < nZO_MMP)
+                        gret.AddResult(shp.ZOrderPosition < nGraphicZOrder)
                     End If
                 Next
             Else

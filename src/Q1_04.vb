@@ -13,16 +13,16 @@ Public Class Q1_04
             Dim nSldNo As Integer = findSlideNumber("コースのご案内")
             ' A value of 0 or less means no slide with that title was found.
             If nSldNo > 0 Then
-                Dim s3 As Slide = App.ActivePresentation.Slides(nSldNo)
+                Dim sld As Slide = App.ActivePresentation.Slides(nSldNo)
                 Dim IsFind As Boolean = False
 
-                For Each shp As Shape In s3.Shapes
-                    Dim nPlaceHolderId As Integer = 0
+                For Each shp As Shape In sld.Shapes
+                    Dim nLastSpacePos As Integer = 0
                     Dim sName As String = shp.Name
-                    nPlaceHolderId = sName.LastIndexOf(" ")  ' 最後のスペースの位置
+                    nLastSpacePos = sName.LastIndexOf(" ")  ' 最後のスペースの位置
                     ' Every content placeholder on the slide is checked, so each must pass all of
                     ' these. A shape name without a space throws and fails the check.
-                    If sName.Substring(0, nPlaceHolderId) = "Content Placeholder" Then
+                    If sName.Substring(0, nLastSpacePos) = "Content Placeholder" Then
                         gret.AddResult(shp.SmartArt.Layout.Name = "カード型リスト")
                         gret.AddResult(shp.SmartArt.Color.Name = "グラデーション 透過 - アクセント 1")
                         gret.AddResult(shp.GroupItems.Count = 2)

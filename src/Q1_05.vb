@@ -16,12 +16,12 @@ Public Class Q1_05
             Dim IsFind As Boolean = False
             If ppp.HasHandoutMaster Then
                 For Each shp As Shape In ppp.HandoutMaster.Shapes
-                    Dim nPlaceHolderId As Integer = 0
+                    Dim nLastSpacePos As Integer = 0
                     Dim sName As String = shp.Name
                     ' This is -1 when the name has no space, and Substring then throws, failing
                     ' the check. For example, "Date Placeholder 3" gives "Date Placeholder".
-                    nPlaceHolderId = sName.LastIndexOf(" ")  ' 最後のスペースの位置
-                    If sName.Substring(0, nPlaceHolderId) = "Date Placeholder" Then
+                    nLastSpacePos = sName.LastIndexOf(" ")  ' 最後のスペースの位置
+                    If sName.Substring(0, nLastSpacePos) = "Date Placeholder" Then
                         IsFind = True
                     End If
                 Next

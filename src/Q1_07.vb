@@ -25,12 +25,12 @@ Public Class Q1_07
         Try
             Dim ppp = App.ActivePresentation
             Dim nSlideIndex As Integer = 1
-            Dim s3 As Slide = ppp.Slides(nSlideIndex)
+            Dim sld As Slide = ppp.Slides(nSlideIndex)
 
             Dim GraphCnt As Integer = 0
             ' This stays 0 when there is no "Title 1" placeholder, so the top check then only
             ' needs a positive top.
-            Dim TitleNN As Single = 0.0
+            Dim titleBottom As Single = 0.0
 
             'スライドの右端
             Dim nSide_Right As Single = ppp.PageSetup.SlideWidth
@@ -52,10 +52,10 @@ Public Class Q1_07
             Dim FirstSubTitle_Bottom As Single = 0
 
             logger.Info("QE01_1")
-            For Each shp As Shape In s3.Shapes
+            For Each shp As Shape In sld.Shapes
                 If shp.Type = MsoShapeType.msoPlaceholder Then
                     If shp.Name = "Title 1" Then
-                        TitleNN = shp.Top + shp.Height
+                        titleBottom = shp.Top + shp.Height
                     End If
                     If shp.Name = "Subtitle 2" Then
                         FirstSubTitle_Bottom = shp.Top
@@ -65,7 +65,7 @@ Public Class Q1_07
             Next
 
             logger.Info("QE01_2")
-            For Each shp As Shape In s3.Shapes
+            For Each shp As Shape In sld.Shapes
                 ' Exactly two shapes of this type are required. Any other count fails the whole
                 ' check without reading the XML.
                 If shp.Type = MsoShapeType.msoShapeTypeMixed Then
@@ -135,15 +135,15 @@ Public Class Q1_07
                             logger.Info("QE01_10")
                             'node_cNvPrList内のhlinkClickのvalueに一致するname を明にする
                             Dim docR As New XmlDocument
-                            Dim GotoSlideint As String = ""
+                            Dim gotoSlideTarget As String = ""
                             docR.LoadXml(My.Computer.FileSystem.ReadAllText(Path.Combine(PptxDir,
                                                                         "ppt\slides\_rels\slide" & nSlideIndex & ".xml.rels")))
-                            GotoSlideint = clsPowerPointQuest._GetXmlTargetValue(docR, StrRid)
+                            gotoSlideTarget = clsPowerPointQuest._GetXmlTargetValue(docR, StrRid)
                             logger.Info("QE01_11")
                             ' スライド2,　6 をチェックする
-                            If GotoSlideint = "slide2.xml" Then
+                            If gotoSlideTarget = "slide2.xml" Then
                                 num += 1
-                            ElseIf GotoSlideint = "slide6.xml" Then
+                            ElseIf gotoSlideTarget = "slide6.xml" Then
                                 num += 1
                             End If
                         End If
@@ -151,12 +151,12 @@ Public Class Q1_07
 
                     logger.Info("QE01_12")
                     ' pic　をセクションズームに置き換えた場合を想定してる
-                    For Each node_monkey As XmlNode In doc.SelectNodes("//p:graphicFrame", nsmanager)
-                        Dim GraphriFrameChildList As XmlNodeList = node_monkey.FirstChild.ChildNodes
+                    For Each graphicFrameNode As XmlNode In doc.SelectNodes("//p:graphicFrame", nsmanager)
+                        Dim graphicFrameChildList As XmlNodeList = graphicFrameNode.FirstChild.ChildNodes
                         ' SelectSingleNode returns Nothing when the path is absent. The next line
                         ' then throws and the catch scores False.
-                        Dim SectionZm As XmlNode = node_monkey.SelectSingleNode("a:graphic/a:graphicData", nsmanager)
-                        Dim node_monkey_cNvPr As XmlNode = node_monkey.SelectSingleNode("p:nvGraphicFramePr/p:cNvPr", nsmanager)
+                        Dim SectionZm As XmlNode = graphicFrameNode.SelectSingleNode("a:graphic/a:graphicData", nsmanager)
+                        Dim graphicFrame_cNvPr As XmlNode = graphicFrameNode.SelectSingleNode("p:nvGraphicFramePr/p:cNvPr", nsmanager)
                         If SectionZm.FirstChild.Name = "psez:sectionZm" Then
                             Dim SectionZmChildsList As XmlNodeList = SectionZm.FirstChild.ChildNodes
                             For Each childNode As XmlNode In SectionZmChildsList
@@ -166,10 +166,10 @@ Public Class Q1_07
                                     ' scored.
                                     If childNode.Attributes(0).Value = "{0E67A39C-ABB0-4088-9442-4578F6CC6D88}" Then
                                         logger.Info("QE01_13")
-                                        For Each ps1s As Shape In s3.Shapes
+                                        For Each ps1s As Shape In sld.Shapes
                                             ' The frame's cNvPr id is matched against the live
                                             ' shape's Id, so its position is read through Interop.
-                                            If ps1s.Id = CInt(node_monkey_cNvPr.Attributes("id").Value) Then
+                                            If ps1s.Id = CInt(graphicFrame_cNvPr.Attributes("id").Value) Then
                                                 ' The edges are Integer, so Single positions are
                                                 ' rounded on assignment; for example, a Top of 120.6
                                                 ' becomes 121.
@@ -179,7 +179,7 @@ Public Class Q1_07
                                                 Ptr1stRight = ps1s.Left + ps1s.Width
                                                 ' セクションズーム（ID : 0E67A39C - ABB0 - 4088 - 9442 - 4578F6CC6D88）を配置する
                                                 ' オートシェイプ、セクションズーム等の上端または下端が、タイトルの下端を超えて配置されているか確認する
-                                                gret.AddResult(Ptr1stTop > TitleNN)
+                                                gret.AddResult(Ptr1stTop > titleBottom)
                                                 ' セクションズーム（ID : 0E67A39C - ABB0 - 4088 - 9442 - 4578F6CC6D88）を配置する
                                                 ' オートシェイプ、セクションズーム等の上端または下端が、１つめのSubtitle　2の上端を超えて配置されているか確認する
                                                 gret.AddResult(Ptr1stBottom < 401)
@@ -191,15 +191,15 @@ Public Class Q1_07
                                         Next
                                     ElseIf childNode.Attributes(0).Value = "{B175BA06-021C-4DE8-82EB-D4FCE5C2BE76}" Then
                                         logger.Info("QE01_14")
-                                        For Each ps2s As Shape In s3.Shapes
-                                            If ps2s.Id = CInt(node_monkey_cNvPr.Attributes("id").Value) Then
+                                        For Each ps2s As Shape In sld.Shapes
+                                            If ps2s.Id = CInt(graphicFrame_cNvPr.Attributes("id").Value) Then
                                                 Ptr2ndTop = ps2s.Top
                                                 Ptr2ndBottom = ps2s.Top + ps2s.Height
                                                 Ptr2ndLeft = ps2s.Left
                                                 Ptr2ndRight = ps2s.Left + ps2s.Width
                                                 ' セクションズーム（ID : B175BA06 - 021C - 4DE8 - 82EB - D4FCE5C2BE76）を配置する
                                                 ' オートシェイプ、セクションズーム等の上端または下端が、タイトルの下端を超えて配置されているか確認する
-                                                gret.AddResult(Ptr2ndTop > TitleNN)
+                                                gret.AddResult(Ptr2ndTop > titleBottom)
                                                 ' セクションズーム（ID : B175BA06 - 021C - 4DE8 - 82EB - D4FCE5C2BE76）を配置する
                                                 ' オートシェイプ、セクションズーム等の上端または下端が、１つめのSubtitle　2の上端を超えて配置されているか確認する
                                                 gret.AddResult(Ptr2ndBottom < 401)

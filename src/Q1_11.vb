@@ -10,18 +10,18 @@ Inherits Q1Base
     Try
       Dim pre As PowerPoint.Presentation = App.ActivePresentation
       Dim master As PowerPoint.Master = pre.SlideMaster
-      Dim baseShape As Integer = 0
-      Dim fromCount As Integer = 0
+      Dim matchedShapeCount As Integer = 0
+      Dim layoutCount As Integer = 0
       Dim shapeCount As Integer = 0
-      Dim titleName As String
+      Dim baseName As String
       Dim spaceIndex As Integer
 
-      fromCount = pre.SlideMaster.CustomLayouts.Count
+      layoutCount = pre.SlideMaster.CustomLayouts.Count
       ' Exactly 15 custom layouts are required, and the layout named "事例" must be the last one.
-      If fromCount = 15 Then
-        For i = 1 To fromCount Step 1
+      If layoutCount = 15 Then
+        For i = 1 To layoutCount Step 1
           If pre.SlideMaster.CustomLayouts.Item(i).Name = "事例" Then
-            If i = fromCount Then
+            If i = layoutCount Then
               rt.AddResult(True)
             End If
           End If
@@ -29,46 +29,46 @@ Inherits Q1Base
           ' The shape check is gated on the results recorded so far, so it runs for a layout only
           ' while rt still reports right.
           If rt.IsRight = True Then
-            Dim leftLeft As Single = 0
-            Dim leftRight As Single = 0
+            Dim smartArtLeft As Single = 0
+            Dim contentRight As Single = 0
 
             shapeCount = pre.SlideMaster.CustomLayouts.Item(i).Shapes.Count
             For Each shape As PowerPoint.Shape In pre.SlideMaster.CustomLayouts.Item(i).Shapes
               spaceIndex = 0
 
-              titleName = shape.Name
+              baseName = shape.Name
               ' This strips the trailing number from default names such as "Content Placeholder
               ' 2". A name without a space gives -1, so Substring throws and the catch records a
               ' failure.
-              spaceIndex = titleName.LastIndexOf(" ")
-              titleName = titleName.Substring(0, spaceIndex)
+              spaceIndex = baseName.LastIndexOf(" ")
+              baseName = baseName.Substring(0, spaceIndex)
 
-              If titleName = "SmartArt Placeholder" Then 'SmartArt
-                leftLeft = shape.Left
+              If baseName = "SmartArt Placeholder" Then 'SmartArt
+                smartArtLeft = shape.Left
                 Dim topFirst As Single = shape.Top
                 Dim leftFirst As Single = shape.Left
                 Dim widthFirst As Single = shape.Width
                 Dim topEnd As Single = shape.Top
                 Dim heightEnd As Single = shape.Height
-                ' baseShape is not reset for each layout, so it totals the matches over every
+                ' matchedShapeCount is not reset for each layout, so it totals the matches over every
                 ' layout checked.
-                baseShape += 1
+                matchedShapeCount += 1
               Else
-                If titleName = "Content Placeholder" Then 'コンテンツ
+                If baseName = "Content Placeholder" Then 'コンテンツ
                   Dim leftFirst As Single = shape.Left
                   Dim topFirst As Single = shape.Top
-                  leftRight = shape.Left + shape.Width
+                  contentRight = shape.Left + shape.Width
                   Dim topEnd As Single = shape.Top
                   Dim heightEnd As Single = shape.Height
-                  baseShape += 1
+                  matchedShapeCount += 1
                 End If
               End If
             Next
 
-            If baseShape = 2 Then
+            If matchedShapeCount = 2 Then
               ' The content placeholder must end at or before the SmartArt's left edge. For
               ' example, Left 50 + Width 400 = 450 passes against a SmartArt Left of 480.
-              If leftRight <= leftLeft Then
+              If contentRight <= smartArtLeft Then
                 rt.AddResult(True)
               Else
                 rt.AddResult(False)

@@ -10,18 +10,18 @@ Inherits Q1Base
     Try
       Dim pre As PowerPoint.Presentation = App.ActivePresentation
 
-      Dim flagNaviArea As Boolean = False
+      Dim hasThreeSections As Boolean = False
       ' Exactly three sections are required. Any other count skips the name checks, and
-      ' flagNaviArea records the failure.
+      ' hasThreeSections records the failure.
       If pre.SectionProperties.Count = 3 Then
         ' Only the first name is widened to full-width before comparing, so a half-width spelling
         ' of it still matches. The other two names must match exactly.
         rt.AddResult(StrConv(pre.SectionProperties.Name(1), VbStrConv.Wide) = "表題")
         rt.AddResult(pre.SectionProperties.Name(2) = "SWOT分析")
         rt.AddResult(pre.SectionProperties.Name(3) = "ABC分析")
-        flagNaviArea = True
+        hasThreeSections = True
       End If
-      rt.AddResult(flagNaviArea)
+      rt.AddResult(hasThreeSections)
     Catch ex As Exception
       logger.Warn("QE03")
       rt.AddResult(False)

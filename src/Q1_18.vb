@@ -40,8 +40,8 @@ Public Class Q1_18
         Dim studyFolderPath As String = IO.Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
         Dim backupDataFolder As String = IO.Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
         Dim settingFileName As String = "settingBackup.xml"
-        Dim lastSettingFilePath As String = IO.Path.Combine(studyFolderPath, settingFileName)
-        Dim lastSettingFilePath1 As String = IO.Path.Combine(backupDataFolder, settingFileName)
+        Dim studySettingFilePath As String = IO.Path.Combine(studyFolderPath, settingFileName)
+        Dim backupSettingFilePath As String = IO.Path.Combine(backupDataFolder, settingFileName)
         Dim presen = _PowerPoint.App.ActivePresentation
         Dim settingFilePath = ""
         Dim slideNumber = findSlideNumber("中華四大料理")
@@ -73,21 +73,21 @@ Public Class Q1_18
         ' folder and replaces any older backup there. From then on, only the backup copy is read
         ' and written.
         If form.ExamEnd = False Then
-            If IO.File.Exists(lastSettingFilePath) = True Then
-                If IO.File.Exists(lastSettingFilePath1) = True Then
-                    IO.File.Delete(lastSettingFilePath1)
+            If IO.File.Exists(studySettingFilePath) = True Then
+                If IO.File.Exists(backupSettingFilePath) = True Then
+                    IO.File.Delete(backupSettingFilePath)
                 End If
-                IO.File.Copy(lastSettingFilePath, lastSettingFilePath1)
-                IO.File.Delete(lastSettingFilePath)
+                IO.File.Copy(studySettingFilePath, backupSettingFilePath)
+                IO.File.Delete(studySettingFilePath)
             End If
         End If
 
         ' After the exam ends, the study-folder file is used directly. Otherwise the backup-folder
         ' copy is used.
         If form.ExamEnd = True Then
-            settingFilePath = lastSettingFilePath
+            settingFilePath = studySettingFilePath
         Else
-            settingFilePath = lastSettingFilePath1
+            settingFilePath = backupSettingFilePath
         End If
 
         Dim xmld As Xml.XmlDocument
@@ -242,10 +242,10 @@ Public Class Q1_18
                     Next
                     ' Applied only when a Task5 node exists. An emptied Task5, as left by
                     ' AfterClose, applies only the Collate default.
-                    Dim pre = presen.PrintOptions
-                    If NumberOfCopies <> 0 Then pre.NumberOfCopies = NumberOfCopies
-                    If OutputType <> 0 Then pre.OutputType = CType(OutputType, Microsoft.Office.Interop.PowerPoint.PpPrintOutputType)
-                    pre.Collate = CType(Collate, Microsoft.Office.Core.MsoTriState)
+                    Dim printOpts = presen.PrintOptions
+                    If NumberOfCopies <> 0 Then printOpts.NumberOfCopies = NumberOfCopies
+                    If OutputType <> 0 Then printOpts.OutputType = CType(OutputType, Microsoft.Office.Interop.PowerPoint.PpPrintOutputType)
+                    printOpts.Collate = CType(Collate, Microsoft.Office.Core.MsoTriState)
                 End If
             End If
 
@@ -275,7 +275,7 @@ Public Class Q1_18
             Dim settingFileName As String = "settingBackup.xml"
             Dim studyFolderPath As String = IO.Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
             Dim backupDataFolder As String = IO.Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
-            Dim lastSettingFilePath1 As String = IO.Path.Combine(backupDataFolder, settingFileName)
+            Dim backupSettingFilePath As String = IO.Path.Combine(backupDataFolder, settingFileName)
 
             Dim xmld As Xml.XmlDocument
             xmld = New Xml.XmlDocument()
@@ -286,7 +286,7 @@ Public Class Q1_18
 
 
             ' No backup file yet: a fresh document is built that holds only Task5, with no Task1.
-            If IO.File.Exists(lastSettingFilePath1) = False Then
+            If IO.File.Exists(backupSettingFilePath) = False Then
                 If fomExam.ExamEnd = False Then
                     '採点終了じゃないとき設定ファイルがなかったときに保存する
 
@@ -327,7 +327,7 @@ Public Class Q1_18
             Else
                 If fomExam.ExamEnd = False Then
 
-                    xmld.LoadXml(My.Computer.FileSystem.ReadAllText(lastSettingFilePath1))
+                    xmld.LoadXml(My.Computer.FileSystem.ReadAllText(backupSettingFilePath))
                     xmlnode = xmld.SelectSingleNode("root")
                     xmlnodeExam = xmlnode.SelectSingleNode("Exam1_Project4")
                     If Not (IsNothing(xmlnodeExam)) Then
@@ -342,7 +342,7 @@ Public Class Q1_18
                         ' element from an earlier run would survive when the current value equals
                         ' its default and is skipped.
                         xmlnodeTaskSub.RemoveAll()
-                        xmld.Save(lastSettingFilePath1)
+                        xmld.Save(backupSettingFilePath)
                     Else
                         If IsNothing(xmlnodeExam) Then
                             If IsNothing(xmlnode) Then
@@ -355,7 +355,7 @@ Public Class Q1_18
                         xmlnodeExam.AppendChild(xmlnodeTaskSub)
                     End If
                     ' This is an intermediate save. The save below writes the appended values.
-                    xmld.Save(lastSettingFilePath1)
+                    xmld.Save(backupSettingFilePath)
 
                     If NumberOfCopies <> 0 Then
                         xmlnodeItem = xmld.CreateElement("NumberOfCopies")
@@ -383,15 +383,15 @@ Public Class Q1_18
                 If (IO.Directory.Exists(backupDataFolder) = False) Then
                     System.IO.Directory.CreateDirectory(backupDataFolder)
                 End If
-                xmld.Save(lastSettingFilePath1)
+                xmld.Save(backupSettingFilePath)
             End If
             ' This is the Result folder, not the study folder that BeforeProject reads.
             Dim studyResultFolderPath As String = IO.Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, "Result")
             Dim lastSettingFileName As String = "settingBackup.xml"
-            Dim lastSettingFilePath As String = IO.Path.Combine(studyResultFolderPath, lastSettingFileName)
+            Dim resultSettingFilePath As String = IO.Path.Combine(studyResultFolderPath, lastSettingFileName)
             If fomExam.ExamEnd = True Then
-                If IO.File.Exists(lastSettingFilePath) = True Then
-                    IO.File.Delete(lastSettingFilePath)
+                If IO.File.Exists(resultSettingFilePath) = True Then
+                    IO.File.Delete(resultSettingFilePath)
                 End If
             End If
         End If
@@ -408,7 +408,7 @@ Public Class Q1_18
             _App.CloseOffice(False)
             Dim backupDataFolder As String = IO.Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
             Dim settingFileName As String = "settingBackup.xml"
-            Dim lastSettingFilePath As String = IO.Path.Combine(backupDataFolder, settingFileName)
+            Dim backupSettingFilePath As String = IO.Path.Combine(backupDataFolder, settingFileName)
 
             Dim xmld As Xml.XmlDocument
             xmld = New Xml.XmlDocument()
@@ -416,8 +416,8 @@ Public Class Q1_18
             Dim xmlnodeExam As Xml.XmlNode = Nothing
             Dim xmlnodeTaskSub As Xml.XmlNode = Nothing
 
-            If IO.File.Exists(lastSettingFilePath) = True Then
-                xmld.LoadXml(My.Computer.FileSystem.ReadAllText(lastSettingFilePath))
+            If IO.File.Exists(backupSettingFilePath) = True Then
+                xmld.LoadXml(My.Computer.FileSystem.ReadAllText(backupSettingFilePath))
                 xmlnode = xmld.SelectSingleNode("root")
                 xmlnodeExam = xmlnode.SelectSingleNode("Exam1_Project4")
                 If Not (IsNothing(xmlnodeExam)) Then
@@ -425,7 +425,7 @@ Public Class Q1_18
                 End If
                 If Not IsNothing(xmlnodeTaskSub) Then
                     xmlnodeTaskSub.RemoveAll()
-                    xmld.Save(lastSettingFilePath)
+                    xmld.Save(backupSettingFilePath)
                 End If
             End If
         End If
@@ -448,8 +448,8 @@ Public Class Q1_18
                 Dim presen = _PowerPoint.App.ActivePresentation
                 Dim slide = presen.Slides(slideNumber)
                 Dim shapeCnt As Integer = 0
-                Dim bejingPageLeft As Single = 0F
-                Dim mapTop As Single = 0F
+                Dim beijingLeft As Single = 0F
+                Dim calloutBottom As Single = 0F
                 Dim slideHeight As Single = presen.PageSetup.SlideHeight
 
                 ' This pass runs first because the second pass needs Beijing's Left. Beijing
@@ -457,13 +457,13 @@ Public Class Q1_18
                 ' text alone, whatever their shape type.
                 For Each shape As Microsoft.Office.Interop.PowerPoint.Shape In slide.Shapes()
                     If shape.AutoShapeType = Microsoft.Office.Core.MsoAutoShapeType.msoShapeOval AndAlso shape.TextFrame.TextRange.Text = "北京料理" Then
-                        bejingPageLeft = shape.Left
+                        beijingLeft = shape.Left
                         ' Open interval: a stored 120.5 accepts tops strictly between 120.4995 and
                         ' 120.5005.
                         result.AddResult(beijingTop - 0.001 < shape.Top AndAlso shape.Top < beijingTop + 0.001)
                         shapeCnt += 1
                     ElseIf shape.AutoShapeType = Microsoft.Office.Core.MsoAutoShapeType.msoShapeCloudCallout AndAlso shape.TextFrame.TextRange.Text = "地域による違いを" & vbCr & "楽しもう！" Then
-                        mapTop = shape.Top + shape.Height
+                        calloutBottom = shape.Top + shape.Height
 
                     End If
                 Next
@@ -471,15 +471,15 @@ Public Class Q1_18
                     Select Case shape.TextFrame.TextRange.Text
                         Case "広東料理"
                             ' Left is compared exactly, with no tolerance.
-                            result.AddResult(shape.Left = bejingPageLeft)
+                            result.AddResult(shape.Left = beijingLeft)
                             result.AddResult(cantonTop - 0.001 < shape.Top AndAlso shape.Top < cantonTop + 0.001)
                             shapeCnt += 1
                         Case "上海料理"
-                            result.AddResult(shape.Left = bejingPageLeft)
+                            result.AddResult(shape.Left = beijingLeft)
                             result.AddResult(shanghaiTop - 0.001 < shape.Top AndAlso shape.Top < shanghaiTop + 0.001)
                             shapeCnt += 1
                         Case "四川料理"
-                            result.AddResult(shape.Left = bejingPageLeft)
+                            result.AddResult(shape.Left = beijingLeft)
                             result.AddResult(sichuanTop - 0.001 < shape.Top AndAlso shape.Top < sichuanTop + 0.001)
                             shapeCnt += 1
                         Case Else
@@ -488,8 +488,8 @@ Public Class Q1_18
                 ' A duplicate text raises the count past 4, and a missing shape leaves it below 4.
                 ' Either way this check fails.
                 result.AddResult(shapeCnt = 4)
-                ' mapTop stays 0 when no matching callout exists, so this check then fails.
-                result.AddResult(mapTop = slideHeight)
+                ' calloutBottom stays 0 when no matching callout exists, so this check then fails.
+                result.AddResult(calloutBottom = slideHeight)
             Else
                 result.AddResult(False)
             End If

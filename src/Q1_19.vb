@@ -46,12 +46,12 @@ Public Class Q1_19
                 ' Placeholder" (e.g. "Content Placeholder 3"). A shape name with no space makes
                 ' Substring throw, which fails the task.
                 For nShape = 1 To targetSlide.Shapes.Count
-                    Dim nameplate As String
+                    Dim baseName As String
                     Dim lastNamePos As Integer = 0
-                    nameplate = targetSlide.Shapes(nShape).Name
-                    lastNamePos = nameplate.LastIndexOf(" ")
-                    nameplate = nameplate.Substring(0, lastNamePos)
-                    If targetSlide.Shapes(nShape).Type = Microsoft.Office.Core.MsoShapeType.msoPlaceholder AndAlso nameplate = "Content Placeholder" Then
+                    baseName = targetSlide.Shapes(nShape).Name
+                    lastNamePos = baseName.LastIndexOf(" ")
+                    baseName = baseName.Substring(0, lastNamePos)
+                    If targetSlide.Shapes(nShape).Type = Microsoft.Office.Core.MsoShapeType.msoPlaceholder AndAlso baseName = "Content Placeholder" Then
                         targetChartPosition = nShape
                         targetChart = targetSlide.Shapes(targetChartPosition).Chart
                         nChart = nChart + 1
@@ -77,24 +77,24 @@ Public Class Q1_19
                         ' The chart part read is the one that the matched placeholder's frame links
                         ' to through the slide's relationships.
                         xmlDoc.LoadXml(My.Computer.FileSystem.ReadAllText(GetChartFile(path, targetSlideNumber, targetSlide.Shapes(targetChartPosition).Name, xmlNsMgr)))
-                        Dim idxnodes = xmlDoc.SelectNodes("/c:chartSpace/c:chart/c:plotArea/c:barChart/c:ser/c:tx/c:strRef/c:strCache", xmlNsMgr)
-                        Dim vdxnodes = xmlDoc.SelectNodes("/c:chartSpace/c:chart/c:plotArea/c:barChart/c:ser/c:cat/c:strRef/c:strCache", xmlNsMgr)
-                        Dim ddxnodes = xmlDoc.SelectNodes("/c:chartSpace/c:chart/c:plotArea/c:barChart/c:ser/c:val/c:numRef/c:numCache", xmlNsMgr)
+                        Dim seriesNameNodes = xmlDoc.SelectNodes("/c:chartSpace/c:chart/c:plotArea/c:barChart/c:ser/c:tx/c:strRef/c:strCache", xmlNsMgr)
+                        Dim categoryNodes = xmlDoc.SelectNodes("/c:chartSpace/c:chart/c:plotArea/c:barChart/c:ser/c:cat/c:strRef/c:strCache", xmlNsMgr)
+                        Dim valueNodes = xmlDoc.SelectNodes("/c:chartSpace/c:chart/c:plotArea/c:barChart/c:ser/c:val/c:numRef/c:numCache", xmlNsMgr)
                         ' Only the first series is checked. In strCache, child 0 is ptCount (val
                         ' "4") and children 1 to 4 are the category points.
-                        result.AddResult(idxnodes(0).InnerText = "人数")
-                        result.AddResult(vdxnodes(0).ChildNodes(0).Attributes(0).InnerText = "4")
-                        result.AddResult(vdxnodes(0).ChildNodes(1).InnerText = "2019年")
-                        result.AddResult(vdxnodes(0).ChildNodes(2).InnerText = "2020年")
-                        result.AddResult(vdxnodes(0).ChildNodes(3).InnerText = "2021年")
-                        result.AddResult(vdxnodes(0).ChildNodes(4).InnerText = "2022年")
+                        result.AddResult(seriesNameNodes(0).InnerText = "人数")
+                        result.AddResult(categoryNodes(0).ChildNodes(0).Attributes(0).InnerText = "4")
+                        result.AddResult(categoryNodes(0).ChildNodes(1).InnerText = "2019年")
+                        result.AddResult(categoryNodes(0).ChildNodes(2).InnerText = "2020年")
+                        result.AddResult(categoryNodes(0).ChildNodes(3).InnerText = "2021年")
+                        result.AddResult(categoryNodes(0).ChildNodes(4).InnerText = "2022年")
                         ' numCache is expected to start with formatCode, so ptCount is child 1 and
                         ' the four values are children 2 to 5.
-                        result.AddResult(ddxnodes(0).ChildNodes(1).Attributes(0).InnerText = "4")
-                        result.AddResult(ddxnodes(0).ChildNodes(2).InnerText = "690")
-                        result.AddResult(ddxnodes(0).ChildNodes(3).InnerText = "451")
-                        result.AddResult(ddxnodes(0).ChildNodes(4).InnerText = "574")
-                        result.AddResult(ddxnodes(0).ChildNodes(5).InnerText = "748")
+                        result.AddResult(valueNodes(0).ChildNodes(1).Attributes(0).InnerText = "4")
+                        result.AddResult(valueNodes(0).ChildNodes(2).InnerText = "690")
+                        result.AddResult(valueNodes(0).ChildNodes(3).InnerText = "451")
+                        result.AddResult(valueNodes(0).ChildNodes(4).InnerText = "574")
+                        result.AddResult(valueNodes(0).ChildNodes(5).InnerText = "748")
                     Else
                         result.AddResult(False)
                     End If

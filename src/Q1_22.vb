@@ -34,41 +34,41 @@ Public Class Q1_22
         _PowerPoint.App.CommandBars("Comments").Visible = False
         _PowerPoint.App.CommandBars("Custom Animation").Visible = False
 
-        Dim xmlPath = Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
-        Dim sourcePath = Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
+        Dim studyFolderPath = Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
+        Dim backupFolderPath = Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
         Dim filename = SETTING_FILE_NAME
         Dim pre = _PowerPoint.App.ActivePresentation
         Dim xmlFilePath As String = ""
         Dim formExam = My.Forms.fomExam
         ' The backup folder is only created while the exam is running. After the exam ends nothing
         ' here writes to it.
-        If Not formExam.ExamEnd AndAlso Not Directory.Exists(sourcePath) Then
-            Directory.CreateDirectory(sourcePath)
+        If Not formExam.ExamEnd AndAlso Not Directory.Exists(backupFolderPath) Then
+            Directory.CreateDirectory(backupFolderPath)
         End If
 
-        Dim xmlPath_result As String = Path.Combine(xmlPath, filename)
-        Dim xmlPath_kirikae As String = Path.Combine(sourcePath, filename)
+        Dim studySettingFilePath As String = Path.Combine(studyFolderPath, filename)
+        Dim xmlPath_kirikae As String = Path.Combine(backupFolderPath, filename)
         ' A settings file left in the study folder is moved into the backup folder. The old backup
         ' is deleted first because File.Copy without overwrite throws when the target exists. The
         ' source is then deleted, so the move happens only once.
-        If Not formExam.ExamEnd AndAlso File.Exists(xmlPath_result) Then
+        If Not formExam.ExamEnd AndAlso File.Exists(studySettingFilePath) Then
             If File.Exists(xmlPath_kirikae) Then
                 File.Delete(xmlPath_kirikae)
             End If
-            File.Copy(xmlPath_result, xmlPath_kirikae)
-            File.Delete(xmlPath_result)
+            File.Copy(studySettingFilePath, xmlPath_kirikae)
+            File.Delete(studySettingFilePath)
         End If
         ' After the exam ends, the study-folder file is read directly. Before that, the backup
         ' copy is read.
         If formExam.ExamEnd Then
-            xmlFilePath = xmlPath_result
+            xmlFilePath = studySettingFilePath
         Else
             xmlFilePath = xmlPath_kirikae
         End If
 
         Dim doc As New XmlDocument
-        Dim rootNode As XmlNode = Nothing
-        Dim clGroupNode As XmlNode = Nothing
+        Dim examNode As XmlNode = Nothing
+        Dim task5Node As XmlNode = Nothing
         ' The defaults 0, 0 and 1 match the values the writers leave out. A missing copy count or
         ' output type is left as PowerPoint has it, since 0 is no valid value. Example: a Task5
         ' holding only NumberOfCopies 4 gives 4 copies, the current output type and collate 1.
@@ -80,12 +80,12 @@ Public Class Q1_22
             doc.LoadXml(My.Computer.FileSystem.ReadAllText(xmlFilePath))
             ' The file must have a root element, or this chained lookup throws. A missing
             ' Exam1_Project4 or Task5 leaves the print settings untouched.
-            rootNode = doc.SelectSingleNode("root").SelectSingleNode("Exam1_Project4")
-            If Not IsNothing(rootNode) Then
-                clGroupNode = rootNode.SelectSingleNode("Task5")
+            examNode = doc.SelectSingleNode("root").SelectSingleNode("Exam1_Project4")
+            If Not IsNothing(examNode) Then
+                task5Node = examNode.SelectSingleNode("Task5")
             End If
-            If Not IsNothing(clGroupNode) Then
-                For Each clnode As XmlNode In clGroupNode
+            If Not IsNothing(task5Node) Then
+                For Each clnode As XmlNode In task5Node
                     Select Case clnode.LocalName
                         Case "NumberOfCopies"
                             ' InnerText is converted to Integer implicitly, so non-numeric text
@@ -126,26 +126,26 @@ Public Class Q1_22
         collate = pre.PrintOptions.Collate
 
         Dim filename = SETTING_FILE_NAME
-        Dim xmlPath = Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
-        Dim sourcePath = Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
-        Dim BackupxmlPath = Path.Combine(sourcePath, filename)
+        Dim studyFolderPath = Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
+        Dim backupFolderPath = Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
+        Dim BackupxmlPath = Path.Combine(backupFolderPath, filename)
         Dim doc As New XmlDocument
-        Dim petitionsNode As XmlNode
+        Dim docRootNode As XmlNode
         Dim flgCreateXml As Boolean = False
-        Dim rootNode As XmlNode = Nothing
-        Dim clGroupNode As XmlNode = Nothing
+        Dim examNode As XmlNode = Nothing
+        Dim task5Node As XmlNode = Nothing
         Dim formExam = My.Forms.fomExam
         ' With no backup file yet, a new document is built with a Shift_JIS declaration. Neither
         ' branch writes anything once the exam has ended.
         If Not File.Exists(BackupxmlPath) AndAlso Not formExam.ExamEnd Then
 
             doc.AppendChild(doc.CreateProcessingInstruction("xml", "version=""1.0"" encoding=""Shift_JIS"""))
-            petitionsNode = doc.CreateElement("root")
-            doc.AppendChild(petitionsNode)
-            rootNode = doc.CreateElement("Exam1_Project4")
-            petitionsNode.AppendChild(rootNode)
-            clGroupNode = doc.CreateElement("Task5")
-            rootNode.AppendChild(clGroupNode)
+            docRootNode = doc.CreateElement("root")
+            doc.AppendChild(docRootNode)
+            examNode = doc.CreateElement("Exam1_Project4")
+            docRootNode.AppendChild(examNode)
+            task5Node = doc.CreateElement("Task5")
+            examNode.AppendChild(task5Node)
             Dim clNode As XmlNode = Nothing
             Dim cltextNode As XmlText = Nothing
             ' Values equal to the defaults are not written, and the reader restores absent
@@ -154,19 +154,19 @@ Public Class Q1_22
             If numberOfCopies <> 0 Then
                 clNode = doc.CreateElement("NumberOfCopies")
                 cltextNode = doc.CreateTextNode(numberOfCopies)
-                clGroupNode.AppendChild(clNode)
+                task5Node.AppendChild(clNode)
                 clNode.AppendChild(cltextNode)
             End If
             If outputType <> 0 Then
                 clNode = doc.CreateElement("OutputType")
                 cltextNode = doc.CreateTextNode(outputType)
-                clGroupNode.AppendChild(clNode)
+                task5Node.AppendChild(clNode)
                 clNode.AppendChild(cltextNode)
             End If
             If collate <> 1 Then
                 clNode = doc.CreateElement("Collate")
                 cltextNode = doc.CreateTextNode(collate)
-                clGroupNode.AppendChild(clNode)
+                task5Node.AppendChild(clNode)
                 clNode.AppendChild(cltextNode)
             End If
             flgCreateXml = True
@@ -175,65 +175,65 @@ Public Class Q1_22
             ' An existing backup is rewritten in place. Only Task5 is emptied and refilled, so
             ' other groups under root are kept. The file must have a root element.
             doc.LoadXml(My.Computer.FileSystem.ReadAllText(BackupxmlPath))
-            petitionsNode = doc.SelectSingleNode("root")
-            rootNode = petitionsNode.SelectSingleNode("Exam1_Project4")
-            If Not IsNothing(rootNode) Then
-                clGroupNode = rootNode.SelectSingleNode("Task5")
+            docRootNode = doc.SelectSingleNode("root")
+            examNode = docRootNode.SelectSingleNode("Exam1_Project4")
+            If Not IsNothing(examNode) Then
+                task5Node = examNode.SelectSingleNode("Task5")
             End If
-            Dim petitionsChildNode = petitionsNode.ChildNodes
+            Dim docRootChildNodes = docRootNode.ChildNodes
             Dim clNode As XmlNode = Nothing
             Dim cltextNode As XmlText = Nothing
-            If Not IsNothing(clGroupNode) Then
+            If Not IsNothing(task5Node) Then
                 ' RemoveAll also drops the attributes of Task5. The saves here and just below
                 ' write the emptied group before the new values are added. The save near the end
                 ' of the method stores the new values.
-                clGroupNode.RemoveAll()
+                task5Node.RemoveAll()
                 doc.Save(BackupxmlPath)
             Else
-                If IsNothing(rootNode) Then
-                    If IsNothing(petitionsNode) Then
-                        doc.AppendChild(petitionsNode)
+                If IsNothing(examNode) Then
+                    If IsNothing(docRootNode) Then
+                        doc.AppendChild(docRootNode)
                     End If
-                    rootNode = doc.CreateElement("Exam1_Project4")
-                    petitionsNode.AppendChild(rootNode)
+                    examNode = doc.CreateElement("Exam1_Project4")
+                    docRootNode.AppendChild(examNode)
                 End If
-                clGroupNode = doc.CreateElement("Task5")
-                rootNode.AppendChild(clGroupNode)
+                task5Node = doc.CreateElement("Task5")
+                examNode.AppendChild(task5Node)
             End If
             doc.Save(BackupxmlPath)
             If numberOfCopies <> 0 Then
                 clNode = doc.CreateElement("NumberOfCopies")
                 cltextNode = doc.CreateTextNode(numberOfCopies)
-                clGroupNode.AppendChild(clNode)
+                task5Node.AppendChild(clNode)
                 clNode.AppendChild(cltextNode)
             End If
             If outputType <> 0 Then
                 clNode = doc.CreateElement("OutputType")
                 cltextNode = doc.CreateTextNode(outputType)
-                clGroupNode.AppendChild(clNode)
+                task5Node.AppendChild(clNode)
                 clNode.AppendChild(cltextNode)
             End If
             If collate <> 1 Then
                 clNode = doc.CreateElement("Collate")
                 cltextNode = doc.CreateTextNode(collate)
-                clGroupNode.AppendChild(clNode)
+                task5Node.AppendChild(clNode)
                 clNode.AppendChild(cltextNode)
             End If
             flgCreateXml = True
         End If
         ' The backup folder is recreated when missing, just before saving.
         If flgCreateXml Then
-            If Not Directory.Exists(sourcePath) Then
-                Directory.CreateDirectory(sourcePath)
+            If Not Directory.Exists(backupFolderPath) Then
+                Directory.CreateDirectory(backupFolderPath)
             End If
             doc.Save(BackupxmlPath)
         End If
 
         ' This path uses a Result folder, not the study folder read in BeforeProject. Its settings
         ' file is deleted only after the exam has ended.
-        Dim xmlPath_result As String = Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, "Result")
+        Dim resultFolderPath As String = Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, "Result")
         Dim fileName_result = SETTING_FILE_NAME
-        Dim filePath_result As String = Path.Combine(xmlPath_result, fileName_result)
+        Dim filePath_result As String = Path.Combine(resultFolderPath, fileName_result)
         If formExam.ExamEnd Then
             If File.Exists(filePath_result) Then
                 File.Delete(filePath_result)
@@ -245,32 +245,32 @@ Public Class Q1_22
     ''' </summary>
     Public Overrides Sub AfterClose()
         Dim filename = SETTING_FILE_NAME
-        Dim xmlPath = Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
-        Dim sourcePath = Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
-        Dim BackupxmlPath = Path.Combine(sourcePath, filename)
+        Dim studyFolderPath = Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
+        Dim backupFolderPath = Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
+        Dim BackupxmlPath = Path.Combine(backupFolderPath, filename)
         Dim doc As New XmlDocument
-        Dim rootNode As XmlNode = Nothing
-        Dim clGroupNode As XmlNode = Nothing
+        Dim examNode As XmlNode = Nothing
+        Dim task5Node As XmlNode = Nothing
         Dim formExam = My.Forms.fomExam
         ' Runs only for question 22 while the exam is running. Task5 in the backup is emptied, and
         ' BeforeProject later reads that as all three defaults. Other groups in the file stay.
         If File.Exists(BackupxmlPath) AndAlso _ExamQuest.QuestNo = 22 AndAlso Not formExam.ExamEnd Then
             doc.LoadXml(My.Computer.FileSystem.ReadAllText(BackupxmlPath))
-            Dim petitionsNode = doc.SelectSingleNode("root")
-            rootNode = petitionsNode.SelectSingleNode("Exam1_Project4")
-            If Not IsNothing(rootNode) Then
-                clGroupNode = rootNode.SelectSingleNode("Task5")
+            Dim docRootNode = doc.SelectSingleNode("root")
+            examNode = docRootNode.SelectSingleNode("Exam1_Project4")
+            If Not IsNothing(examNode) Then
+                task5Node = examNode.SelectSingleNode("Task5")
             End If
-            Dim petitionsChildNode = petitionsNode.ChildNodes
-            If Not IsNothing(clGroupNode) Then
-                clGroupNode.RemoveAll()
+            Dim docRootChildNodes = docRootNode.ChildNodes
+            If Not IsNothing(task5Node) Then
+                task5Node.RemoveAll()
                 doc.Save(BackupxmlPath)
             End If
             doc.Save(BackupxmlPath)
         End If
 
-        If Not Directory.Exists(sourcePath) Then
-            Directory.CreateDirectory(sourcePath)
+        If Not Directory.Exists(backupFolderPath) Then
+            Directory.CreateDirectory(backupFolderPath)
         End If
 
         ' Base close handling runs last, after the backup file is written.
@@ -300,96 +300,96 @@ Public Class Q1_22
             collate = pre.PrintOptions.Collate
 
             Dim filename = SETTING_FILE_NAME
-            Dim xmlPath = Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
-            Dim sourcePath = Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
-            Dim BackupxmlPath = Path.Combine(sourcePath, filename)
+            Dim studyFolderPath = Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
+            Dim backupFolderPath = Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
+            Dim BackupxmlPath = Path.Combine(backupFolderPath, filename)
             Dim doc As New XmlDocument
-            Dim petitionsNode As XmlNode
+            Dim docRootNode As XmlNode
             Dim flgCreateXml As Boolean = False
-            Dim rootNode As XmlNode = Nothing
-            Dim clGroupNode As XmlNode = Nothing
+            Dim examNode As XmlNode = Nothing
+            Dim task5Node As XmlNode = Nothing
             Dim formExam = My.Forms.fomExam
             ' This is the same save logic as AfterProject. Keep the two in step when changing the
             ' XML layout.
             If Not File.Exists(BackupxmlPath) AndAlso Not formExam.ExamEnd Then
 
                 doc.AppendChild(doc.CreateProcessingInstruction("xml", "version=""1.0"" encoding=""Shift_JIS"""))
-                petitionsNode = doc.CreateElement("root")
-                doc.AppendChild(petitionsNode)
-                rootNode = doc.CreateElement("Exam1_Project4")
-                petitionsNode.AppendChild(rootNode)
-                clGroupNode = doc.CreateElement("Task5")
-                rootNode.AppendChild(clGroupNode)
+                docRootNode = doc.CreateElement("root")
+                doc.AppendChild(docRootNode)
+                examNode = doc.CreateElement("Exam1_Project4")
+                docRootNode.AppendChild(examNode)
+                task5Node = doc.CreateElement("Task5")
+                examNode.AppendChild(task5Node)
                 Dim clNode As XmlNode = Nothing
                 Dim cltextNode As XmlText = Nothing
                 If numberOfCopies <> 0 Then
                     clNode = doc.CreateElement("NumberOfCopies")
                     cltextNode = doc.CreateTextNode(numberOfCopies)
-                    clGroupNode.AppendChild(clNode)
+                    task5Node.AppendChild(clNode)
                     clNode.AppendChild(cltextNode)
                 End If
                 If outputType <> 0 Then
                     clNode = doc.CreateElement("OutputType")
                     cltextNode = doc.CreateTextNode(outputType)
-                    clGroupNode.AppendChild(clNode)
+                    task5Node.AppendChild(clNode)
                     clNode.AppendChild(cltextNode)
                 End If
                 If collate <> 1 Then
                     clNode = doc.CreateElement("Collate")
                     cltextNode = doc.CreateTextNode(collate)
-                    clGroupNode.AppendChild(clNode)
+                    task5Node.AppendChild(clNode)
                     clNode.AppendChild(cltextNode)
                 End If
                 flgCreateXml = True
             ElseIf Not formExam.ExamEnd Then
 
                 doc.LoadXml(My.Computer.FileSystem.ReadAllText(BackupxmlPath))
-                petitionsNode = doc.SelectSingleNode("root")
-                rootNode = petitionsNode.SelectSingleNode("Exam1_Project4")
-                If Not IsNothing(rootNode) Then
-                    clGroupNode = rootNode.SelectSingleNode("Task5")
+                docRootNode = doc.SelectSingleNode("root")
+                examNode = docRootNode.SelectSingleNode("Exam1_Project4")
+                If Not IsNothing(examNode) Then
+                    task5Node = examNode.SelectSingleNode("Task5")
                 End If
-                Dim petitionsChildNode = petitionsNode.ChildNodes
+                Dim docRootChildNodes = docRootNode.ChildNodes
                 Dim clNode As XmlNode = Nothing
                 Dim cltextNode As XmlText = Nothing
-                If Not IsNothing(clGroupNode) Then
-                    clGroupNode.RemoveAll()
+                If Not IsNothing(task5Node) Then
+                    task5Node.RemoveAll()
                     doc.Save(BackupxmlPath)
                 Else
-                    If IsNothing(rootNode) Then
-                        If IsNothing(petitionsNode) Then
-                            doc.AppendChild(petitionsNode)
+                    If IsNothing(examNode) Then
+                        If IsNothing(docRootNode) Then
+                            doc.AppendChild(docRootNode)
                         End If
-                        rootNode = doc.CreateElement("Exam1_Project4")
-                        petitionsNode.AppendChild(rootNode)
+                        examNode = doc.CreateElement("Exam1_Project4")
+                        docRootNode.AppendChild(examNode)
                     End If
-                    clGroupNode = doc.CreateElement("Task5")
-                    rootNode.AppendChild(clGroupNode)
+                    task5Node = doc.CreateElement("Task5")
+                    examNode.AppendChild(task5Node)
                 End If
                 doc.Save(BackupxmlPath)
                 If numberOfCopies <> 0 Then
                     clNode = doc.CreateElement("NumberOfCopies")
                     cltextNode = doc.CreateTextNode(numberOfCopies)
-                    clGroupNode.AppendChild(clNode)
+                    task5Node.AppendChild(clNode)
                     clNode.AppendChild(cltextNode)
                 End If
                 If outputType <> 0 Then
                     clNode = doc.CreateElement("OutputType")
                     cltextNode = doc.CreateTextNode(outputType)
-                    clGroupNode.AppendChild(clNode)
+                    task5Node.AppendChild(clNode)
                     clNode.AppendChild(cltextNode)
                 End If
                 If collate <> 1 Then
                     clNode = doc.CreateElement("Collate")
                     cltextNode = doc.CreateTextNode(collate)
-                    clGroupNode.AppendChild(clNode)
+                    task5Node.AppendChild(clNode)
                     clNode.AppendChild(cltextNode)
                 End If
                 flgCreateXml = True
             End If
             If flgCreateXml Then
-                If Not Directory.Exists(sourcePath) Then
-                    Directory.CreateDirectory(sourcePath)
+                If Not Directory.Exists(backupFolderPath) Then
+                    Directory.CreateDirectory(backupFolderPath)
                 End If
                 doc.Save(BackupxmlPath)
             End If

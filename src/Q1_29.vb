@@ -18,7 +18,7 @@ Public Class Q1_29
             Dim pptApp = _PowerPoint.App
             Dim activePptPresentation = pptApp.ActivePresentation
             Dim slideMaster As PowerPoint.Master = activePptPresentation.SlideMaster
-            Dim headphCnt As Integer = 0
+            Dim placeholderCnt As Integer = 0
             For Each shape As PowerPoint.Shape In slideMaster.Shapes
                 If slideMaster.Name = "SlideMaster" Then
                     ' The shape whose whole text is "‹#›" must use 18 pt; "Date Placeholder 3"
@@ -41,14 +41,14 @@ Public Class Q1_29
                             ' Every placeholder on the master must be something other than a
                             ' footer.
                             ret.AddResult(slideMaster.Shapes(k).PlaceholderFormat.Type <> PowerPoint.PpPlaceholderType.ppPlaceholderFooter)
-                            headphCnt += 1
+                            placeholderCnt += 1
                         End If
                     Next
                     Exit For
                 End If
             Next
             ' Exactly four placeholders are expected on the master.
-            ret.AddResult(headphCnt = 2 * 2)
+            ret.AddResult(placeholderCnt = 2 * 2)
 
         Catch ex As Exception
             logger.Warn("QE03")

@@ -19,11 +19,11 @@ Public Class Q1_33
             '必要なファイルをコピー
             Const fileName = "レッスン詳細.docx"
             Dim docDir As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
-            Dim docFilePath As String = clsMosBase.GetResourcesFolderPath(1)
+            Dim resourceFolder As String = clsMosBase.GetResourcesFolderPath(1)
 
             Dim pptFilePath As String = IO.Path.Combine(docDir, fileName)
             ' Overwrite is on so a repeated setup doesn't throw on an existing copy.
-            File.Copy(Path.Combine(docFilePath, fileName), pptFilePath, True)
+            File.Copy(Path.Combine(resourceFolder, fileName), pptFilePath, True)
         End If
     End Sub
 
