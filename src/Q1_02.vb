@@ -20,9 +20,7 @@ Public Class Q1_02
             Dim sStudyFolder As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory),
                                           clsMos._StudyDocumentsFolderName,
                                           clsMos._StudyFolderName)
-            Dim sFilenameT As String = Path.Combine(clsMosBase.GetResourcesFolderPath(1), "製菓コース.pptx")
-            Dim sFilename As String = Path.Combine(sStudyFolder, "製菓コース.pptx")
-            File.Copy(sFilenameT, sFilename, True)
+            File.Copy(Path.Combine(clsMosBase.GetResourcesFolderPath(1), "製菓コース.pptx"), Path.Combine(sStudyFolder, "製菓コース.pptx"), True)
         End If
     End Sub
 
@@ -38,8 +36,7 @@ Public Class Q1_02
             Dim sStudyFolder As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory),
                                           clsMos._StudyDocumentsFolderName,
                                           clsMos._StudyFolderName)
-            Dim sFilename As String = Path.Combine(sStudyFolder, "製菓コース.pptx")
-            File.Delete(sFilename)
+            File.Delete(Path.Combine(sStudyFolder, "製菓コース.pptx"))
         End If
     End Sub
     Protected Overrides Function Mark() As Boolean

@@ -76,8 +76,7 @@ Public Class Q1_07
             logger.Info("QE01_3")
             If GraphCnt = 2 Then  '#Disable Warning BC42016 ' 暗黙的な変換
                 Dim doc As New XmlDocument
-                Dim nt As XmlNameTable = doc.NameTable
-                Dim nsmanager As New XmlNamespaceManager(nt)
+                Dim nsmanager As New XmlNamespaceManager(doc.NameTable)
 
                 ' 利用する名前空間を設定する
                 clsXml.AddNamespace(nsmanager)
@@ -158,8 +157,7 @@ Public Class Q1_07
                         Dim SectionZm As XmlNode = graphicFrameNode.SelectSingleNode("a:graphic/a:graphicData", nsmanager)
                         Dim graphicFrame_cNvPr As XmlNode = graphicFrameNode.SelectSingleNode("p:nvGraphicFramePr/p:cNvPr", nsmanager)
                         If SectionZm.FirstChild.Name = "psez:sectionZm" Then
-                            Dim SectionZmChildsList As XmlNodeList = SectionZm.FirstChild.ChildNodes
-                            For Each childNode As XmlNode In SectionZmChildsList
+                            For Each childNode As XmlNode In SectionZm.FirstChild.ChildNodes
                                 If childNode.Name.ToString = "psez:sectionZmObj" Then
                                     ' These identifiers decide whether a frame fills the 1st or
                                     ' the 2nd edge set. A frame matching neither is not placed or

@@ -16,18 +16,13 @@ Inherits Q1Base
       Dim num1 As Integer = findSlideNumber("導入スケジュール")
       Dim num2 As Integer = findSlideNumber("富士人材派遣株式会社様導入スケジュール")
       Dim flagCheck As Integer = 0
-      Dim fromSec1 As Integer
-      Dim fromSec2 As Integer
 
       ' If either title is missing or the slides are not adjacent, flagCheck stays 0 and the final
       ' check fails.
       If num1 > 0 Then
         If num1 = num2 - 1 Then
 
-          fromSec1 = pre.Slides(num1).sectionIndex
-          fromSec2 = pre.Slides(num2).sectionIndex
-
-          rt.AddResult(fromSec1 = fromSec2)
+          rt.AddResult(pre.Slides(num1).sectionIndex = pre.Slides(num2).sectionIndex)
           rt.AddResult(num1 = 12)
           rt.AddResult(num2 = 13)
           rt.AddResult(pre.Slides(num1).Layout = pre.Slides(num2).Layout)

@@ -68,10 +68,9 @@ Inherits Q1Base
             ' matching table has been seen.
             rt.AddResult(flagTitleTable = 1)
             If shape.HasTable = -1 Then
-              Dim styleTable As PowerPoint.Table = shape.Table
               ' The style is matched by its display name, so the text must be exact, including the
               ' space before the parenthesis.
-              rt.AddResult(styleTable.Style.Name = "スタイル (淡色) 3")
+              rt.AddResult(shape.Table.Style.Name = "スタイル (淡色) 3")
             End If
           End If
         Next

@@ -387,8 +387,7 @@ Public Class Q1_18
             End If
             ' This is the Result folder, not the study folder that BeforeProject reads.
             Dim studyResultFolderPath As String = IO.Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, "Result")
-            Dim lastSettingFileName As String = "settingBackup.xml"
-            Dim resultSettingFilePath As String = IO.Path.Combine(studyResultFolderPath, lastSettingFileName)
+            Dim resultSettingFilePath As String = IO.Path.Combine(studyResultFolderPath, "settingBackup.xml")
             If fomExam.ExamEnd = True Then
                 If IO.File.Exists(resultSettingFilePath) = True Then
                     IO.File.Delete(resultSettingFilePath)
@@ -407,8 +406,7 @@ Public Class Q1_18
             Dim studyFolderPath As String = IO.Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
             _App.CloseOffice(False)
             Dim backupDataFolder As String = IO.Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
-            Dim settingFileName As String = "settingBackup.xml"
-            Dim backupSettingFilePath As String = IO.Path.Combine(backupDataFolder, settingFileName)
+            Dim backupSettingFilePath As String = IO.Path.Combine(backupDataFolder, "settingBackup.xml")
 
             Dim xmld As Xml.XmlDocument
             xmld = New Xml.XmlDocument()

@@ -68,8 +68,7 @@ Public Class Q1_19
                 result.AddResult(targetChart.HasLegend = False)
                 If targetChart.ChartType = Microsoft.Office.Core.XlChartType.xlColumnClustered Then
                     Dim xmlDoc = New XmlDocument()
-                    Dim nametable As XmlNameTable = xmlDoc.NameTable
-                    Dim xmlNsMgr As XmlNamespaceManager = New XmlNamespaceManager(nametable)
+                    Dim xmlNsMgr As XmlNamespaceManager = New XmlNamespaceManager(xmlDoc.NameTable)
                     clsXml.AddNamespace(xmlNsMgr)
                     ' An empty path means the package was not extracted, which fails the task.
                     path = clsPowerPointQuest.WritePowerPointXML(_PowerPoint.App)

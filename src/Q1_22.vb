@@ -125,10 +125,9 @@ Public Class Q1_22
         outputType = pre.PrintOptions.OutputType
         collate = pre.PrintOptions.Collate
 
-        Dim filename = SETTING_FILE_NAME
         Dim studyFolderPath = Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
         Dim backupFolderPath = Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
-        Dim BackupxmlPath = Path.Combine(backupFolderPath, filename)
+        Dim BackupxmlPath = Path.Combine(backupFolderPath, SETTING_FILE_NAME)
         Dim doc As New XmlDocument
         Dim docRootNode As XmlNode
         Dim flgCreateXml As Boolean = False
@@ -232,8 +231,7 @@ Public Class Q1_22
         ' This path uses a Result folder, not the study folder read in BeforeProject. Its settings
         ' file is deleted only after the exam has ended.
         Dim resultFolderPath As String = Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, "Result")
-        Dim fileName_result = SETTING_FILE_NAME
-        Dim filePath_result As String = Path.Combine(resultFolderPath, fileName_result)
+        Dim filePath_result As String = Path.Combine(resultFolderPath, SETTING_FILE_NAME)
         If formExam.ExamEnd Then
             If File.Exists(filePath_result) Then
                 File.Delete(filePath_result)
@@ -244,10 +242,9 @@ Public Class Q1_22
     ''' 問題終了時処理
     ''' </summary>
     Public Overrides Sub AfterClose()
-        Dim filename = SETTING_FILE_NAME
         Dim studyFolderPath = Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
         Dim backupFolderPath = Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
-        Dim BackupxmlPath = Path.Combine(backupFolderPath, filename)
+        Dim BackupxmlPath = Path.Combine(backupFolderPath, SETTING_FILE_NAME)
         Dim doc As New XmlDocument
         Dim examNode As XmlNode = Nothing
         Dim task5Node As XmlNode = Nothing
@@ -299,10 +296,9 @@ Public Class Q1_22
             outputType = pre.PrintOptions.OutputType
             collate = pre.PrintOptions.Collate
 
-            Dim filename = SETTING_FILE_NAME
             Dim studyFolderPath = Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
             Dim backupFolderPath = Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
-            Dim BackupxmlPath = Path.Combine(backupFolderPath, filename)
+            Dim BackupxmlPath = Path.Combine(backupFolderPath, SETTING_FILE_NAME)
             Dim doc As New XmlDocument
             Dim docRootNode As XmlNode
             Dim flgCreateXml As Boolean = False

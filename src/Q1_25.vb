@@ -12,8 +12,7 @@ Public Class Q1_25
 
         logger.Info("QE01")
         Try
-            Dim pptApp = _PowerPoint.App
-            Dim activePptPresentation = pptApp.ActivePresentation
+            Dim activePptPresentation = _PowerPoint.App.ActivePresentation
             Dim slideNumber As Integer
             Dim slide As PowerPoint.Slide
 

@@ -11,15 +11,13 @@ Public Class Q1_26
 
         logger.Info("QE01")
         Try
-            Dim pptApp = _PowerPoint.App
-            Dim activePptPresentation = pptApp.ActivePresentation
+            Dim activePptPresentation = _PowerPoint.App.ActivePresentation
             Dim slideNumber As Integer = findSlideNumber("歯ぐきのチェック")
             If slideNumber > 0 Then
                 Dim slide As PowerPoint.Slide = activePptPresentation.Slides(slideNumber)
-                Dim countOfShape As Integer = slide.Shapes.Count
                 ' Every shape named "Graphic 5" is checked. A slide with no such shape adds no
                 ' result.
-                For idx = 1 To countOfShape
+                For idx = 1 To slide.Shapes.Count
                     Dim shape As PowerPoint.Shape = slide.Shapes(idx)
                     If shape.Name = "Graphic 5" Then
                         ret.AddResult(shape.Fill.ForeColor.RGB = 14473458)

@@ -15,9 +15,7 @@ Public Class Q1_29
 
         logger.Info("QE01")
         Try
-            Dim pptApp = _PowerPoint.App
-            Dim activePptPresentation = pptApp.ActivePresentation
-            Dim slideMaster As PowerPoint.Master = activePptPresentation.SlideMaster
+            Dim slideMaster As PowerPoint.Master = _PowerPoint.App.ActivePresentation.SlideMaster
             Dim placeholderCnt As Integer = 0
             For Each shape As PowerPoint.Shape In slideMaster.Shapes
                 If slideMaster.Name = "SlideMaster" Then

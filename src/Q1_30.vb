@@ -52,8 +52,7 @@ Public Class Q1_30
 
         logger.Info("QE01")
         Try
-            Dim pptApp = _PowerPoint.App
-            Dim activePptPresentation = pptApp.ActivePresentation
+            Dim activePptPresentation = _PowerPoint.App.ActivePresentation
             Dim slideNumber As Integer = findSlideNumber("クリスマスリースを作ろう")
             ' Set only when a media shape named "music" is found, so a missing shape fails the
             ' task.

@@ -15,19 +15,16 @@ Public Class Q1_31
 
         logger.Info("QE01")
         Try
-            Dim pptApp = _PowerPoint.App
-            Dim activePptPresentation = pptApp.ActivePresentation
+            Dim activePptPresentation = _PowerPoint.App.ActivePresentation
             Dim slideNumber As Integer = findSlideNumber("クリスマスを彩るリース作り")
             If slideNumber > 0 Then
                 Dim slide As PowerPoint.Slide = activePptPresentation.Slides(slideNumber)
-                Dim countOfShape As Integer = slide.Shapes.Count
-                For idx = 1 To countOfShape
+                For idx = 1 To slide.Shapes.Count
                     Dim shape As PowerPoint.Shape = slide.Shapes(idx)
                     If shape.Name = "テキスト ボックス 2" Then
-                        Dim lenText As Integer = shape.TextFrame.TextRange.Text.Length
                         ' Both checks are added once per character, so a 10-character box adds 20
                         ' results. An empty box adds none.
-                        For idx2 = 1 To lenText
+                        For idx2 = 1 To shape.TextFrame.TextRange.Text.Length
                             ' Height is in points: 228.18898 pt is about 8.05 cm. The comparison
                             ' is exact, so the size must match to the last digit.
                             ret.AddResult(shape.Height = 228.18898F)

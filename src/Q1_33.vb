@@ -21,9 +21,8 @@ Public Class Q1_33
             Dim docDir As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
             Dim resourceFolder As String = clsMosBase.GetResourcesFolderPath(1)
 
-            Dim pptFilePath As String = IO.Path.Combine(docDir, fileName)
             ' Overwrite is on so a repeated setup doesn't throw on an existing copy.
-            File.Copy(Path.Combine(resourceFolder, fileName), pptFilePath, True)
+            File.Copy(Path.Combine(resourceFolder, fileName), Path.Combine(docDir, fileName), True)
         End If
     End Sub
 
@@ -51,10 +50,8 @@ Public Class Q1_33
                     findSlideNumber("体験レッスン詳細") = 4 AndAlso
                     findSlideNumber("オンライン講習の申込方法") = 5 Then
 
-                Dim pptName As PowerPoint.Presentation = _PowerPoint.App.ActivePresentation
-
                 '元々のスライド３枚＋Wordで作ったスライドの合計枚数
-                result.AddResult(pptName.Slides.Count = 5)
+                result.AddResult(_PowerPoint.App.ActivePresentation.Slides.Count = 5)
             Else
                 result.AddResult(False)
             End If

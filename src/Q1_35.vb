@@ -15,24 +15,20 @@ Public Class Q1_35
             'スライドマスタに適用するテーマが「青」であることを確認
 
             Dim document As New Xml.XmlDocument()
-            Dim nameTable = document.NameTable
-            Dim namespaceManager = New Xml.XmlNamespaceManager(nameTable)
+            Dim namespaceManager = New Xml.XmlNamespaceManager(document.NameTable)
             clsXml.AddNamespace(namespaceManager)
 
-            Dim pptApp As PowerPoint.Application = _PowerPoint.App
             ' Writes the presentation's XML parts to a folder, which the Finally block deletes on
             ' every path.
-            xmlCacheFolder = clsPowerPointQuest.WritePowerPointXML(pptApp)
+            xmlCacheFolder = clsPowerPointQuest.WritePowerPointXML(_PowerPoint.App)
 
-            Dim themeXml1 As String = My.Computer.FileSystem.ReadAllText(IO.Path.Combine(xmlCacheFolder, "ppt\theme\theme1.xml"))
-            document.LoadXml(themeXml1)
+            document.LoadXml(My.Computer.FileSystem.ReadAllText(IO.Path.Combine(xmlCacheFolder, "ppt\theme\theme1.xml")))
             'テーマのカラーを確認
             Dim color = document.SelectSingleNode("//a:theme", namespaceManager).SelectSingleNode("./a:themeElements/a:clrScheme", namespaceManager)
             ' If clrScheme is missing, the access throws and the question fails.
             result.AddResult(color.Attributes("name").Value = "青")
 
-            Dim pptNew = _PowerPoint.App.ActivePresentation
-            result.AddResult(pptNew.Final)
+            result.AddResult(_PowerPoint.App.ActivePresentation.Final)
         Catch ex As Exception
             result.AddResult(False)
         Finally
