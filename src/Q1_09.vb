@@ -16,10 +16,10 @@ Inherits Q1Base
       ' Both titles must sit at slides 9 and 10 before any slide is inspected.
       If num1 = 9 AndAlso num2 = 10 Then
         For Each slide As PowerPoint.Slide In pre.Slides
-          ' Every slide is checked. The two named slides must be hidden (-1 is msoTrue), and all
+          ' Every slide is checked. The two named slides must be hidden, and all
           ' others must be visible.
           If slide.SlideNumber = num1 OrElse slide.SlideNumber = num2 Then
-            rt.AddResult(slide.SlideShowTransition.Hidden = -1)
+            rt.AddResult(slide.SlideShowTransition.Hidden = Office.MsoTriState.msoTrue)
           Else
             rt.AddResult(slide.SlideShowTransition.Hidden = Office.MsoTriState.msoFalse)
           End If

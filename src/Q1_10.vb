@@ -32,7 +32,7 @@ Inherits Q1Base
             ' Layout and color are compared by their display names, so the text must match
             ' exactly.
             If shape.Type = Office.MsoShapeType.msoSmartArt Then
-              If shape.HasSmartArt = -1 Then
+              If shape.HasSmartArt = Office.MsoTriState.msoTrue Then
                 rt.AddResult(shape.SmartArt.Layout.Name = "基本ステップ")
                 rt.AddResult(shape.SmartArt.Color.Name = "カラフル - 全アクセント")
 

@@ -17,9 +17,9 @@ Inherits Q1Base
         Dim slide As PowerPoint.Slide = App.ActivePresentation.Slides(i)
         Dim flagTitleTable As Integer = 0
         For Each shape As PowerPoint.Shape In slide.Shapes
-          ' HasTable is a tri-state value, and -1 is msoTrue. Every table on the slide is checked,
+          ' HasTable is a tri-state value. Every table on the slide is checked,
           ' and a slide with no table records nothing in this loop.
-          If shape.HasTable = -1 Then
+          If shape.HasTable = Office.MsoTriState.msoTrue Then
             Dim myTable As PowerPoint.Table = shape.Table
             rt.AddResult(myTable.Columns.Count = 2)
             rt.AddResult(myTable.Rows.Count = 4)
@@ -67,7 +67,7 @@ Inherits Q1Base
             ' The counter covers all tables on the slide. It equals 1 only while exactly one fully
             ' matching table has been seen.
             rt.AddResult(flagTitleTable = 1)
-            If shape.HasTable = -1 Then
+            If shape.HasTable = Office.MsoTriState.msoTrue Then
               ' The style is matched by its display name, so the text must be exact, including the
               ' space before the parenthesis.
               rt.AddResult(shape.Table.Style.Name = "スタイル (淡色) 3")

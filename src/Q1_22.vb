@@ -286,7 +286,7 @@ Public Class Q1_22
             ' Expected values are 4 copies, output type 2 and collate 0 (msoFalse, not collated).
             result.AddResult(pre.PrintOptions.NumberOfCopies = 4)
             result.AddResult(pre.PrintOptions.OutputType = 2)
-            result.AddResult(pre.PrintOptions.Collate = 0)
+            result.AddResult(pre.PrintOptions.Collate = Microsoft.Office.Core.MsoTriState.msoFalse)
 
             ' Values are read again for saving. The checks above are already recorded.
             Dim numberOfCopies As Integer = 0
