@@ -14,8 +14,8 @@ Public Class Q1Base
     End Sub
 
     ''' <summary>
-    ''' Q1_01 overrides this without calling MyBase, so for that quest these two bars are not
-    ''' hidden.
+    ''' Q1_01, Q1_02, Q1_18, Q1_22, Q1_30 and Q1_33 override this without calling MyBase, so these
+    ''' bars are not hidden here for them (Q1_22 and Q1_33 hide "Comments" themselves).
     ''' </summary>
     Public Overrides Sub BeforeProject(ByVal isTask As Boolean)
 

@@ -152,7 +152,7 @@ Public Class Q1_07
                     ' pic　をセクションズームに置き換えた場合を想定してる
                     For Each graphicFrameNode As XmlNode In doc.SelectNodes("//p:graphicFrame", nsmanager)
                         Dim graphicFrameChildList As XmlNodeList = graphicFrameNode.FirstChild.ChildNodes
-                        ' SelectSingleNode returns Nothing when the path is absent. The next line
+                        ' SelectSingleNode returns Nothing when the path is absent. The If below
                         ' then throws and the catch scores False.
                         Dim SectionZm As XmlNode = graphicFrameNode.SelectSingleNode("a:graphic/a:graphicData", nsmanager)
                         Dim graphicFrame_cNvPr As XmlNode = graphicFrameNode.SelectSingleNode("p:nvGraphicFramePr/p:cNvPr", nsmanager)

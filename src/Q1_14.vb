@@ -12,7 +12,7 @@ Inherits Q1Base
       Dim i As Integer = 3
       If i > 0 Then
 
-        'テキスト ボックスに設定された箇条書き
+        'コンテンツ プレースホルダーに設定された箇条書き
         Dim slide As PowerPoint.Slide = App.ActivePresentation.Slides(i)
         Dim flagText As Boolean = False
         For Each shape As PowerPoint.Shape In slide.Shapes

@@ -456,8 +456,8 @@ Public Class Q1_18
                 For Each shape As Microsoft.Office.Interop.PowerPoint.Shape In slide.Shapes()
                     If shape.AutoShapeType = Microsoft.Office.Core.MsoAutoShapeType.msoShapeOval AndAlso shape.TextFrame.TextRange.Text = "北京料理" Then
                         beijingLeft = shape.Left
-                        ' Open interval: a stored 120.5 accepts tops strictly between 120.4995 and
-                        ' 120.5005.
+                        ' Open interval: a stored 120.5 accepts tops strictly between 120.499 and
+                        ' 120.501.
                         result.AddResult(beijingTop - 0.001 < shape.Top AndAlso shape.Top < beijingTop + 0.001)
                         shapeCnt += 1
                     ElseIf shape.AutoShapeType = Microsoft.Office.Core.MsoAutoShapeType.msoShapeCloudCallout AndAlso shape.TextFrame.TextRange.Text = "地域による違いを" & vbCr & "楽しもう！" Then

@@ -33,8 +33,8 @@ Public Class Q1_28
                                 ' stays 0.
                                 If ret.IsRight Then
                                     ret.AddResult(CInt(shape.Chart.ChartStyle) = 267)
-                                    ' CInt rounds half to even, so widths from just above 594.5 up
-                                    ' to 595.5 pass.
+                                    ' CInt rounds half to even, so widths strictly between 594.5 and
+                                    ' 595.5 pass (594.5 → 594, 595.5 → 596).
                                     ret.AddResult(CInt(shape.Width) = 595)
                                     chartNum += 1
                                     Exit For

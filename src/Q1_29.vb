@@ -7,8 +7,8 @@ Public Class Q1_29
     Private logger As log4net.ILog = log4net.LogManager.GetLogger("LQ129")
 
     ''' <summary>
-    ''' Checks master font sizes and placeholder types. All checks run only when the master's name
-    ''' is "SlideMaster".
+    ''' Checks master font sizes and placeholder types. These checks run only when the master's name
+    ''' is "SlideMaster"; otherwise only the placeholder count (then 0) is recorded, and it fails.
     ''' </summary>
     Protected Overrides Function Mark() As Boolean
         Dim ret As New clsResult()
