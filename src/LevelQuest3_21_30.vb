@@ -15,7 +15,7 @@ Public Class Q3_28
 			If slideNo > 0 Then
 				Dim slide As PowerPoint.Slide = _PowerPoint.App.ActivePresentation.Slides(slideNo)
 				Dim shapeCount As Integer = 0
-				Dim posterframeFind As Boolean = False
+				Dim mediaFound As Boolean = False
 				For Each item As PowerPoint.Shape In slide.Shapes
 					If item.Type = Core.MsoShapeType.msoMedia Then
 						' PlayOnEntry and RewindMovie are compared with True, while
@@ -34,7 +34,7 @@ Public Class Q3_28
 				myResult.AddResult(shapeCount = 1)
 				For Each item As PowerPoint.Shape In slide.Shapes
 					If item.Type = Core.MsoShapeType.msoMedia Then
-						posterframeFind = True
+						mediaFound = True
 						' The slide is exported to XML only while IsRight is still true, so a
 						' failed playback check skips the export.
 						If myResult.IsRight Then
@@ -62,7 +62,7 @@ Public Class Q3_28
 						End If
 					End If
 				Next
-				myResult.AddResult(posterframeFind)
+				myResult.AddResult(mediaFound)
 			Else
 				myResult.AddResult(False)
 			End If
@@ -131,19 +131,19 @@ Public Class Q3_26
 			If slideNo > 0 Then
 				Dim sld As PowerPoint.Slide = _PowerPoint.App.ActivePresentation.Slides(slideNo)
 				Dim shp As PowerPoint.Shape = Nothing
-				Dim shapeCount As Boolean = False
+				Dim secondShapeFound As Boolean = False
 				For index As Integer = 1 To sld.Shapes.Count Step 1
 					shp = sld.Shapes(index)
 					' Only the second shape in the slide's Shapes collection is graded; a
-					' slide with fewer than two shapes leaves shapeCount False.
+					' slide with fewer than two shapes leaves secondShapeFound False.
 					If index = 2 Then
 						myResult.AddResult(shp.TextFrame2.Column.Number = 2)
 						myResult.AddResult(shp.TextFrame2.Column.Spacing = 28.346457F)
 						myResult.AddResult(shp.TextFrame2.TextRange.ParagraphFormat.SpaceWithin = -2147483648)
-						shapeCount = True
+						secondShapeFound = True
 					End If
 				Next
-				myResult.AddResult(shapeCount)
+				myResult.AddResult(secondShapeFound)
 			Else
 				myResult.AddResult(False)
 			End If
@@ -253,7 +253,7 @@ Public Class Q3_23
 		Try
 			Dim slideNo As Integer = 1
 			Dim fileExtension As String = ""
-			Dim posterframeFind As Boolean = False
+			Dim imageFound As Boolean = False
 			Dim Slide1 As PowerPoint.Slide
 			If slideNo > 0 Then
 				Slide1 = _PowerPoint.App.ActivePresentation.Slides(slideNo)
@@ -306,7 +306,7 @@ Public Class Q3_23
 										' In DrawingML, amt is in thousandths of a percent, so
 										' "40000" means the picture keeps 40% alpha.
 										myResult.AddResult(alpha.Attributes("amt").Value = "40000")
-										posterframeFind = True
+										imageFound = True
 									End If
 								End If
 							End If
@@ -320,7 +320,7 @@ Public Class Q3_23
 						If imageName.Length > 0 Then
 							fileExtension = IO.Path.GetExtension(imageName)
 						End If
-						myResult.AddResult(posterframeFind)
+						myResult.AddResult(imageFound)
 						' Both ".jpg" and ".jpeg" are accepted as the background picture's
 						' extension.
 						myResult.AddResult(fileExtension = ".jpg" Or fileExtension = ".jpeg")
@@ -378,7 +378,7 @@ Public Class Q3_22
 		' The PDF backup and cleanup only run for question numbers 17 to 22 inclusive.
 		If _ExamQuest.QuestNo >= 17 And _ExamQuest.QuestNo <= 22 Then
 			Dim pdfFile As String = IO.Path.Combine(StudyDocumentsLib, "中堅社員研修.pdf")
-			Dim pdfFileAnser As String = IO.Path.Combine(ansDocumentsLib, "中堅社員研修.pdf")
+			Dim pdfFileAnswer As String = IO.Path.Combine(ansDocumentsLib, "中堅社員研修.pdf")
 			With fomExam
 				' While the exam is still running, the learner's PDF is moved into the backup
 				' folder so it survives to the next question.
@@ -386,20 +386,20 @@ Public Class Q3_22
 					If IO.File.Exists(pdfFile) Then
 						' The old backup is deleted first because File.Copy below does not
 						' overwrite.
-						If IO.File.Exists(pdfFileAnser) Then
-							IO.File.Delete(pdfFileAnser)
+						If IO.File.Exists(pdfFileAnswer) Then
+							IO.File.Delete(pdfFileAnswer)
 						End If
-						IO.File.Copy(pdfFile, pdfFileAnser)
+						IO.File.Copy(pdfFile, pdfFileAnswer)
 						IO.File.Delete(pdfFile)
 					End If
 				End If
 				Dim resultFolder As String = IO.Path.Combine(System.Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, "Result")
 				Dim settingfile As String = "settingBackup.xml"
-				Dim backupFolder As String = IO.Path.Combine(resultFolder, settingfile)
+				Dim settingFilePath As String = IO.Path.Combine(resultFolder, settingfile)
 				' The setting backup is removed only once the exam has ended.
 				If .ExamEnd Then
-					If IO.File.Exists(backupFolder) Then
-						IO.File.Delete(backupFolder)
+					If IO.File.Exists(settingFilePath) Then
+						IO.File.Delete(settingFilePath)
 					End If
 				End If
 			End With
@@ -411,15 +411,15 @@ Public Class Q3_22
 		_App.CloseOffice(False)
 		Dim ansDocumentsLib As String = IO.Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
 		Dim settingfile As String = "settingBackup.xml"
-		Dim backupFolder As String = IO.Path.Combine(ansDocumentsLib, settingfile)
+		Dim settingFilePath As String = IO.Path.Combine(ansDocumentsLib, settingfile)
 		_App.CloseOffice(False)
 		Dim pdfFile As String = IO.Path.Combine(StudyDocumentsLib, "中堅社員研修.pdf")
-		Dim pdfFileAnser As String = IO.Path.Combine(ansDocumentsLib, "中堅社員研修.pdf")
+		Dim pdfFileAnswer As String = IO.Path.Combine(ansDocumentsLib, "中堅社員研修.pdf")
 		If IO.File.Exists(pdfFile) Then
 			clsCommon.DeleteFile(pdfFile, 0)
 		End If
-		If IO.File.Exists(pdfFileAnser) Then
-			clsCommon.DeleteFile(pdfFileAnser, 0)
+		If IO.File.Exists(pdfFileAnswer) Then
+			clsCommon.DeleteFile(pdfFileAnswer, 0)
 		End If
 		' The slide library registry value is removed so it does not carry over to a later
 		' session.

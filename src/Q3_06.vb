@@ -22,7 +22,7 @@ Public Class Q3_06
             Dim nsmgr As XmlNamespaceManager = New XmlNamespaceManager(nt)
             clsXml.AddNamespace(nsmgr)
             strTempPath = clsPowerPointQuest.WritePowerPointXML(_PowerPoint.App)
-            Dim IsReadonlyRecommendedGeneration As Boolean = False
+            Dim isReadonlyRecommended As Boolean = False
             doc.LoadXml(My.Computer.FileSystem.ReadAllText(IO.Path.Combine(strTempPath, "ppt\presProps.xml")))
             ' The flag is found by position: the fourth child of an extLst must have
             ' readonlyRecommended as its first child, and that element's second attribute must
@@ -33,13 +33,13 @@ Public Class Q3_06
                 If list(i).ChildNodes.Count >= 4 Then
                     If list(i).ChildNodes(3).ChildNodes(0).LocalName = "readonlyRecommended" Then
                         If list(i).ChildNodes(3).ChildNodes(0).Attributes(1).Value = "1" Then
-                            IsReadonlyRecommendedGeneration = True
+                            isReadonlyRecommended = True
                         End If
                     End If
                 End If
             Next
             '読み取り専用で表示：はい（既定の設定：いいえ）
-            retResult.AddResult(IsReadonlyRecommendedGeneration)
+            retResult.AddResult(isReadonlyRecommended)
 
         Catch ex As Exception
             logger.Warn("QE03")

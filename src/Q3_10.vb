@@ -17,29 +17,29 @@ Public Class Q3_10
 
         logger.Info("QE01")
         Try
-            Dim c2 As PowerPoint.Presentation
-            c2 = _PowerPoint.App.ActivePresentation
+            Dim pres As PowerPoint.Presentation
+            pres = _PowerPoint.App.ActivePresentation
 
             ' ヘッダーフッターオブジェクトを取得 
             Dim i As Integer
             Dim cnt As Integer = 0
 
             ' すべてのスライドをチェック 
-            For i = 1 To c2.Slides.Count
+            For i = 1 To pres.Slides.Count
 
                 ' Slide 1 must hide its slide number and every later slide must show it. Comparing
                 ' to msoFalse or msoTrue means a mixed state fails either way.
                 If i = 1 Then
-                    ret.AddResult(c2.Slides(i).HeadersFooters.SlideNumber.Visible = Microsoft.Office.Core.MsoTriState.msoFalse)
+                    ret.AddResult(pres.Slides(i).HeadersFooters.SlideNumber.Visible = Microsoft.Office.Core.MsoTriState.msoFalse)
                     cnt += 1
                 Else
                     ' 表示するよう設定されているオブジェクトか確認 
-                    ret.AddResult(c2.Slides(i).HeadersFooters.SlideNumber.Visible = Microsoft.Office.Core.MsoTriState.msoTrue)
+                    ret.AddResult(pres.Slides(i).HeadersFooters.SlideNumber.Visible = Microsoft.Office.Core.MsoTriState.msoTrue)
                     cnt += 1
                 End If
             Next
 
-            ret.AddResult(c2.Slides.Count = cnt)
+            ret.AddResult(pres.Slides.Count = cnt)
 
         Catch ex As Exception
             ' Any exception counts as a failed check.

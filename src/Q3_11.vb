@@ -17,15 +17,15 @@ Public Class Q3_11
         logger.Info("QE01")
         Try
 
-            Dim c2 As PowerPoint.Presentation = _PowerPoint.App.ActivePresentation
+            Dim pres As PowerPoint.Presentation = _PowerPoint.App.ActivePresentation
             ' The notes and handout orientation must be landscape whether or not a handout master
             ' exists.
-            ret.AddResult(c2.PageSetup.NotesOrientation = Microsoft.Office.Core.MsoOrientation.msoOrientationHorizontal)
+            ret.AddResult(pres.PageSetup.NotesOrientation = Microsoft.Office.Core.MsoOrientation.msoOrientationHorizontal)
 
             ' Without a handout master only the orientation is graded.
-            If c2.HasHandoutMaster = True Then
+            If pres.HasHandoutMaster = True Then
 
-                For Each shape As PowerPoint.Shape In c2.HandoutMaster.Shapes
+                For Each shape As PowerPoint.Shape In pres.HandoutMaster.Shapes
 
                     ' Placeholders are matched by their default English names. A renamed
                     ' placeholder is not checked and adds no result.

@@ -77,18 +77,18 @@ Public Class Q3_12
             Dim xmlDoc As New System.Xml.XmlDocument()
             Dim rootnode As Xml.XmlNode = Nothing
 
-            Dim oldOutputType As String = ""
+            Dim RangeTypeName As String = ""
             ' Copies and output type stay 0 unless the file supplies them. 0 means "not saved",
             ' and those settings are then left unchanged below.
             Dim PrintRangeS As Integer = 1
             Dim PrintRangeE As Integer = 1
-            Dim PrintRange As Integer = 0
+            Dim PrintCopy As Integer = 0
 
             Dim PrintRangeType As String = ""
             Dim PrintRangeNum As Integer = 0
             Dim PrintRangeList As String()
             Dim PrintRangeSec As String = ""
-            Dim PrintDirectonType As Integer = 0
+            Dim PrintOutputType As Integer = 0
 
 
             If IO.File.Exists(historypath) Then
@@ -105,9 +105,9 @@ Public Class Q3_12
                             Case "PrintCopy3_3_5"
                                 ' InnerText is converted to Integer implicitly. Non-numeric text
                                 ' throws InvalidCastException.
-                                PrintRange = node.InnerText
+                                PrintCopy = node.InnerText
                             Case "PrintOptions3_3_5"
-                                oldOutputType = node.InnerText
+                                RangeTypeName = node.InnerText
                             Case "PrintOptions3_3_5_S"
                                 PrintRangeS = node.InnerText
                             Case "PrintOptions3_3_5_E"
@@ -121,7 +121,7 @@ Public Class Q3_12
                             Case "PrintOptions3_3_5_PSec"
                                 PrintRangeSec = node.InnerText
                             Case "PrintOutputType3_3_5"
-                                PrintDirectonType = node.InnerText
+                                PrintOutputType = node.InnerText
                         End Select
                     Next
 
@@ -132,7 +132,7 @@ Public Class Q3_12
             ' A slide range is restored only when the saved range type was ppPrintSlideRange. The
             ' section index is used only when no range kind (P entry) was saved.
             If PrintRangeType <> "" Then
-                If oldOutputType = "ppPrintSlideRange" Then
+                If RangeTypeName = "ppPrintSlideRange" Then
                     If PrintRangeType = "hyphen" Then
                         document.PrintOptions.RangeType = Microsoft.Office.Interop.PowerPoint.PpPrintRangeType.ppPrintSlideRange
                         document.PrintOptions.Ranges.Add(PrintRangeS, PrintRangeE)
@@ -150,13 +150,13 @@ Public Class Q3_12
             ElseIf PrintRangeSec <> "" Then
                 document.PrintOptions.sectionIndex = PrintRangeSec
             End If
-            If PrintDirectonType <> 0 Then
+            If PrintOutputType <> 0 Then
                 ' The saved number is the integer value of the presentation's OutputType.
-                document.PrintOptions.OutputType() = PrintDirectonType
+                document.PrintOptions.OutputType() = PrintOutputType
             End If
 
-            If PrintRange <> 0 Then
-                document.PrintOptions.NumberOfCopies = PrintRange
+            If PrintCopy <> 0 Then
+                document.PrintOptions.NumberOfCopies = PrintCopy
             End If
 
 
@@ -185,7 +185,7 @@ Public Class Q3_12
 
             '採点実行中ドキュメント取得
             Dim document As PowerPoint.Presentation = _PowerPoint.App.ActivePresentation
-            Dim Range As Integer = 0
+            Dim PrintCopy As Integer = 0
 
             Dim RangeTypeName As String = ""
             Dim PrintRangeS As String = ""
@@ -207,7 +207,7 @@ Public Class Q3_12
             If Not RangeTypeName = "ppPrintSelection" Then
 
                 ' 部数
-                Range = document.PrintOptions.NumberOfCopies
+                PrintCopy = document.PrintOptions.NumberOfCopies
 
             End If
 
@@ -272,11 +272,11 @@ Public Class Q3_12
                 Dim txt As Xml.XmlText = Nothing
 
                 'XML作成
-                If Range <> 0 Then
+                If PrintCopy <> 0 Then
                     elem = xmlDoc.CreateElement("PrintCopy3_3_5")
                     ' The Integer is turned into text by implicit conversion. BeforeProject
                     ' converts it back.
-                    txt = xmlDoc.CreateTextNode(Range)
+                    txt = xmlDoc.CreateTextNode(PrintCopy)
                     node.AppendChild(elem)
                     elem.AppendChild(txt)
 
@@ -353,9 +353,9 @@ Public Class Q3_12
                 xmlDoc.Save(pathQuest3_3_1backup)
 
                 'xmlに書き込み
-                If Range <> 0 Then
+                If PrintCopy <> 0 Then
                     elem = xmlDoc.CreateElement("PrintCopy3_3_5")
-                    txt = xmlDoc.CreateTextNode(Range)
+                    txt = xmlDoc.CreateTextNode(PrintCopy)
                     backupnode.AppendChild(elem)
                     elem.AppendChild(txt)
                     ' isSave only matters for the final Save. The cleared node was already saved
@@ -424,9 +424,9 @@ Public Class Q3_12
             End If
 
             'backupの消去
-            Dim orignifolder As String = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, "Result")
+            Dim resultFolder As String = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, "Result")
             Dim Quest3_3_5backup As String = "settingBackup.xml"
-            Dim pathQuest3_3_5backup As String = IO.Path.Combine(orignifolder, Quest3_3_5backup)
+            Dim pathQuest3_3_5backup As String = IO.Path.Combine(resultFolder, Quest3_3_5backup)
 
             If fomExam.ExamEnd AndAlso IO.File.Exists(pathQuest3_3_5backup) Then
                 IO.File.Delete(pathQuest3_3_5backup)

@@ -16,9 +16,9 @@ Public Class Q3_13 : Inherits Q3Base
             Dim r1 As Boolean = False
 
             Dim ind1 As Integer = Me.findSlideNumber("子供の英語教育調査の実施")
-            Dim ind_kectr1 As Integer = Me.findSlideNumber("調査結果①")
-            Dim ind_kectr2 As Integer = Me.findSlideNumber("調査結果②")
-            Dim ind_kectr3 As Integer = Me.findSlideNumber("調査結果③")
+            Dim indResult1 As Integer = Me.findSlideNumber("調査結果①")
+            Dim indResult2 As Integer = Me.findSlideNumber("調査結果②")
+            Dim indResult3 As Integer = Me.findSlideNumber("調査結果③")
 
             ' The Case order matters. Positions 1 to 6 are matched first, so a named slide sitting
             ' there is graded against section 1 or 2. A title that isn't found gives 0, which no
@@ -29,7 +29,7 @@ Public Class Q3_13 : Inherits Q3Base
                         r.AddResult(pt.Slides(i).sectionIndex = 1)
                     Case 2 To 6
                         r.AddResult(pt.Slides(i).sectionIndex = 2)
-                    Case ind1, ind_kectr1, ind_kectr2, ind_kectr3
+                    Case ind1, indResult1, indResult2, indResult3
                         r.AddResult(pt.Slides(i).sectionIndex = 3)
                     Case Else
                         r.AddResult(pt.Slides(i).sectionIndex = 4)

@@ -33,7 +33,7 @@ Public Class Q3_16
             Dim settingFileName As String = "settingBackup.xml"
 
             Dim presentation As Presentation = CType(ppt.App, Microsoft.Office.Interop.PowerPoint._Application).ActivePresentation
-            Dim slideShowPath As String = ""
+            Dim restoreFilePath As String = ""
 
             Dim frmExam As fomExam = CType(fomExam, fomExam)
 
@@ -45,45 +45,45 @@ Public Class Q3_16
                 End If
             End If
 
-            Dim displaySlideShowingPath As String = System.IO.Path.Combine(displayFolderPath, settingFileName)
-            Dim slideShowingPath As String = System.IO.Path.Combine(settingpath, settingFileName)
+            Dim displaySettingPath As String = System.IO.Path.Combine(displayFolderPath, settingFileName)
+            Dim backupSettingPath As String = System.IO.Path.Combine(settingpath, settingFileName)
             If frmExam.ExamEnd = False Then
-                If System.IO.File.Exists(displaySlideShowingPath) Then
-                    If System.IO.File.Exists(slideShowingPath) Then
+                If System.IO.File.Exists(displaySettingPath) Then
+                    If System.IO.File.Exists(backupSettingPath) Then
                         ' File.Copy without overwrite throws IOException when the target exists,
                         ' so the old backup is removed first.
-                        System.IO.File.Delete(slideShowingPath)
+                        System.IO.File.Delete(backupSettingPath)
                     End If
-                    System.IO.File.Copy(displaySlideShowingPath, slideShowingPath)
+                    System.IO.File.Copy(displaySettingPath, backupSettingPath)
                     ' The desktop copy is consumed. Later runs read the backup folder until a new
                     ' desktop file appears.
-                    System.IO.File.Delete(displaySlideShowingPath)
+                    System.IO.File.Delete(displaySettingPath)
                 End If
             End If
 
             If frmExam.ExamEnd = True Then
                 ' When ExamEnd is True the move above is skipped, so the desktop file is read in
                 ' place.
-                slideShowPath = displaySlideShowingPath
+                restoreFilePath = displaySettingPath
             Else
-                slideShowPath = slideShowingPath
+                restoreFilePath = backupSettingPath
             End If
 
             Dim xmlSettingDoc As New System.Xml.XmlDocument
             Dim readSettingRoot As XmlNode = Nothing
             Dim readSettingRootPPMode As XmlNode = Nothing
-            Dim printKind As String = ""
+            Dim p1_3_printKind As String = ""
             Dim p1_3_numberOfCopy As Integer = 0
             Dim p1_3_startIndex As Integer = 1
             Dim p1_3_endIndex As Integer = 1
-            Dim p1_3_printKind As String = ""
+            Dim p1_3_customRange As String = ""
             Dim p1_3_printSingleSlide() As String = Nothing
-            Dim p1_3_printContinuousSlide As Integer = 0
+            Dim p1_3_printSlideNumber As Integer = 0
             Dim p1_3_printSectionSlide As String = ""
             Dim p1_3_printOutputType As Integer = 0
 
-            If File.Exists(slideShowPath) = True Then
-                Dim settingDoc As String = My.Computer.FileSystem.ReadAllText(slideShowPath)
+            If File.Exists(restoreFilePath) = True Then
+                Dim settingDoc As String = My.Computer.FileSystem.ReadAllText(restoreFilePath)
                 xmlSettingDoc.LoadXml(settingDoc)
                 ' The file must have a root element; otherwise readSettingRoot is Nothing and the
                 ' next line throws. Without an Exam3_Project3 section, every value keeps its
@@ -98,13 +98,13 @@ Public Class Q3_16
                                 ' non-numeric text. BeforeProject does not catch it.
                                 p1_3_numberOfCopy = CType(readSettingRootPPAttr.InnerText, Integer)
                             Case "PrintOptions3_3_5"
-                                printKind = readSettingRootPPAttr.InnerText
+                                p1_3_printKind = readSettingRootPPAttr.InnerText
                             Case "PrintOptions3_3_5_S"
                                 p1_3_startIndex = CType(readSettingRootPPAttr.InnerText, Integer)
                             Case "PrintOptions3_3_5_E"
                                 p1_3_endIndex = CType(readSettingRootPPAttr.InnerText, Integer)
                             Case "PrintOptions3_3_5_P"
-                                p1_3_printKind = readSettingRootPPAttr.InnerText
+                                p1_3_customRange = readSettingRootPPAttr.InnerText
                             Case "PrintOptions3_3_5_PList"
                                 ' Comma-separated slide numbers are stored as text here and
                                 ' converted one by one below.
@@ -120,14 +120,14 @@ Public Class Q3_16
             ' Range and section options are reapplied only when a PrintOptions3_3_5_P entry
             ' exists. Only "hyphen" and "comma" are handled, so a "slideselect" entry changes
             ' nothing.
-            If Not p1_3_printKind = "" Then
-                If printKind = "ppPrintSlideRange" Then
-                    If p1_3_printKind = "hyphen" Then
+            If Not p1_3_customRange = "" Then
+                If p1_3_printKind = "ppPrintSlideRange" Then
+                    If p1_3_customRange = "hyphen" Then
                         presentation.PrintOptions.RangeType = PpPrintRangeType.ppPrintSlideRange
                         ' S and E form one range. For example, S = 2 and E = 5 prints slides 2
                         ' through 5.
                         presentation.PrintOptions.Ranges.Add(p1_3_startIndex, p1_3_endIndex)
-                    ElseIf p1_3_printKind = "comma" Then
+                    ElseIf p1_3_customRange = "comma" Then
                         presentation.PrintOptions.RangeType = PpPrintRangeType.ppPrintSlideRange
                         ' "comma" depends on a PrintOptions3_3_5_PList entry;
                         ' p1_3_printSingleSlide is Nothing without it. AfterProject always writes
@@ -136,8 +136,8 @@ Public Class Q3_16
                         For i As Integer = 1 To p1_3_printSingleSlide.Length
                             ' Each listed number becomes a one-slide range. For example, "2,5"
                             ' adds 2-2 and 5-5. CInt throws on an empty or non-numeric item.
-                            p1_3_printContinuousSlide = CInt(p1_3_printSingleSlide(i - 1))
-                            presentation.PrintOptions.Ranges.Add(p1_3_printContinuousSlide, p1_3_printContinuousSlide)
+                            p1_3_printSlideNumber = CInt(p1_3_printSingleSlide(i - 1))
+                            presentation.PrintOptions.Ranges.Add(p1_3_printSlideNumber, p1_3_printSlideNumber)
                         Next
                     End If
                 End If
@@ -231,7 +231,7 @@ Public Class Q3_16
             Dim settingFileName As String = "settingBackup.xml"
             Dim settingDisplayFolderPath As String = System.IO.Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
             Dim settingpath As String = System.IO.Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
-            Dim btnXMLPath As String = System.IO.Path.Combine(settingpath, settingFileName)
+            Dim settingXmlPath As String = System.IO.Path.Combine(settingpath, settingFileName)
 
             '入力項目のチェック
             Dim settingDoc As New XmlDocument
@@ -242,7 +242,7 @@ Public Class Q3_16
             Dim frmExam As fomExam = CType(fomExam, fomExam)
 
             ' When ExamEnd is True neither branch runs and nothing is saved.
-            If File.Exists(btnXMLPath) = False AndAlso frmExam.ExamEnd = False Then
+            If File.Exists(settingXmlPath) = False AndAlso frmExam.ExamEnd = False Then
                 settingDoc.AppendChild(settingDoc.CreateProcessingInstruction("xml", "version=""1.0"" encoding=""Shift_JIS"""))
                 readSettingRoot = settingDoc.CreateElement("root")
                 settingDoc.AppendChild(readSettingRoot)
@@ -303,7 +303,7 @@ Public Class Q3_16
                 settingDocRewrite = True
 
             ElseIf frmExam.ExamEnd = False Then
-                settingDoc.LoadXml(My.Computer.FileSystem.ReadAllText(btnXMLPath))
+                settingDoc.LoadXml(My.Computer.FileSystem.ReadAllText(settingXmlPath))
                 readSettingRoot = settingDoc.SelectSingleNode("root")
                 readSettingRootPPMode = readSettingRoot.SelectSingleNode("Exam3_Project3")
                 Dim nodes As XmlNodeList = readSettingRoot.ChildNodes
@@ -314,7 +314,7 @@ Public Class Q3_16
                     ' stay as they were. Appending the existing node again moves it to the end of
                     ' root.
                     readSettingRootPPMode.RemoveAll()
-                    settingDoc.Save(btnXMLPath)
+                    settingDoc.Save(settingXmlPath)
                     readSettingRoot.AppendChild(readSettingRootPPMode)
                 Else
                     settingDoc.AppendChild(readSettingRoot)
@@ -324,7 +324,7 @@ Public Class Q3_16
 
                 ' This save stands even when no value below is set. settingDocRewrite then stays
                 ' False and the file keeps an empty section.
-                settingDoc.Save(btnXMLPath)
+                settingDoc.Save(settingXmlPath)
 
                 If Not p1_3_numberOfCopy = 0 Then
                     element = settingDoc.CreateElement("PrintCopy3_3_5")
@@ -390,16 +390,16 @@ Public Class Q3_16
                 If Directory.Exists(settingpath) = False Then
                     Directory.CreateDirectory(settingpath)
                 End If
-                settingDoc.Save(btnXMLPath)
+                settingDoc.Save(settingXmlPath)
             End If
 
             Dim displaySettingpath As String = System.IO.Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, "Result")
             Dim ResultsettingFileName As String = "settingBackup.xml"
-            Dim ResultbtnXMLPath As String = System.IO.Path.Combine(displaySettingpath, ResultsettingFileName)
+            Dim ResultSettingXmlPath As String = System.IO.Path.Combine(displaySettingpath, ResultsettingFileName)
 
             ' The Result copy is deleted only after the exam has ended.
-            If frmExam.ExamEnd AndAlso System.IO.File.Exists(ResultbtnXMLPath) Then
-                System.IO.File.Delete(ResultbtnXMLPath)
+            If frmExam.ExamEnd AndAlso System.IO.File.Exists(ResultSettingXmlPath) Then
+                System.IO.File.Delete(ResultSettingXmlPath)
             End If
         End If
     End Sub
@@ -412,9 +412,9 @@ Public Class Q3_16
         Dim displayDocFilePath As String = System.IO.Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
         ' Office is closed before the backup file is edited.
         _App.CloseOffice(False)
-        Dim btnXMLPath As String = System.IO.Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
+        Dim settingFolderPath As String = System.IO.Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
         Dim settingFileName As String = "settingBackup.xml"
-        Dim settingPath As String = System.IO.Path.Combine(btnXMLPath, settingFileName)
+        Dim settingPath As String = System.IO.Path.Combine(settingFolderPath, settingFileName)
         Dim settingDoc As XmlDocument = New XmlDocument()
         Dim readSettingRoot As XmlNode = Nothing
         Dim readSettingRootPPMode As XmlNode = Nothing
@@ -456,12 +456,12 @@ Public Class Q3_16
             result.AddResult(activePresentation.PrintOptions.NumberOfCopies = 3)
 
             If activePresentation.PrintOptions.RangeType = PpPrintRangeType.ppPrintSlideRange Then
-                Dim slideNums As Integer = activePresentation.PrintOptions.Ranges.Count
+                Dim rangeCount As Integer = activePresentation.PrintOptions.Ranges.Count
                 ' Only 1 or 11 ranges can pass. With any other count, p1_3_all_flag stays False and
                 ' the False result is added below.
-                If slideNums >= 1 And slideNums <= 11 Then
+                If rangeCount >= 1 And rangeCount <= 11 Then
                     '連続印刷範囲の指定が1つの場合
-                    If slideNums = 1 Then
+                    If rangeCount = 1 Then
                         '全ページの場合
                         If activePresentation.PrintOptions.Ranges(1).Start.ToString = "1" Then
                             ' A single range must cover slides 1 to 11 exactly.
@@ -472,14 +472,14 @@ Public Class Q3_16
                             result.AddResult(activePresentation.PrintOptions.Ranges(1).Start.ToString = "11")
                             p1_3_all_flag = True
                         End If
-                    ElseIf slideNums = 11 Then
+                    ElseIf rangeCount = 11 Then
                         ' Eleven ranges are accepted only when the presentation has exactly 11
                         ' slides. Otherwise the flag stays False.
-                        If slideNums = activePresentation.Slides.Count Then
+                        If rangeCount = activePresentation.Slides.Count Then
                             p1_3_all_flag = True
                             Dim j As Integer = 0
                             Dim Index() As Integer = {1, 2, 3, 4, 5, 6, 7, 8, 9, 10, 11}
-                            For x As Integer = 1 To slideNums
+                            For x As Integer = 1 To rangeCount
                                 For count As Integer = 1 To Index.Length
                                     ' Each expected slide number is matched once and then set to
                                     ' 0, so a repeated slide number finds no remaining entry and
@@ -497,7 +497,7 @@ Public Class Q3_16
                                     End If
                                 Next
                             Next
-                            result.AddResult(j = slideNums)
+                            result.AddResult(j = rangeCount)
                         End If
                     End If
                 End If
@@ -566,7 +566,7 @@ Public Class Q3_16
             Dim settingFileName As String = "settingBackup.xml"
             Dim settingDisplayFolderPath As String = System.IO.Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
             Dim settingpath As String = System.IO.Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
-            Dim btnXMLPath As String = System.IO.Path.Combine(settingpath, settingFileName)
+            Dim settingXmlPath As String = System.IO.Path.Combine(settingpath, settingFileName)
 
             '入力項目のチェック
             Dim settingDoc As New XmlDocument
@@ -578,7 +578,7 @@ Public Class Q3_16
 
             ' A new file with the Shift_JIS declaration is built only when none exists and ExamEnd
             ' is False.
-            If File.Exists(btnXMLPath) = False AndAlso frmExam.ExamEnd = False Then
+            If File.Exists(settingXmlPath) = False AndAlso frmExam.ExamEnd = False Then
                 settingDoc.AppendChild(settingDoc.CreateProcessingInstruction("xml", "version=""1.0"" encoding=""Shift_JIS"""))
                 readSettingRoot = settingDoc.CreateElement("root")
                 settingDoc.AppendChild(readSettingRoot)
@@ -641,7 +641,7 @@ Public Class Q3_16
             ElseIf frmExam.ExamEnd = False Then
                 ' The file must have a root element; otherwise readSettingRoot is Nothing and the
                 ' next line throws.
-                settingDoc.LoadXml(My.Computer.FileSystem.ReadAllText(btnXMLPath))
+                settingDoc.LoadXml(My.Computer.FileSystem.ReadAllText(settingXmlPath))
                 readSettingRoot = settingDoc.SelectSingleNode("root")
                 readSettingRootPPMode = readSettingRoot.SelectSingleNode("Exam3_Project3")
                 Dim nodes As XmlNodeList = readSettingRoot.ChildNodes
@@ -649,7 +649,7 @@ Public Class Q3_16
                 Dim settingText As XmlText = Nothing
                 If Not IsNothing(readSettingRootPPMode) Then
                     readSettingRootPPMode.RemoveAll()
-                    settingDoc.Save(btnXMLPath)
+                    settingDoc.Save(settingXmlPath)
                     readSettingRoot.AppendChild(readSettingRootPPMode)
                 Else
                     settingDoc.AppendChild(readSettingRoot)
@@ -657,7 +657,7 @@ Public Class Q3_16
                     readSettingRoot.AppendChild(readSettingRootPPMode)
                 End If
 
-                settingDoc.Save(btnXMLPath)
+                settingDoc.Save(settingXmlPath)
 
                 If Not numberOfCopy = 0 Then
                     element = settingDoc.CreateElement("PrintCopy3_3_5")
@@ -721,7 +721,7 @@ Public Class Q3_16
                 If Directory.Exists(settingpath) = False Then
                     Directory.CreateDirectory(settingpath)
                 End If
-                settingDoc.Save(btnXMLPath)
+                settingDoc.Save(settingXmlPath)
             End If
         Catch ex As Exception
             ' Any exception, including one from reading or saving the backup file, adds a False

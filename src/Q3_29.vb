@@ -11,7 +11,7 @@ Public Class Q3_29
 
     Protected Overrides Function Mark() As Boolean
         Dim result As New clsResult '採点結果オブジェクト
-        Dim saveFoldeName As String = ""
+        Dim saveFolderName As String = ""
 
         logger.Info("QE01")
         Try
@@ -28,9 +28,9 @@ Public Class Q3_29
                 clsXml.AddNamespace(nsmgr)
 
                 Dim nodes As Xml.XmlNodeList
-                saveFoldeName = clsPowerPointQuest.WritePowerPointXML(_PowerPoint.App)
-                If saveFoldeName.Length > 0 Then
-                    xmlDoc.LoadXml(My.Computer.FileSystem.ReadAllText(IO.Path.Combine(saveFoldeName, "ppt\slides\slide" & PSlideIndex & ".xml")))
+                saveFolderName = clsPowerPointQuest.WritePowerPointXML(_PowerPoint.App)
+                If saveFolderName.Length > 0 Then
+                    xmlDoc.LoadXml(My.Computer.FileSystem.ReadAllText(IO.Path.Combine(saveFolderName, "ppt\slides\slide" & PSlideIndex & ".xml")))
                     '図を取得
                     nodes = xmlDoc.SelectNodes("/p:sld/p:cSld/p:spTree/p:pic", nsmgr)
                     ' Exactly one p:pic element is required. Otherwise CheckCnt stays 0 and the
@@ -82,7 +82,7 @@ Public Class Q3_29
             result.AddResult(False)
         Finally
             ' Runs on every exit path, including the early Return.
-            clsPowerPointQuest.DeletePowerPointXML(saveFoldeName)
+            clsPowerPointQuest.DeletePowerPointXML(saveFolderName)
         End Try
 
         logger.Info("QE02")

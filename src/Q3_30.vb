@@ -26,7 +26,7 @@ Public Class Q3_30
 
         'Desktopフォルダのパス
         Dim strDestDeskFol As String = System.IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
-        Dim strResFilderPath As String = clsMosBase.GetResourcesFolderPath(3)
+        Dim strResFolderPath As String = clsMosBase.GetResourcesFolderPath(3)
         Dim backupFolderPath As String = System.IO.Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup") '復元用フォルダ
         Dim xmlFileName As String = "settingBackup.xml"
 
@@ -34,7 +34,7 @@ Public Class Q3_30
         Dim restoreFilePath As String = ""
 
         '習得させたい操作に向けて資料ファイルの状態を作成
-        Dim sourceFilePath As String = System.IO.Path.Combine(strResFilderPath, "医療費控除の対象.docx")
+        Dim sourceFilePath As String = System.IO.Path.Combine(strResFolderPath, "医療費控除の対象.docx")
         Dim destFilePath As String = System.IO.Path.Combine(strDestDeskFol, "医療費控除の対象.docx")
         ' Overwrites any copy left from an earlier run. AfterProject deletes it again.
         System.IO.File.Copy(sourceFilePath, destFilePath, True)

@@ -14,7 +14,7 @@ Public Class Q3_31
 
     Protected Overrides Function Mark() As Boolean
         Dim result As New clsResult
-        Dim pptXmlFile As String = ""
+        Dim pptXmlFolder As String = ""
         logger.Info("QE01")
         Try
             Dim slideNo As Integer = findSlideNumber("医療費の控除について")
@@ -27,11 +27,11 @@ Public Class Q3_31
                 Dim nsMgr As New XmlNamespaceManager(nt)
                 clsXml.AddNamespace(nsMgr)
 
-                pptXmlFile = clsPowerPointQuest.WritePowerPointXML(App)
-                If pptXmlFile.Length > 0 Then
+                pptXmlFolder = clsPowerPointQuest.WritePowerPointXML(App)
+                If pptXmlFolder.Length > 0 Then
                     ' The part is read as slide<n>.xml, so its number must match the slide's
                     ' position.
-                    xmlDoc.LoadXml(My.Computer.FileSystem.ReadAllText(IO.Path.Combine(pptXmlFile, "ppt\slides\slide" & slideNo & ".xml")))
+                    xmlDoc.LoadXml(My.Computer.FileSystem.ReadAllText(IO.Path.Combine(pptXmlFolder, "ppt\slides\slide" & slideNo & ".xml")))
                     Dim graphicDataNodes As XmlNodeList = xmlDoc.SelectNodes("//a:graphic/a:graphicData", nsMgr)
                     If graphicDataNodes.Count = 2 Then
                         For Each nodegraphicData As XmlNode In graphicDataNodes
@@ -85,7 +85,7 @@ Public Class Q3_31
             logger.Warn("QE03")
             result.AddResult(False)
         Finally
-            clsPowerPointQuest.DeletePowerPointXML(pptXmlFile)
+            clsPowerPointQuest.DeletePowerPointXML(pptXmlFolder)
         End Try
         logger.Info("QE02")
         Return result.IsRight

@@ -32,7 +32,7 @@ Public Class Q3_32
 
     Protected Overrides Function Mark() As Boolean
         Dim result As New clsResult
-        Dim pptXmlFile As String = ""
+        Dim pptXmlFolder As String = ""
         Dim lineColorFlg As Boolean = False
         logger.Info("QE01")
         Try
@@ -40,10 +40,10 @@ Public Class Q3_32
             Dim slideNo As Integer = findSlideNumber("医療費控除とは")
 
             If slideNo > 0 Then
-                Dim SlideTitle As Slide = App.ActivePresentation.Slides(slideNo)
+                Dim targetSlide As Slide = App.ActivePresentation.Slides(slideNo)
                 Dim checkData As New List(Of String)
 
-                For Each shape As Shape In SlideTitle.Shapes
+                For Each shape As Shape In targetSlide.Shapes
                     If shape.Type = Microsoft.Office.Core.MsoShapeType.msoInkComment Then
                         If IsSafeArea(shape.Top, shape.Left, shape.Width, shape.Height) Then
                             checkData.Add(shape.Id.ToString())
@@ -73,40 +73,40 @@ Public Class Q3_32
 
                     ' An empty path means the export failed. The early return below still runs the
                     ' Finally cleanup.
-                    pptXmlFile = clsPowerPointQuest.WritePowerPointXML(App)
-                    If pptXmlFile.Length > 0 Then
+                    pptXmlFolder = clsPowerPointQuest.WritePowerPointXML(App)
+                    If pptXmlFolder.Length > 0 Then
 
                         For Each id As String In checkData
-                            Dim inkFileName As String = clsPowerPointQuest.GetInkFile(pptXmlFile, slideNo, id)
+                            Dim inkFileName As String = clsPowerPointQuest.GetInkFile(pptXmlFolder, slideNo, id)
 
                             ' An Id with no ink part is skipped, not counted as a failure.
                             If Not String.IsNullOrEmpty(inkFileName) Then
-                                xmlDoc.LoadXml(My.Computer.FileSystem.ReadAllText(IO.Path.Combine(pptXmlFile, "ppt\ink\" & inkFileName)))
+                                xmlDoc.LoadXml(My.Computer.FileSystem.ReadAllText(IO.Path.Combine(pptXmlFolder, "ppt\ink\" & inkFileName)))
 
                                 Dim tagList As XmlNodeList = xmlDoc.ChildNodes(1).ChildNodes(0).LastChild.ChildNodes
 
                                 ' This is counted per ink file. All three values are compared as
                                 ' exact strings, so "0.050" would not count.
-                                Dim countColor As Integer = 0
+                                Dim matchCount As Integer = 0
                                 For Each node As XmlNode In tagList
                                     Select Case node.Attributes("name").Value
                                         Case "width"
                                             If node.Attributes("value").Value = "0.05" Then
-                                                countColor += 1
+                                                matchCount += 1
                                             End If
                                         Case "height"
                                             If node.Attributes("value").Value = "0.05" Then
-                                                countColor += 1
+                                                matchCount += 1
                                             End If
                                         Case "color"
                                             If node.Attributes("value").Value = "#E71224" Then
-                                                countColor += 1
+                                                matchCount += 1
                                             End If
                                     End Select
                                 Next
                                 ' One matching mark is enough, and later marks never reset the
                                 ' flag.
-                                If countColor = 3 Then
+                                If matchCount = 3 Then
                                     lineColorFlg = True
                                 End If
                             End If
@@ -125,37 +125,37 @@ Public Class Q3_32
             result.AddResult(False)
         Finally
             ' This runs on every exit path, including the early return and exceptions.
-            clsPowerPointQuest.DeletePowerPointXML(pptXmlFile)
+            clsPowerPointQuest.DeletePowerPointXML(pptXmlFolder)
         End Try
         logger.Info("QE02")
         Return result.IsRight
     End Function
     ''' <summary>
     ''' Returns True when the shape's box overlaps or touches the target rectangle: top 422.49 to
-    ''' 521.66 (422.49048 + 99.169846) and left 312.45 to 561.06 (312.45282 + 248.60378). The
-    ''' "height" increment widens the horizontal span and the "width" increment the vertical one.
+    ''' 521.66 (422.49048 + 99.169846) and left 312.45 to 561.06 (312.45282 + 248.60378).
+    ''' areaWidth is the horizontal span and areaHeight the vertical one.
     ''' </summary>
     Private Function IsSafeArea(top As Single, left As Single, width As Single, height As Single) As Boolean
 
         ' 座標
-        Dim min_height As Single = 422.49048
-        Dim min_width As Single = 312.45282
-        Dim height_inc As Single = 248.60378
-        Dim width_inc As Single = 99.169846
+        Dim areaTop As Single = 422.49048
+        Dim areaLeft As Single = 312.45282
+        Dim areaWidth As Single = 248.60378
+        Dim areaHeight As Single = 99.169846
 
         ' Each flag asks whether one corner of the target rectangle lies inside the shape, which
         ' covers a shape enclosing the whole area.
-        Dim point_Min As Boolean = top <= min_height AndAlso min_height <= top + height AndAlso left <= min_width AndAlso min_width <= left + width
-        Dim point_Max As Boolean = top <= min_height AndAlso min_height <= top + height AndAlso left <= min_width + height_inc AndAlso min_width + height_inc <= left + width
-        Dim point_htoMin As Boolean = top <= min_height + width_inc AndAlso min_height + width_inc <= top + height AndAlso left <= min_width AndAlso min_width <= left + width
-        Dim point_htoMax As Boolean = top <= min_height + width_inc AndAlso min_height + width_inc <= top + height AndAlso left <= min_width + height_inc AndAlso min_width + height_inc <= left + width
+        Dim point_Min As Boolean = top <= areaTop AndAlso areaTop <= top + height AndAlso left <= areaLeft AndAlso areaLeft <= left + width
+        Dim point_Max As Boolean = top <= areaTop AndAlso areaTop <= top + height AndAlso left <= areaLeft + areaWidth AndAlso areaLeft + areaWidth <= left + width
+        Dim point_htoMin As Boolean = top <= areaTop + areaHeight AndAlso areaTop + areaHeight <= top + height AndAlso left <= areaLeft AndAlso areaLeft <= left + width
+        Dim point_htoMax As Boolean = top <= areaTop + areaHeight AndAlso areaTop + areaHeight <= top + height AndAlso left <= areaLeft + areaWidth AndAlso areaLeft + areaWidth <= left + width
         Dim point_In As Boolean = point_Min OrElse point_Max OrElse point_htoMin OrElse point_htoMax
 
         ' These cover partial overlaps, where a shape edge falls within the target's span on one
         ' axis while the shape's extent overlaps the other axis.
         Dim nonPoint_Min_left As Boolean = False
-        If min_height <= top And top <= min_height + width_inc Then
-            If min_width + height_inc < left Or left + width < min_width Then
+        If areaTop <= top And top <= areaTop + areaHeight Then
+            If areaLeft + areaWidth < left Or left + width < areaLeft Then
                 nonPoint_Min_left = False
             Else
                 nonPoint_Min_left = True
@@ -163,8 +163,8 @@ Public Class Q3_32
         End If
 
         Dim nonPoint_Min_right As Boolean = False
-        If min_height <= top + height And top + height <= min_height + width_inc Then
-            If min_width + height_inc < left Or left + width < min_width Then
+        If areaTop <= top + height And top + height <= areaTop + areaHeight Then
+            If areaLeft + areaWidth < left Or left + width < areaLeft Then
                 nonPoint_Min_right = False
             Else
                 nonPoint_Min_right = True
@@ -172,8 +172,8 @@ Public Class Q3_32
         End If
 
         Dim nonPoint_Max_left As Boolean = False
-        If min_width <= left And left <= min_width + height_inc Then
-            If min_height + width_inc < top Or top + height < min_height Then
+        If areaLeft <= left And left <= areaLeft + areaWidth Then
+            If areaTop + areaHeight < top Or top + height < areaTop Then
                 nonPoint_Max_left = False
             Else
                 nonPoint_Max_left = True
@@ -181,8 +181,8 @@ Public Class Q3_32
         End If
 
         Dim nonPoint_Max_right As Boolean = False
-        If min_width <= left + width And left + width <= min_width + height_inc Then
-            If min_height + width_inc < top Or top + height < min_height Then
+        If areaLeft <= left + width And left + width <= areaLeft + areaWidth Then
+            If areaTop + areaHeight < top Or top + height < areaTop Then
                 nonPoint_Max_right = False
             Else
                 nonPoint_Max_right = True

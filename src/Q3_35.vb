@@ -22,8 +22,8 @@ Public Class Q3_35
 
             Dim pptFolderName = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
             Dim resourcesFolderName = clsMosBase.GetResourcesFolderPath(3)
-            Dim srcFilePath As String = Path.Combine(pptFolderName, "医療費控除の対象.docx")
-            System.IO.File.Copy(Path.Combine(resourcesFolderName, "医療費控除の対象.docx"), srcFilePath, True)    '資料コピー
+            Dim destFilePath As String = Path.Combine(pptFolderName, "医療費控除の対象.docx")
+            System.IO.File.Copy(Path.Combine(resourcesFolderName, "医療費控除の対象.docx"), destFilePath, True)    '資料コピー
         End If
     End Sub
 
