@@ -39,8 +39,7 @@ Public Class Q3_28
 						' failed playback check skips the export.
 						If myResult.IsRight Then
 							Dim sldDom As New System.Xml.XmlDocument()
-							Dim nt As System.Xml.XmlNameTable = sldDom.NameTable()
-							Dim nsmgr As New System.Xml.XmlNamespaceManager(nt)
+							Dim nsmgr As New System.Xml.XmlNamespaceManager(sldDom.NameTable)
 							clsXml.AddNamespace(nsmgr)
 							' An empty folder path means the export failed, and that case is
 							' graded as wrong.
@@ -170,8 +169,7 @@ Public Class Q3_25
 			If slideNum > 0 Then
 				Dim slide As PowerPoint.Slide = pres.Slides(slideNum)
 				'シェイプの数だけループ
-				Dim shapeCount As Integer = slide.Shapes.Count
-				For index As Integer = 1 To shapeCount Step 1
+				For index As Integer = 1 To slide.Shapes.Count Step 1
 					Dim shp As PowerPoint.Shape = slide.Shapes(index)
 					' The shape is found by its name, so renaming it means none of the three
 					' formatting checks run.
@@ -258,8 +256,7 @@ Public Class Q3_23
 			If slideNo > 0 Then
 				Slide1 = _PowerPoint.App.ActivePresentation.Slides(slideNo)
 				Dim sldDom As New System.Xml.XmlDocument()
-				Dim nt As System.Xml.XmlNameTable = sldDom.NameTable()
-				Dim nsmgr As New System.Xml.XmlNamespaceManager(nt)
+				Dim nsmgr As New System.Xml.XmlNamespaceManager(sldDom.NameTable)
 				' 黒文字を２個入力しているので、黒文字をカウントして判断する。
 				Dim count As Integer = 0
 				For Each item As PowerPoint.Shape In Slide1.Shapes
@@ -394,8 +391,7 @@ Public Class Q3_22
 					End If
 				End If
 				Dim resultFolder As String = IO.Path.Combine(System.Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, "Result")
-				Dim settingfile As String = "settingBackup.xml"
-				Dim settingFilePath As String = IO.Path.Combine(resultFolder, settingfile)
+				Dim settingFilePath As String = IO.Path.Combine(resultFolder, "settingBackup.xml")
 				' The setting backup is removed only once the exam has ended.
 				If .ExamEnd Then
 					If IO.File.Exists(settingFilePath) Then
@@ -410,8 +406,7 @@ Public Class Q3_22
 		Dim StudyDocumentsLib As String = IO.Path.Combine(System.Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
 		_App.CloseOffice(False)
 		Dim ansDocumentsLib As String = IO.Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
-		Dim settingfile As String = "settingBackup.xml"
-		Dim settingFilePath As String = IO.Path.Combine(ansDocumentsLib, settingfile)
+		Dim settingFilePath As String = IO.Path.Combine(ansDocumentsLib, "settingBackup.xml")
 		_App.CloseOffice(False)
 		Dim pdfFile As String = IO.Path.Combine(StudyDocumentsLib, "中堅社員研修.pdf")
 		Dim pdfFileAnswer As String = IO.Path.Combine(ansDocumentsLib, "中堅社員研修.pdf")
@@ -485,8 +480,7 @@ Public Class Q3_21
 						myResult.AddResult(sld.TimeLine.MainSequence(5).EffectType = PowerPoint.MsoAnimEffect.msoAnimEffectAscend OrElse sld.TimeLine.MainSequence(5).EffectType = PowerPoint.MsoAnimEffect.msoAnimEffectDescend)
 						myResult.AddResult(sld.TimeLine.MainSequence(5).Exit = Core.MsoTriState.msoFalse)
 						Dim sldDom As New System.Xml.XmlDocument()
-						Dim nt As System.Xml.XmlNameTable = sldDom.NameTable()
-						Dim nsmgr As New System.Xml.XmlNamespaceManager(nt)
+						Dim nsmgr As New System.Xml.XmlNamespaceManager(sldDom.NameTable)
 						clsXml.AddNamespace(nsmgr)
 						xmlFolder = clsPowerPointQuest.WritePowerPointXML(_PowerPoint.App)
 						If xmlFolder.Length > 0 Then

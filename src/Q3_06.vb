@@ -17,9 +17,8 @@ Public Class Q3_06
 
             'XML書き込み
             Dim doc As New XmlDocument
-            Dim nt As XmlNameTable = doc.NameTable
             Dim list As XmlNodeList
-            Dim nsmgr As XmlNamespaceManager = New XmlNamespaceManager(nt)
+            Dim nsmgr As XmlNamespaceManager = New XmlNamespaceManager(doc.NameTable)
             clsXml.AddNamespace(nsmgr)
             strTempPath = clsPowerPointQuest.WritePowerPointXML(_PowerPoint.App)
             Dim isReadonlyRecommended As Boolean = False

@@ -85,9 +85,8 @@ Public Class Q3_08
                 If chartFlg Then
                     ' XMLファイルの書き出し
                     Dim doc As New XmlDocument
-                    Dim nt As XmlNameTable = doc.NameTable
                     Dim list As XmlNodeList
-                    Dim nsmgr As XmlNamespaceManager = New XmlNamespaceManager(nt)
+                    Dim nsmgr As XmlNamespaceManager = New XmlNamespaceManager(doc.NameTable)
                     clsXml.AddNamespace(nsmgr)
                     strTempPath = clsPowerPointQuest.WritePowerPointXML(_PowerPoint.App)
                     ' An empty path means the export produced nothing; the Finally block still

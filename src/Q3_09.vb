@@ -29,12 +29,9 @@ Public Class Q3_09
                 Dim shp As PowerPoint.Shape
 
                 ';_PowerPointからddocxディレクトリにコピーされた方を読む
-                Dim xmlString As String = ""
                 Dim xmlDoc As New System.Xml.XmlDocument()
 
-                Dim nameTable As Xml.XmlNameTable = xmlDoc.NameTable
-
-                Dim manager As New System.Xml.XmlNamespaceManager(nameTable)
+                Dim manager As New System.Xml.XmlNamespaceManager(xmlDoc.NameTable)
                 clsXml.AddNamespace(manager)
 
                 '読み込むxmlを選択
@@ -42,8 +39,7 @@ Public Class Q3_09
 
                 ' The chart's callout shapes live in drawing1.xml of the package that
                 ' WritePowerPointXML extracts to temppath.
-                xmlString = My.Computer.FileSystem.ReadAllText(IO.Path.Combine(temppath, "ppt\drawings\drawing1.xml"))
-                xmlDoc.LoadXml(xmlString)
+                xmlDoc.LoadXml(My.Computer.FileSystem.ReadAllText(IO.Path.Combine(temppath, "ppt\drawings\drawing1.xml")))
 
                 ' The checks below walk fixed child positions, so any change in element order
                 ' points them at other nodes. A missing node throws, and the Catch turns that into

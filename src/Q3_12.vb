@@ -425,16 +425,14 @@ Public Class Q3_12
 
             'backupの消去
             Dim resultFolder As String = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, "Result")
-            Dim Quest3_3_5backup As String = "settingBackup.xml"
-            Dim pathQuest3_3_5backup As String = IO.Path.Combine(resultFolder, Quest3_3_5backup)
+            Dim pathQuest3_3_5backup As String = IO.Path.Combine(resultFolder, "settingBackup.xml")
 
             If fomExam.ExamEnd AndAlso IO.File.Exists(pathQuest3_3_5backup) Then
                 IO.File.Delete(pathQuest3_3_5backup)
             End If
 
             'book.glbを消去
-            Dim quest3_3_5glb As String = "book.glb"
-            Dim pathQuest3_3_5glb As String = IO.Path.Combine(originfolder, quest3_3_5glb)
+            Dim pathQuest3_3_5glb As String = IO.Path.Combine(originfolder, "book.glb")
 
             ' book.glb is removed whether or not the exam has ended.
             If IO.File.Exists(pathQuest3_3_5glb) Then
@@ -457,8 +455,7 @@ Public Class Q3_12
 
             _App.CloseOffice(False)
             Dim backupfolder As String = IO.Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
-            Dim backupName As String = "settingBackup.xml"
-            Dim pathQuest3_3_5backup As String = IO.Path.Combine(backupfolder, backupName)
+            Dim pathQuest3_3_5backup As String = IO.Path.Combine(backupfolder, "settingBackup.xml")
 
             Dim xmlDoc As New System.Xml.XmlDocument()
             Dim rootnode As Xml.XmlNode = Nothing

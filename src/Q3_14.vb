@@ -40,8 +40,7 @@ Public Class Q3_14 : Inherits Q3Base
         If isTask Then
             'デフォルトで、資料のフォルダにCopy処理をする
             Dim folder As String = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
-            Dim f As String = "book.glb"
-            Dim ff = IO.Path.Combine(folder, f)
+            Dim ff = IO.Path.Combine(folder, "book.glb")
             ' Deletion runs only when the file is present, so a missing file never reaches
             ' DeleteFile.
             If IO.File.Exists(ff) = True Then

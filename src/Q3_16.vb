@@ -27,15 +27,15 @@ Public Class Q3_16
         'タスク前に実施する事があればここに記載する
         If isTask Then
             Dim ppt = _PowerPoint
-            CType(ppt.App, Microsoft.Office.Interop.PowerPoint._Application).ActiveWindow.ViewType = PpViewType.ppViewNormal
+            ppt.App.ActiveWindow.ViewType = PpViewType.ppViewNormal
             Dim displayFolderPath As String = System.IO.Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
             Dim settingpath As String = System.IO.Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
             Dim settingFileName As String = "settingBackup.xml"
 
-            Dim presentation As Presentation = CType(ppt.App, Microsoft.Office.Interop.PowerPoint._Application).ActivePresentation
+            Dim presentation As Presentation = ppt.App.ActivePresentation
             Dim restoreFilePath As String = ""
 
-            Dim frmExam As fomExam = CType(fomExam, fomExam)
+            Dim frmExam As fomExam = fomExam
 
             If frmExam.ExamEnd = False Then
                 ' The folder is created only when ExamEnd is False, matching the only case in
@@ -83,8 +83,7 @@ Public Class Q3_16
             Dim p1_3_printOutputType As Integer = 0
 
             If File.Exists(restoreFilePath) = True Then
-                Dim settingDoc As String = My.Computer.FileSystem.ReadAllText(restoreFilePath)
-                xmlSettingDoc.LoadXml(settingDoc)
+                xmlSettingDoc.LoadXml(My.Computer.FileSystem.ReadAllText(restoreFilePath))
                 ' The file must have a root element; otherwise readSettingRoot is Nothing and the
                 ' next line throws. Without an Exam3_Project3 section, every value keeps its
                 ' default and nothing is applied.
@@ -168,7 +167,7 @@ Public Class Q3_16
         'タスク後に実施する事があればここに記載する
         MyBase.AfterProject(isTask)
         If isTask Then
-            Dim ppApp As Microsoft.Office.Interop.PowerPoint._Application = CType(_PowerPoint.App, Microsoft.Office.Interop.PowerPoint._Application)
+            Dim ppApp As Microsoft.Office.Interop.PowerPoint._Application = _PowerPoint.App
             Dim activePresentation As Microsoft.Office.Interop.PowerPoint.Presentation = ppApp.ActivePresentation
             Dim p1_3_numberOfCopy As Integer = 0
             Dim p1_3_printKind As String = ""
@@ -239,7 +238,7 @@ Public Class Q3_16
             Dim readSettingRootPPMode As XmlNode = Nothing
             Dim settingDocRewrite As Boolean = False
 
-            Dim frmExam As fomExam = CType(fomExam, fomExam)
+            Dim frmExam As fomExam = fomExam
 
             ' When ExamEnd is True neither branch runs and nothing is saved.
             If File.Exists(settingXmlPath) = False AndAlso frmExam.ExamEnd = False Then
@@ -394,8 +393,7 @@ Public Class Q3_16
             End If
 
             Dim displaySettingpath As String = System.IO.Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, "Result")
-            Dim ResultsettingFileName As String = "settingBackup.xml"
-            Dim ResultSettingXmlPath As String = System.IO.Path.Combine(displaySettingpath, ResultsettingFileName)
+            Dim ResultSettingXmlPath As String = System.IO.Path.Combine(displaySettingpath, "settingBackup.xml")
 
             ' The Result copy is deleted only after the exam has ended.
             If frmExam.ExamEnd AndAlso System.IO.File.Exists(ResultSettingXmlPath) Then
@@ -449,7 +447,7 @@ Public Class Q3_16
 
         logger.Info("QE01")
         Try
-            Dim ppApp As Microsoft.Office.Interop.PowerPoint._Application = CType(_PowerPoint.App, Microsoft.Office.Interop.PowerPoint._Application)
+            Dim ppApp As Microsoft.Office.Interop.PowerPoint._Application = _PowerPoint.App
             Dim activePresentation As Microsoft.Office.Interop.PowerPoint.Presentation = ppApp.ActivePresentation
             Dim p1_3_all_flag As Boolean = False
             ' The copy count is checked on its own, separately from the range checks.
@@ -574,7 +572,7 @@ Public Class Q3_16
             Dim readSettingRootPPMode As XmlNode = Nothing
             Dim settingDocRewrite As Boolean = False
 
-            Dim frmExam As fomExam = CType(fomExam, fomExam)
+            Dim frmExam As fomExam = fomExam
 
             ' A new file with the Shift_JIS declaration is built only when none exists and ExamEnd
             ' is False.

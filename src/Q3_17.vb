@@ -59,8 +59,7 @@ Public Class Q3_17
 			End If
 
 			Dim desktopPath As String = System.IO.Path.Combine(System.Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, "Result")
-			Dim xmlFileName As String = "settingBackup.xml"
-			Dim xmlPath As String = System.IO.Path.Combine(desktopPath, xmlFileName)
+			Dim xmlPath As String = System.IO.Path.Combine(desktopPath, "settingBackup.xml")
 			' The settings file in the Result folder is removed only after the exam has ended.
 			If f.ExamEnd AndAlso System.IO.File.Exists(xmlPath) Then
 				System.IO.File.Delete(xmlPath)

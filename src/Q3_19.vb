@@ -43,8 +43,7 @@ Public Class Q3_19
 				Next
 				' A higher ZOrderPosition is further to the front, so the picture must be above
 				' the rectangle. Two shapes never share a position, and a missing picture stays 0.
-				Dim overlapped As Boolean = shZorder > rectZorder
-				result.AddResult(overlapped)
+				result.AddResult(shZorder > rectZorder)
 			Else
 				result.AddResult(False)
 			End If

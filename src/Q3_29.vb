@@ -22,8 +22,7 @@ Public Class Q3_29
                 Dim CheckCnt As Integer = 0
 
                 Dim xmlDoc As New Xml.XmlDocument
-                Dim NameTable As Xml.XmlNameTable = xmlDoc.NameTable
-                Dim nsmgr As Xml.XmlNamespaceManager = New Xml.XmlNamespaceManager(NameTable)
+                Dim nsmgr As Xml.XmlNamespaceManager = New Xml.XmlNamespaceManager(xmlDoc.NameTable)
 
                 clsXml.AddNamespace(nsmgr)
 

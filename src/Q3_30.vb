@@ -82,8 +82,7 @@ Public Class Q3_30
             rootNode = xmlDoc.SelectSingleNode("root").SelectSingleNode("Exam3_Project6")
             '正解データチェック
             If Not IsNothing(rootNode) Then
-                Dim ListNode As XmlNodeList = rootNode.ChildNodes
-                For Each node As XmlNode In ListNode
+                For Each node As XmlNode In rootNode.ChildNodes
                     Select Case node.LocalName
                         ' Values are converted implicitly from element text, so each must be
                         ' integer text. Without an element the range defaults to 1–1 and the
@@ -286,8 +285,7 @@ Public Class Q3_30
 
         '採点後に採点時に作成したバックアップファイルを削除
         Dim resultFolder As String = System.IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, "Result")
-        Dim retultXmlFileName As String = "settingBackup.xml"
-        Dim restoreFilePath As String = IO.Path.Combine(resultFolder, retultXmlFileName) '復元用ファイルのパス
+        Dim restoreFilePath As String = IO.Path.Combine(resultFolder, "settingBackup.xml") '復元用ファイルのパス
 
         With fomExam
             ' The settings file in the Result folder is removed only once ExamEnd is set. During
@@ -308,8 +306,7 @@ Public Class Q3_30
 
         '項目を削除したキーを調査、削除
         Dim backupFolderPath As String = System.IO.Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup") '復元用フォルダ
-        Dim xmlFileName As String = "settingBackup.xml"
-        Dim backupfilePath As String = IO.Path.Combine(backupFolderPath, xmlFileName)
+        Dim backupfilePath As String = IO.Path.Combine(backupFolderPath, "settingBackup.xml")
         Dim xmlDoc As New XmlDocument
         Dim rootNode As XmlNode = Nothing
 

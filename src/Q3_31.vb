@@ -23,8 +23,7 @@ Public Class Q3_31
                 Dim slide As PowerPoint.Slide = App.ActivePresentation.Slides(slideNo)
 
                 Dim xmlDoc As New XmlDocument()
-                Dim nt As XmlNameTable = xmlDoc.NameTable
-                Dim nsMgr As New XmlNamespaceManager(nt)
+                Dim nsMgr As New XmlNamespaceManager(xmlDoc.NameTable)
                 clsXml.AddNamespace(nsMgr)
 
                 pptXmlFolder = clsPowerPointQuest.WritePowerPointXML(App)
@@ -38,7 +37,7 @@ Public Class Q3_31
                             If nodegraphicData.FirstChild.Name = "pslz:sldZm" Then
                                 Dim objnode As XmlNodeList = nodegraphicData.FirstChild.ChildNodes
                                 For Each node As XmlNode In objnode
-                                    If node.Name.ToString() = "pslz:sldZmObj" Then
+                                    If node.Name = "pslz:sldZmObj" Then
                                         ' Attributes are read by position, so this depends on
                                         ' their order in the exported XML. An object whose second
                                         ' attribute matches neither value adds no result.

@@ -66,8 +66,7 @@ Public Class Q3_32
                 ' XML.
                 If checkData.Count > 0 Then
                     Dim xmlDoc As New XmlDocument()
-                    Dim nt As XmlNameTable = xmlDoc.NameTable
-                    Dim nsMgr As New XmlNamespaceManager(nt)
+                    Dim nsMgr As New XmlNamespaceManager(xmlDoc.NameTable)
                     clsXml.AddNamespace(nsMgr)
 
 

@@ -21,8 +21,7 @@ Public Class Q3_33
                 For Each shape As PowerPoint.Shape In slide.Shapes
                     If shape.Type = Microsoft.Office.Core.MsoShapeType.msoPlaceholder Then
                         If shape.Name = "コンテンツ プレースホルダー 3" Then
-                            Dim countP As Integer = shape.TextFrame2.TextRange.Paragraphs.Count
-                            For idx As Integer = 1 To countP
+                            For idx As Integer = 1 To shape.TextFrame2.TextRange.Paragraphs.Count
                                 With shape.TextFrame2.TextRange.Paragraphs(idx)
                                     ret.AddResult(.ParagraphFormat.Bullet.Character = 252)
                                 End With

@@ -34,8 +34,7 @@ Public Class Q3_35
         If isTask Then
             '資料ファイルを削除
             Dim pptFolderName As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
-            Dim fileName As String = "医療費控除の対象.docx"
-            Dim filePath As String = Path.Combine(pptFolderName, fileName)
+            Dim filePath As String = Path.Combine(pptFolderName, "医療費控除の対象.docx")
             If File.Exists(filePath) Then
                 File.Delete(filePath)
             End If
