@@ -69,10 +69,10 @@ Public Class Q3_14 : Inherits Q3Base
                     Dim w As Single = pt.PageSetup.SlideWidth
                     If .Shapes.Count <> 0 Then
                         Dim cnt As Integer = 0
-                        ' If several shapes have type 30, the last one in the collection is the
+                        ' If several shapes have type mso3DModel, the last one in the collection is the
                         ' one graded.
                         For i As Integer = 1 To .Shapes.Count
-                            If .Shapes(i).Type = 30 Then
+                            If .Shapes(i).Type = Microsoft.Office.Core.MsoShapeType.mso3DModel Then
                                 cnt = i
                             End If
                         Next

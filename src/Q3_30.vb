@@ -358,7 +358,7 @@ Public Class Q3_30
                 result.AddResult(False)
             End If
             '02 発表者ノートのみ
-            result.AddResult(ppPrs.PrintOptions.OutputType = 5)
+            result.AddResult(ppPrs.PrintOptions.OutputType = PowerPoint.PpPrintOutputType.ppPrintOutputNotesPages)
 
             ' Grading also records the current print settings in the backup, the same way as
             ' AfterProject, so the next BeforeProject restores what was graded.
