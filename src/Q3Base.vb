@@ -39,7 +39,7 @@ Public Class Q3Base
 
         End If
 
-        ' The base BeforeProject is not called, so only these two bars are hidden here.
+        ' Hide the Comments and Custom Animation bars. (The base BeforeProject, clsOfficeQuest.vb:50, is empty.)
         _PowerPoint.App.CommandBars.Item("Comments").Visible = False
         _PowerPoint.App.CommandBars.Item("Custom Animation").Visible = False
 

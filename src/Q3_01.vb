@@ -5,8 +5,8 @@ Public Class Q3_01
 
     Private logger As log4net.ILog = log4net.LogManager.GetLogger("LQ301")
 
-    'プレゼンテーションの管理　00010
-    'テーマとスライドのデザインを設定する
+    '画面切り替えやアニメーションの適用
+    '画面切り替えの設定
     Protected Overrides Function Mark() As Boolean
         Dim retResult As New clsResult
         '1．プレゼンテーション『210110A』を開き、次の条件を満たしているかを確認する。

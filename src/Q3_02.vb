@@ -3,7 +3,7 @@ Public Class Q3_02
 
     Private logger As log4net.ILog = log4net.LogManager.GetLogger("LQ302")
 
-    'プレゼンテーションの管理　00010
+    'スライドの管理
     'プレゼンテーション内のスライドの構成を変更する 
     Protected Overrides Function Mark() As Boolean
         Dim retResult As New clsResult

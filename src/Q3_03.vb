@@ -3,7 +3,7 @@ Public Class Q3_03
 
     Private logger As log4net.ILog = log4net.LogManager.GetLogger("LQ303")
 
-    'プレゼンテーションの管理　00130'!A1a
+    'テキスト、図形、画像の挿入と書式設定
     Protected Overrides Function Mark() As Boolean
         Dim retResult As New clsResult
         '1.プレゼンテーション『230130A』を開き、10 枚目のスライドを選択する。

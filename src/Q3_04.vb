@@ -3,7 +3,7 @@ Public Class Q3_04
 
     Private logger As log4net.ILog = log4net.LogManager.GetLogger("LQ304")
 
-    'プレゼンテーションの作成 00030
+    'プレゼンテーションの管理
     Protected Overrides Function Mark() As Boolean
         Dim retResult As New clsResult
         '1.プレゼンテーション『540130A』を開き、[プレゼンテーションのプロパティ]に説明されている次の条件を満たしているかを確認する。

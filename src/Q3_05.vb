@@ -3,7 +3,7 @@ Public Class Q3_05
 
     Private logger As log4net.ILog = log4net.LogManager.GetLogger("LQ305")
 
-    'プレゼンテーションの作成 00040
+    'プレゼンテーションの管理
     Protected Overrides Function Mark() As Boolean
         Dim retResult As New clsResult
         '1.スライド ショーの種類が『自動プレゼンテーション (全画面表示)』となっているか、また、スライド ショーの開始と終了が、次の条件を満たしているかを確認する。

@@ -5,7 +5,7 @@ Public Class Q3_06
 
     Private logger As log4net.ILog = log4net.LogManager.GetLogger("LQ306")
 
-    'プレゼンテーションの作成 00030
+    'プレゼンテーションの管理
     Protected Overrides Function Mark() As Boolean
         Dim retResult As New clsResult
         Dim strTempPath As String = ""

@@ -5,7 +5,7 @@ Public Class Q3_07
 
     Private logger As log4net.ILog = log4net.LogManager.GetLogger("LQ307")
 
-    '2-3 グラフを挿入する
+    '強調のアニメーションを設定する
     Protected Overrides Function Mark() As Boolean
         Dim retResult As New clsResult
         '1.『100822A』を開き、スライド『売上集計表』の『正方形/長方形 4』に設定されているアニメーション効果が、次の条件を満たしているかを確認する。

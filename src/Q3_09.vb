@@ -8,7 +8,7 @@ Public Class Q3_09
     '----------------------------------------------------------------------
     ' [機能] スライドオブジェクトなどの得点を採点する関数
     ' [引数] なし
-    ' [戻値] True:りょうほう False:しかし
+    ' [戻値] True:正解 False:不正解
     ' [備考]
     '----------------------------------------------------------------------
     Protected Overrides Function Mark() As Boolean
@@ -47,13 +47,13 @@ Public Class Q3_09
                 Dim nodelist As Xml.XmlNodeList = xmlDoc.SelectNodes("//c:userShapes", manager)
 
                 'xml確認Valueを参照して値を取得
-                ' 上矢印の名前
+                ' 下矢印の名前
                 ret.AddResult(nodelist(0).ChildNodes(1).ChildNodes(2).ChildNodes(0).ChildNodes(0).Attributes(1).Value = "矢印: 下 2")
-                ' 上矢印吹き出しの文字列 
+                ' 下矢印の文字列
                 ret.AddResult(nodelist(0).ChildNodes(1).ChildNodes(2).InnerText = "売上1位")
-                ' 円グラフ大きい方の数値
+                ' 図形の幅 5.5cm（EMU）
                 ret.AddResult(nodelist(0).ChildNodes(1).ChildNodes(1).Attributes(0).Value = "1980000")
-                ' 円グラフ小さい方の数値
+                ' 図形の高さ 2cm（EMU）
                 ret.AddResult(nodelist(0).ChildNodes(1).ChildNodes(1).Attributes(1).Value = "720000")
 
             End If

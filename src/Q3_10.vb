@@ -8,7 +8,7 @@ Public Class Q3_10
     '----------------------------------------------------------------------
     ' [機能] スライドオブジェクトなどの得点を採点する関数
     ' [引数] なし
-    ' [戻値] True:りょうほう False:しかし
+    ' [戻値] True:正解 False:不正解
     ' [備考]
     '----------------------------------------------------------------------
     Protected Overrides Function Mark() As Boolean
@@ -20,7 +20,6 @@ Public Class Q3_10
             Dim pres As PowerPoint.Presentation
             pres = _PowerPoint.App.ActivePresentation
 
-            ' ヘッダーフッターオブジェクトを取得 
             Dim i As Integer
             Dim cnt As Integer = 0
 

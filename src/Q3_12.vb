@@ -211,7 +211,7 @@ Public Class Q3_12
 
             End If
 
-            'ハイフン区切りの場合
+            'スライド範囲指定の場合
             If RangeTypeName = "ppPrintSlideRange" Then
                 ' A single range is saved as start and end ("hyphen"). Several ranges save only
                 ' their start slides ("comma"). For example, ranges 1-3 and 5-5 become "1,5" and
@@ -482,7 +482,7 @@ Public Class Q3_12
     '----------------------------------------------------------------------
     ' [機能] スライドオブジェクトなどの得点を採点する関数
     ' [引数] なし
-    ' [戻値] True:りょうほう False:しかし
+    ' [戻値] True:正解 False:不正解
     ' [備考]
     '----------------------------------------------------------------------
     Protected Overrides Function Mark() As Boolean

@@ -38,7 +38,7 @@ Public Class Q3_14 : Inherits Q3Base
     Public Overrides Sub AfterProject(isTask As Boolean)
 
         If isTask Then
-            'デフォルトで、資料のフォルダにCopy処理をする
+            '資料のフォルダから book.glb を削除する
             Dim folder As String = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
             Dim ff = IO.Path.Combine(folder, "book.glb")
             ' Deletion runs only when the file is present, so a missing file never reaches

@@ -116,9 +116,9 @@ Public Class Q3_16
                     Next
                 End If
             End If
-            ' Range and section options are reapplied only when a PrintOptions3_3_5_P entry
-            ' exists. Only "hyphen" and "comma" are handled, so a "slideselect" entry changes
-            ' nothing.
+            ' Slide ranges are reapplied only when a PrintOptions3_3_5_P entry exists; otherwise a
+            ' saved section index (PSec) is applied. Only "hyphen" and "comma" are handled, so a
+            ' "slideselect" entry changes nothing.
             If Not p1_3_customRange = "" Then
                 If p1_3_printKind = "ppPrintSlideRange" Then
                     If p1_3_customRange = "hyphen" Then
@@ -190,7 +190,7 @@ Public Class Q3_16
                 p1_3_numberOfCopy = activePresentation.PrintOptions.NumberOfCopies
             End If
             ' 【印刷範囲】
-            ' ①ハイフン区切り
+            'スライド範囲指定の場合
             If p1_3_printKind = "ppPrintSlideRange" Then
                 ' A slide range with no ranges stores only the range type and no P entry.
                 If activePresentation.PrintOptions.Ranges.Count >= 1 Then
@@ -232,7 +232,6 @@ Public Class Q3_16
             Dim settingpath As String = System.IO.Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
             Dim settingXmlPath As String = System.IO.Path.Combine(settingpath, settingFileName)
 
-            '入力項目のチェック
             Dim settingDoc As New XmlDocument
             Dim readSettingRoot As XmlNode = Nothing
             Dim readSettingRootPPMode As XmlNode = Nothing
@@ -465,7 +464,7 @@ Public Class Q3_16
                             ' A single range must cover slides 1 to 11 exactly.
                             result.AddResult(activePresentation.PrintOptions.Ranges(1).End.ToString = "11")
                             p1_3_all_flag = True
-                            '1ページのみの場合
+                            '11-1 と逆順に指定した場合
                         ElseIf activePresentation.PrintOptions.Ranges(1).End.ToString = "1" Then
                             result.AddResult(activePresentation.PrintOptions.Ranges(1).Start.ToString = "11")
                             p1_3_all_flag = True
@@ -528,7 +527,7 @@ Public Class Q3_16
             ' 【印刷範囲】
             printKind = activePresentation.PrintOptions.RangeType.ToString()
 
-            ' ①ハイフン区切り
+            'スライド範囲指定の場合
             If printKind = "ppPrintSlideRange" Then
                 ' A slide range with no ranges stores only the range type and no P entry.
                 If activePresentation.PrintOptions.Ranges.Count >= 1 Then
@@ -566,7 +565,6 @@ Public Class Q3_16
             Dim settingpath As String = System.IO.Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
             Dim settingXmlPath As String = System.IO.Path.Combine(settingpath, settingFileName)
 
-            '入力項目のチェック
             Dim settingDoc As New XmlDocument
             Dim readSettingRoot As XmlNode = Nothing
             Dim readSettingRootPPMode As XmlNode = Nothing

@@ -80,7 +80,7 @@ Public Class Q3_30
             ' The file must have a root element named root. A missing Exam3_Project6 section
             ' leaves all defaults in place.
             rootNode = xmlDoc.SelectSingleNode("root").SelectSingleNode("Exam3_Project6")
-            '正解データチェック
+            '保存された印刷設定を読む
             If Not IsNothing(rootNode) Then
                 For Each node As XmlNode In rootNode.ChildNodes
                     Select Case node.LocalName
@@ -313,7 +313,7 @@ Public Class Q3_30
         ' Without a backup file there is nothing to clear. The section is
         ' emptied rather than deleted, so later runs find it and start with no stored settings.
         If IO.File.Exists(backupfilePath) Then
-            xmlDoc.LoadXml(My.Computer.FileSystem.ReadAllText(backupfilePath)) '正解データ読込
+            xmlDoc.LoadXml(My.Computer.FileSystem.ReadAllText(backupfilePath)) 'バックアップ読込
             'ルート要素を取得
             rootNode = xmlDoc.SelectSingleNode("root").SelectSingleNode("Exam3_Project6")
             'ルート要素が取得できなかった場合は終了
