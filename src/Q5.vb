@@ -34,15 +34,15 @@ Public Class Q5_13 : Inherits Q5Base
                 End If
 
                 Dim desktopBackupPath = Path.Combine(desktopPath, bkName)
-                Dim histryBackupPath = Path.Combine(historyPath, bkName)
+                Dim historyBackupPath = Path.Combine(historyPath, bkName)
                 ' While the exam is running, a desktop copy is moved into the history folder. The
                 ' existing history file is deleted first because File.Copy without overwrite fails
                 ' if the target exists.
                 If Not .ExamEnd AndAlso IO.File.Exists(desktopBackupPath) Then
-                    If IO.File.Exists(histryBackupPath) Then
-                        File.Delete(histryBackupPath)
+                    If IO.File.Exists(historyBackupPath) Then
+                        File.Delete(historyBackupPath)
                     End If
-                    File.Copy(desktopBackupPath, histryBackupPath)
+                    File.Copy(desktopBackupPath, historyBackupPath)
                     File.Delete(desktopBackupPath)
                 End If
 
@@ -51,21 +51,21 @@ Public Class Q5_13 : Inherits Q5Base
                 If .ExamEnd Then
                     backupPath = desktopBackupPath
                 Else
-                    backupPath = histryBackupPath
+                    backupPath = historyBackupPath
                 End If
 
 
                 Dim bkXML As New XmlDocument
-                Dim projectCommandsNd As XmlNode = Nothing
+                Dim projectNd As XmlNode = Nothing
                 If IO.File.Exists(backupPath) Then
                     ' The file must hold a "root" element, or the next line raises. ViewMode text
                     ' must convert with CInt.
                     bkXML.LoadXml(My.Computer.FileSystem.ReadAllText(backupPath))
 
-                    projectCommandsNd = bkXML.SelectSingleNode("root").SelectSingleNode("Exam5_Project2")
+                    projectNd = bkXML.SelectSingleNode("root").SelectSingleNode("Exam5_Project2")
 
-                    If Not IsNothing(projectCommandsNd) Then
-                        For Each ChildProjNode As XmlNode In projectCommandsNd
+                    If Not IsNothing(projectNd) Then
+                        For Each ChildProjNode As XmlNode In projectNd
                             If ChildProjNode.LocalName = "ViewMode" Then
                                 viewMode = CInt(ChildProjNode.InnerText)
                             End If
@@ -90,7 +90,7 @@ Public Class Q5_13 : Inherits Q5Base
             Dim historyPath = Path.Combine(clsMosBase.GetHistoryFolderPath, "backup")
             Dim backupPath = Path.Combine(historyPath, bKName)
             Dim bkXML As New XmlDocument
-            Dim projectCommandsNd As XmlNode = Nothing
+            Dim projectNd As XmlNode = Nothing
             Dim needsave As Boolean = False
 
             With MOS365.fomExam
@@ -102,8 +102,8 @@ Public Class Q5_13 : Inherits Q5Base
                     Dim rootNode As XmlNode = bkXML.CreateElement("root")
                     bkXML.AppendChild(rootNode)
 
-                    projectCommandsNd = bkXML.CreateElement("Exam5_Project2")
-                    rootNode.AppendChild(projectCommandsNd)
+                    projectNd = bkXML.CreateElement("Exam5_Project2")
+                    rootNode.AppendChild(projectNd)
 
                     Dim viewModeNd As XmlNode = Nothing
                     Dim viewModeTxtNd As XmlText = Nothing
@@ -112,7 +112,7 @@ Public Class Q5_13 : Inherits Q5Base
                     If Not viewMode = 0 Then
                         viewModeNd = bkXML.CreateElement("ViewMode")
                         viewModeTxtNd = bkXML.CreateTextNode(CStr(viewMode))
-                        projectCommandsNd.AppendChild(viewModeNd)
+                        projectNd.AppendChild(viewModeNd)
                         viewModeNd.AppendChild(viewModeTxtNd)
                     End If
 
@@ -122,21 +122,21 @@ Public Class Q5_13 : Inherits Q5Base
                     bkXML.LoadXml(My.Computer.FileSystem.ReadAllText(backupPath))
 
                     Dim rootNode As XmlNode = bkXML.SelectSingleNode("root")
-                    projectCommandsNd = rootNode.SelectSingleNode("Exam5_Project2")
+                    projectNd = rootNode.SelectSingleNode("Exam5_Project2")
 
                     Dim projectCommandList As XmlNodeList = rootNode.ChildNodes
-                    If Not IsNothing(projectCommandsNd) Then
+                    If Not IsNothing(projectNd) Then
                         ' RemoveAll drops the old ViewMode and the file is saved at once. If the
                         ' value is not written below, the file is left with an empty section.
-                        projectCommandsNd.RemoveAll()
+                        projectNd.RemoveAll()
                         bkXML.Save(backupPath)
                         ' Appending a node that is already a child moves it to the last position
                         ' under root.
-                        rootNode.AppendChild(projectCommandsNd)
+                        rootNode.AppendChild(projectNd)
                     Else
                         bkXML.AppendChild(rootNode)
-                        projectCommandsNd = bkXML.CreateElement("Exam5_Project2")
-                        rootNode.AppendChild(projectCommandsNd)
+                        projectNd = bkXML.CreateElement("Exam5_Project2")
+                        rootNode.AppendChild(projectNd)
                     End If
 
                     bkXML.Save(backupPath)
@@ -146,7 +146,7 @@ Public Class Q5_13 : Inherits Q5Base
                     If Not viewMode = 0 Then
                         viewModeNd = bkXML.CreateElement("ViewMode")
                         viewModeTxtNd = bkXML.CreateTextNode(CStr(viewMode))
-                        projectCommandsNd.AppendChild(viewModeNd)
+                        projectNd.AppendChild(viewModeNd)
                         viewModeNd.AppendChild(viewModeTxtNd)
 
                         ' In the existing-file branch, a save happens only when there is a view
@@ -189,15 +189,15 @@ Public Class Q5_13 : Inherits Q5Base
         Dim bkName = "settingBackup.xml"
         Dim backupPath = Path.Combine(historyPath, bkName)
         Dim bkXML As New XmlDocument
-        Dim projectCommandsNd As XmlNode = Nothing
+        Dim projectNd As XmlNode = Nothing
 
         ' Without a history backup file there is nothing to clear.
         If IO.File.Exists(backupPath) Then
             bkXML.LoadXml(My.Computer.FileSystem.ReadAllText(backupPath))
-            projectCommandsNd = bkXML.SelectSingleNode("root").SelectSingleNode("Exam5_Project2")
+            projectNd = bkXML.SelectSingleNode("root").SelectSingleNode("Exam5_Project2")
 
-            If Not IsNothing(projectCommandsNd) Then
-                projectCommandsNd.RemoveAll()
+            If Not IsNothing(projectNd) Then
+                projectNd.RemoveAll()
                 bkXML.Save(backupPath)
             End If
         End If
@@ -206,7 +206,7 @@ Public Class Q5_13 : Inherits Q5Base
 
     Protected Overrides Function Mark() As Boolean
 
-        Dim japaneseResult As New clsResult()
+        Dim result As New clsResult()
         logger.Info("QE01")
 
 
@@ -214,15 +214,15 @@ Public Class Q5_13 : Inherits Q5Base
 
             Dim prs As Microsoft.Office.Interop.PowerPoint.Presentation = _PowerPoint.App.ActivePresentation
 
-            Dim sectionNameString() As String = {"ECO2023" & vbVerticalTab & "オフィスにおける環境活動", "環境方針", "行動目標", "具体的施策①", "具体的施策②", "具体的施策③", "環境活動WGメンバー"}
+            Dim slideTitles() As String = {"ECO2023" & vbVerticalTab & "オフィスにおける環境活動", "環境方針", "行動目標", "具体的施策①", "具体的施策②", "具体的施策③", "環境活動WGメンバー"}
             Dim sectionNameList = New List(Of String)
             Dim viewMode As Integer = 0
             'セクションが４つ作成されている
-            japaneseResult.AddResult(prs.SectionProperties.Count = 4)
+            result.AddResult(prs.SectionProperties.Count = 4)
             'スライドが７つ作成されている
-            japaneseResult.AddResult(prs.Slides.Count = 7)
+            result.AddResult(prs.Slides.Count = 7)
             'スライド一覧表示になっている
-            japaneseResult.AddResult(_PowerPoint.App.ActiveWindow.ViewType = Microsoft.Office.Interop.PowerPoint.PpViewType.ppViewSlideSorter)
+            result.AddResult(_PowerPoint.App.ActiveWindow.ViewType = Microsoft.Office.Interop.PowerPoint.PpViewType.ppViewSlideSorter)
             ' The view type is saved here whether or not the sorter check passed, because the gate
             ' at the IsRight check comes later.
             viewMode = _PowerPoint.App.ActiveWindow.ViewType
@@ -231,7 +231,7 @@ Public Class Q5_13 : Inherits Q5Base
             Dim historyPath = Path.Combine(clsMosBase.GetHistoryFolderPath, "backup")
             Dim backupPath = Path.Combine(historyPath, bKName)
             Dim bkXML As New XmlDocument
-            Dim projectCommandsNd As XmlNode = Nothing
+            Dim projectNd As XmlNode = Nothing
             Dim needsave As Boolean = False
 
             With MOS365.fomExam
@@ -241,15 +241,15 @@ Public Class Q5_13 : Inherits Q5Base
                     Dim rootNode As XmlNode = bkXML.CreateElement("root")
                     bkXML.AppendChild(rootNode)
 
-                    projectCommandsNd = bkXML.CreateElement("Exam5_Project2")
-                    rootNode.AppendChild(projectCommandsNd)
+                    projectNd = bkXML.CreateElement("Exam5_Project2")
+                    rootNode.AppendChild(projectNd)
 
                     Dim viewModeNd As XmlNode = Nothing
                     Dim viewModeTxtNd As XmlText = Nothing
                     If Not viewMode = 0 Then
                         viewModeNd = bkXML.CreateElement("ViewMode")
                         viewModeTxtNd = bkXML.CreateTextNode(CStr(viewMode))
-                        projectCommandsNd.AppendChild(viewModeNd)
+                        projectNd.AppendChild(viewModeNd)
                         viewModeNd.AppendChild(viewModeTxtNd)
                     End If
 
@@ -258,17 +258,17 @@ Public Class Q5_13 : Inherits Q5Base
                     bkXML.LoadXml(My.Computer.FileSystem.ReadAllText(backupPath))
 
                     Dim rootNode As XmlNode = bkXML.SelectSingleNode("root")
-                    projectCommandsNd = rootNode.SelectSingleNode("Exam5_Project2")
+                    projectNd = rootNode.SelectSingleNode("Exam5_Project2")
 
                     Dim projectCommandList As XmlNodeList = rootNode.ChildNodes
-                    If Not IsNothing(projectCommandsNd) Then
-                        projectCommandsNd.RemoveAll()
+                    If Not IsNothing(projectNd) Then
+                        projectNd.RemoveAll()
                         bkXML.Save(backupPath)
-                        rootNode.AppendChild(projectCommandsNd)
+                        rootNode.AppendChild(projectNd)
                     Else
                         bkXML.AppendChild(rootNode)
-                        projectCommandsNd = bkXML.CreateElement("Exam5_Project2")
-                        rootNode.AppendChild(projectCommandsNd)
+                        projectNd = bkXML.CreateElement("Exam5_Project2")
+                        rootNode.AppendChild(projectNd)
                     End If
 
                     bkXML.Save(backupPath)
@@ -278,7 +278,7 @@ Public Class Q5_13 : Inherits Q5Base
                     If Not viewMode = 0 Then
                         viewModeNd = bkXML.CreateElement("ViewMode")
                         viewModeTxtNd = bkXML.CreateTextNode(CStr(viewMode))
-                        projectCommandsNd.AppendChild(viewModeNd)
+                        projectNd.AppendChild(viewModeNd)
                         viewModeNd.AppendChild(viewModeTxtNd)
 
                         needsave = True
@@ -296,7 +296,7 @@ Public Class Q5_13 : Inherits Q5Base
 
             ' Section names and titles are only read when there are exactly 4 sections and 7
             ' slides. That makes the fixed indexes below safe.
-            If Not japaneseResult.IsRight Then Return False
+            If Not result.IsRight Then Return False
 
             ' SectionProperties is 1-based and the list is 0-based, so Name(1) lands in
             ' sectionNameList(0).
@@ -304,41 +304,41 @@ Public Class Q5_13 : Inherits Q5Base
 
                 sectionNameList.Add(prs.SectionProperties.Name(i))
             Next
-            japaneseResult.AddResult(sectionNameList(0) = "タイトル")
-            japaneseResult.AddResult(sectionNameList(1) = "環境活動")
-            japaneseResult.AddResult(sectionNameList(2) = "具体的施策")
-            japaneseResult.AddResult(sectionNameList(3) = "WGメンバー")
+            result.AddResult(sectionNameList(0) = "タイトル")
+            result.AddResult(sectionNameList(1) = "環境活動")
+            result.AddResult(sectionNameList(2) = "具体的施策")
+            result.AddResult(sectionNameList(3) = "WGメンバー")
 
 
             'セクションが１つ目の部分にスライドが１枚入っている
             For i = 1 To prs.Slides.Count
-                ' vbVerticalTab in sectionNameString is the character PowerPoint reports for a
+                ' vbVerticalTab in slideTitles is the character PowerPoint reports for a
                 ' manual line break in a title. Slide i is matched with entry i - 1.
-                japaneseResult.AddResult(prs.Slides(i).Shapes.Title.TextFrame.TextRange.Text = sectionNameString(i - 1))
+                result.AddResult(prs.Slides(i).Shapes.Title.TextFrame.TextRange.Text = slideTitles(i - 1))
 
                 ' Slide to section: 1 goes to 1, 2–3 go to 2, 4–6 go to 3, and 7 goes to 4.
                 Select Case i
                     Case 1
-                        japaneseResult.AddResult(prs.Slides(i).sectionIndex = 1)
+                        result.AddResult(prs.Slides(i).sectionIndex = 1)
                     Case 2, 3
-                        japaneseResult.AddResult(prs.Slides(i).sectionIndex = 2)
+                        result.AddResult(prs.Slides(i).sectionIndex = 2)
                     Case 4, 5, 6
-                        japaneseResult.AddResult(prs.Slides(i).sectionIndex = 3)
+                        result.AddResult(prs.Slides(i).sectionIndex = 3)
                     Case 7
-                        japaneseResult.AddResult(prs.Slides(i).sectionIndex = 4)
+                        result.AddResult(prs.Slides(i).sectionIndex = 4)
                 End Select
 
                 ' Marking stops at the first slide whose title or section is wrong.
-                If Not japaneseResult.IsRight Then Return False
+                If Not result.IsRight Then Return False
             Next
 
         Catch ex As Exception
             logger.Warn("QE03")
-            japaneseResult.AddResult(False)
+            result.AddResult(False)
         End Try
 
         logger.Info("QE02")
-        Return japaneseResult.IsRight
+        Return result.IsRight
     End Function
 
 End Class
@@ -349,18 +349,18 @@ Public Class Q5_14 : Inherits Q5Base
     End Sub
     Protected Overrides Function Mark() As Boolean
 
-        Dim japaneseResult As New clsResult()
+        Dim result As New clsResult()
         logger.Info("QE01")
 
 
         Try
 
             Dim slideNo = findSlideNumber("森の家　ご案内")
-            Dim aircondSld = _PowerPoint.App.ActivePresentation.Slides(slideNo)
+            Dim sld = _PowerPoint.App.ActivePresentation.Slides(slideNo)
             Dim hasPhoto As Boolean = False
             If slideNo > 0 Then
-                For shNo = 1 To aircondSld.Shapes.Count
-                    Dim aircondShape As Microsoft.Office.Interop.PowerPoint.Shape = aircondSld.Shapes(shNo)
+                For shNo = 1 To sld.Shapes.Count
+                    Dim shp As Microsoft.Office.Interop.PowerPoint.Shape = sld.Shapes(shNo)
                     Dim hslideWidth As Single = 0
                     ' Five allowed areas are defined by index, top/bottom/left/right in points.
                     ' For example, area 0 has top 343.534973, bottom 540, left 0 and right
@@ -371,52 +371,52 @@ Public Class Q5_14 : Inherits Q5Base
                     Dim right() As Single = {409.425, 197, 960, 960, 960}
                     Dim areano As Integer = -1
 
-                    If aircondShape.Name = "Picture 3" Then
+                    If shp.Name = "Picture 3" Then
                         hasPhoto = True
-                        japaneseResult.AddResult(aircondShape.Top >= 0 AndAlso aircondShape.Left >= 0)
+                        result.AddResult(shp.Top >= 0 AndAlso shp.Left >= 0)
                         ' The first matching condition picks the area, and then all four bounds of
                         ' that area are checked. For example, Left 10, Width 150 and Top 100 fail
                         ' area 0 because 100 < 343.5. The right edge is 160, which is ≤ 197, so
                         ' area 1 is chosen, and then bottom ≤ 540 and left ≥ 0 must also hold.
-                        If aircondShape.Top >= 343.534973 AndAlso
-                        aircondShape.Left + aircondShape.Width <= 409.425 Then
+                        If shp.Top >= 343.534973 AndAlso
+                        shp.Left + shp.Width <= 409.425 Then
                             areano = 0
-                        ElseIf aircondShape.Left + aircondShape.Width <= 197 Then
+                        ElseIf shp.Left + shp.Width <= 197 Then
                             areano = 1
-                        ElseIf aircondShape.Top >= 399.235046 AndAlso
-                        aircondShape.Top + aircondShape.Height <= 540 Then
+                        ElseIf shp.Top >= 399.235046 AndAlso
+                        shp.Top + shp.Height <= 540 Then
                             areano = 2
-                        ElseIf aircondShape.Left >= 598 Then
+                        ElseIf shp.Left >= 598 Then
                             areano = 3
-                        ElseIf aircondShape.Top + aircondShape.Height <= 289 AndAlso
-                        aircondShape.Left + aircondShape.Width <= 960 Then
+                        ElseIf shp.Top + shp.Height <= 289 AndAlso
+                        shp.Left + shp.Width <= 960 Then
                             areano = 4
                         End If
                         ' If no area matched, areano stays -1, top(-1) raises, and the Catch
                         ' records a failed mark.
-                        japaneseResult.AddResult(aircondShape.Top >= top(areano))
-                        japaneseResult.AddResult(aircondShape.Top + aircondShape.Height <= bottom(areano))
-                        japaneseResult.AddResult(aircondShape.Left >= left(areano))
-                        japaneseResult.AddResult(aircondShape.Left + aircondShape.Width <= right(areano))
+                        result.AddResult(shp.Top >= top(areano))
+                        result.AddResult(shp.Top + shp.Height <= bottom(areano))
+                        result.AddResult(shp.Left >= left(areano))
+                        result.AddResult(shp.Left + shp.Width <= right(areano))
 
                         Dim leftTrimming As Single = 0
 
-                        leftTrimming = aircondShape.PictureFormat.Crop.PictureOffsetX
-                        hslideWidth = aircondShape.PictureFormat.Crop.ShapeWidth
+                        leftTrimming = shp.PictureFormat.Crop.PictureOffsetX
+                        hslideWidth = shp.PictureFormat.Crop.ShapeWidth
 
                         ' Only the sign of PictureOffsetX is tested, so any amount of offset to
                         ' the left passes.
-                        japaneseResult.AddResult(leftTrimming < 0)
-                        japaneseResult.AddResult(aircondShape.AutoShapeType = Microsoft.Office.Core.MsoAutoShapeType.msoShapeRoundedRectangle)
+                        result.AddResult(leftTrimming < 0)
+                        result.AddResult(shp.AutoShapeType = Microsoft.Office.Core.MsoAutoShapeType.msoShapeRoundedRectangle)
                         '反射
-                        japaneseResult.AddResult(aircondShape.Reflection.Size = 28 AndAlso aircondShape.Reflection.Blur = 1 AndAlso aircondShape.Reflection.Transparency = 0.62F)
+                        result.AddResult(shp.Reflection.Size = 28 AndAlso shp.Reflection.Blur = 1 AndAlso shp.Reflection.Transparency = 0.62F)
 
                         '不透明度
-                        japaneseResult.AddResult(aircondShape.Fill.PictureEffects(1).Type = Microsoft.Office.Core.MsoPictureEffectType.msoEffectPastelsSmooth)
+                        result.AddResult(shp.Fill.PictureEffects(1).Type = Microsoft.Office.Core.MsoPictureEffectType.msoEffectPastelsSmooth)
                         ' The pastel effect must be the first picture effect, with Transparency
                         ' and Scaling as its first two parameters.
-                        japaneseResult.AddResult(aircondShape.Fill.PictureEffects(1).EffectParameters(1).Name = "Transparency")
-                        japaneseResult.AddResult(aircondShape.Fill.PictureEffects(1).EffectParameters(2).Name = "Scaling")
+                        result.AddResult(shp.Fill.PictureEffects(1).EffectParameters(1).Name = "Transparency")
+                        result.AddResult(shp.Fill.PictureEffects(1).EffectParameters(2).Name = "Scaling")
 
 
                     End If
@@ -424,19 +424,19 @@ Public Class Q5_14 : Inherits Q5Base
                 Next '図のあるshapeを検索
 
             Else
-                japaneseResult.AddResult(False)
+                result.AddResult(False)
             End If '該当スライドにありか
 
             '該当の図がスライド内にない
-            japaneseResult.AddResult(hasPhoto)
+            result.AddResult(hasPhoto)
 
         Catch ex As Exception
             logger.Warn("QE03")
-            japaneseResult.AddResult(False)
+            result.AddResult(False)
         End Try
 
         logger.Info("QE02")
-        Return japaneseResult.IsRight
+        Return result.IsRight
     End Function
 End Class
 ''' <summary>
@@ -449,11 +449,11 @@ Public Class Q5_15 : Inherits Q5Base
     End Sub
     Protected Overrides Function Mark() As Boolean
 
-        Dim japaneseResult As New clsResult()
+        Dim result As New clsResult()
         logger.Info("QE01")
         Try
             Dim pres As Microsoft.Office.Interop.PowerPoint.Presentation = _PowerPoint.App.ActivePresentation
-            Dim smartArtModel As PowerPoint.Master = pres.SlideMaster
+            Dim slideMaster As PowerPoint.Master = pres.SlideMaster
 
 
             Dim sldNo = findSlideNumber("利用概要")
@@ -470,25 +470,25 @@ Public Class Q5_15 : Inherits Q5Base
                         SmartArtNodes = shape.SmartArt.AllNodes
 
                         'レイアウトは、「横方向箇条書きリスト」を選択していること。
-                        japaneseResult.AddResult(shape.SmartArt.Layout.Name = "横方向箇条書きリスト")
+                        result.AddResult(shape.SmartArt.Layout.Name = "横方向箇条書きリスト")
 
                         'レベル１は、利用できる人、利用申込の2項目があること。
-                        japaneseResult.AddResult(SmartArtNodes(1).TextFrame2.TextRange.Text = "利用できる人")
+                        result.AddResult(SmartArtNodes(1).TextFrame2.TextRange.Text = "利用できる人")
                         ' AllNodes is in document order, so each level-1 node is directly followed
                         ' by its level-2 child.
-                        japaneseResult.AddResult(SmartArtNodes(1).Level = 1)
+                        result.AddResult(SmartArtNodes(1).Level = 1)
                         'レベル２は利用できる人の下に、能県内在住・在勤・在学の者」
-                        japaneseResult.AddResult(SmartArtNodes(2).TextFrame2.TextRange.Text = "県内在住・在勤・在学の方")
-                        japaneseResult.AddResult(SmartArtNodes(2).Level = 2)
+                        result.AddResult(SmartArtNodes(2).TextFrame2.TextRange.Text = "県内在住・在勤・在学の方")
+                        result.AddResult(SmartArtNodes(2).Level = 2)
 
-                        japaneseResult.AddResult(SmartArtNodes(3).TextFrame2.TextRange.Text = "利用申込")
-                        japaneseResult.AddResult(SmartArtNodes(3).Level = 1)
+                        result.AddResult(SmartArtNodes(3).TextFrame2.TextRange.Text = "利用申込")
+                        result.AddResult(SmartArtNodes(3).Level = 1)
 
                         'レベル２は利息申込の下に、「利用月の6か月前から」
-                        japaneseResult.AddResult(SmartArtNodes(4).TextFrame2.TextRange.Text = "利用月の6か月前から")
-                        japaneseResult.AddResult(SmartArtNodes(4).Level = 2)
+                        result.AddResult(SmartArtNodes(4).TextFrame2.TextRange.Text = "利用月の6か月前から")
+                        result.AddResult(SmartArtNodes(4).Level = 2)
                     Else
-                        japaneseResult.AddResult(False)
+                        result.AddResult(False)
                     End If '４つノードあり
                     ' Only the first SmartArt shape found is examined, whether it passed or not.
                     Exit For
@@ -497,11 +497,11 @@ Public Class Q5_15 : Inherits Q5Base
 
         Catch ex As Exception
             logger.Warn("QE03")
-            japaneseResult.AddResult(False)
+            result.AddResult(False)
         End Try
 
         logger.Info("QE02")
-        Return japaneseResult.IsRight
+        Return result.IsRight
     End Function
 End Class
 ''' <summary>
@@ -513,7 +513,7 @@ Public Class Q5_16 : Inherits Q5Base
     End Sub
     Protected Overrides Function Mark() As Boolean
 
-        Dim japaneseResult As New clsResult()
+        Dim result As New clsResult()
         logger.Info("QE01")
 
         Try
@@ -523,27 +523,27 @@ Public Class Q5_16 : Inherits Q5Base
                 Dim sld = _PowerPoint.App.ActivePresentation.Slides(sldNo)
 
                 'タイムラインに１項目あり
-                japaneseResult.AddResult(sld.TimeLine.MainSequence.Count = 1)
+                result.AddResult(sld.TimeLine.MainSequence.Count = 1)
                 '効果はフライアウト
                 If sld.TimeLine.MainSequence(1).Shape.Type = Microsoft.Office.Core.MsoShapeType.msoGraphic Then
-                    japaneseResult.AddResult(sld.TimeLine.MainSequence(1).Exit = Microsoft.Office.Core.MsoTriState.msoTrue)
-                    japaneseResult.AddResult(sld.TimeLine.MainSequence(1).EffectType = Microsoft.Office.Interop.PowerPoint.MsoAnimEffect.msoAnimEffectFly)
-                    japaneseResult.AddResult(sld.TimeLine.MainSequence(1).EffectParameters.Direction = Microsoft.Office.Interop.PowerPoint.MsoAnimDirection.msoAnimDirectionRight)
+                    result.AddResult(sld.TimeLine.MainSequence(1).Exit = Microsoft.Office.Core.MsoTriState.msoTrue)
+                    result.AddResult(sld.TimeLine.MainSequence(1).EffectType = Microsoft.Office.Interop.PowerPoint.MsoAnimEffect.msoAnimEffectFly)
+                    result.AddResult(sld.TimeLine.MainSequence(1).EffectParameters.Direction = Microsoft.Office.Interop.PowerPoint.MsoAnimDirection.msoAnimDirectionRight)
                 Else
                     ' The animation must be on the icon.
-                    japaneseResult.AddResult(False)
+                    result.AddResult(False)
                 End If
             Else
-                japaneseResult.AddResult(False)
+                result.AddResult(False)
             End If '該当スライドにありか
 
         Catch ex As Exception
             logger.Warn("QE03")
-            japaneseResult.AddResult(False)
+            result.AddResult(False)
         End Try
 
         logger.Info("QE02")
-        Return japaneseResult.IsRight
+        Return result.IsRight
     End Function
 End Class
 ''' <summary>
@@ -555,7 +555,7 @@ Public Class Q5_17 : Inherits Q5Base
     End Sub
     Protected Overrides Function Mark() As Boolean
 
-        Dim japaneseResult As New clsResult()
+        Dim result As New clsResult()
         logger.Info("QE01")
 
         Try
@@ -571,30 +571,30 @@ Public Class Q5_17 : Inherits Q5Base
                 Dim namedShow = slideShowSetting.NamedSlideShows.Item(1)
                 If namedShow.Count = 4 Then
                     'カスタム・ショーが設定されている
-                    japaneseResult.AddResult(namedShow.Name = "デモンストレーション用")
+                    result.AddResult(namedShow.Name = "デモンストレーション用")
                     ' SlideIDs is read with indexes 1 to 4. Comparing IDs makes the order inside
                     ' the show matter, while moving slides in the deck does not.
                     Dim ids As Array = namedShow.SlideIDs
-                    japaneseResult.AddResult(CInt(ids.GetValue(1)) = pres.Slides(slideNo1).SlideID)
-                    japaneseResult.AddResult(CInt(ids.GetValue(2)) = pres.Slides(slideNo2).SlideID)
-                    japaneseResult.AddResult(CInt(ids.GetValue(3)) = pres.Slides(slideNo3).SlideID)
-                    japaneseResult.AddResult(CInt(ids.GetValue(4)) = pres.Slides(slideNo4).SlideID)
+                    result.AddResult(CInt(ids.GetValue(1)) = pres.Slides(slideNo1).SlideID)
+                    result.AddResult(CInt(ids.GetValue(2)) = pres.Slides(slideNo2).SlideID)
+                    result.AddResult(CInt(ids.GetValue(3)) = pres.Slides(slideNo3).SlideID)
+                    result.AddResult(CInt(ids.GetValue(4)) = pres.Slides(slideNo4).SlideID)
                     checkShow = True
                 Else
-                    japaneseResult.AddResult(False)
+                    result.AddResult(False)
                 End If
             End If
 
             '該当スライドにありか
-            japaneseResult.AddResult(checkShow)
+            result.AddResult(checkShow)
 
         Catch ex As Exception
             logger.Warn("QE03")
-            japaneseResult.AddResult(False)
+            result.AddResult(False)
         End Try
 
         logger.Info("QE02")
-        Return japaneseResult.IsRight
+        Return result.IsRight
     End Function
 End Class
 ''' <summary>
@@ -606,7 +606,7 @@ Public Class Q5_18 : Inherits Q5Base
     End Sub
     Protected Overrides Function Mark() As Boolean
 
-        Dim japaneseResult As New clsResult()
+        Dim result As New clsResult()
         logger.Info("QE01")
         Try
 
@@ -615,7 +615,7 @@ Public Class Q5_18 : Inherits Q5Base
             Dim slide As Microsoft.Office.Interop.PowerPoint.Slide = pres.Slides(6)
             Dim hasTable As Boolean = False
 
-            japaneseResult.AddResult(pres.Slides.Count = 7)
+            result.AddResult(pres.Slides.Count = 7)
 
             '  図形の見出しのTextRange オブジェクトを定義します。
             Dim trng6 As Microsoft.Office.Interop.PowerPoint.TextRange
@@ -624,10 +624,10 @@ Public Class Q5_18 : Inherits Q5Base
             ' 図形の見出しのTextRange オブジェクトを設定します。
             trng6 = slide.Shapes.Title.TextFrame.TextRange
             ' The title is accepted with or without a manual line break before "イベント".
-            japaneseResult.AddResult(IsInnerInputStr(trng6.Text, "10月～3月のイベント") OrElse IsInnerInputStr(trng6.Text, "10月～3月の" & vbVerticalTab & "イベント"))
+            result.AddResult(IsInnerInputStr(trng6.Text, "10月～3月のイベント") OrElse IsInnerInputStr(trng6.Text, "10月～3月の" & vbVerticalTab & "イベント"))
 
 
-            If japaneseResult.IsRight Then
+            If result.IsRight Then
                 ' Only the first shape holding a table is checked.
                 For shNo = 1 To slide.Shapes.Count
                     If slide.Shapes(shNo).HasTable Then
@@ -640,16 +640,16 @@ Public Class Q5_18 : Inherits Q5Base
                         For i = 1 To 10
                             If i = 1 Then
                                 'すでに見出しのセルが記述されているか
-                                japaneseResult.AddResult(tble.Cell(i, 1).Shape.TextFrame2.TextRange.Text = "日にち")
+                                result.AddResult(tble.Cell(i, 1).Shape.TextFrame2.TextRange.Text = "日にち")
                                 ' Both full-width and half-width katakana forms of the header are
                                 ' accepted.
-                                japaneseResult.AddResult(tble.Cell(i, 2).Shape.TextFrame2.TextRange.Text = "イベント名" OrElse
+                                result.AddResult(tble.Cell(i, 2).Shape.TextFrame2.TextRange.Text = "イベント名" OrElse
                                                          tble.Cell(i, 2).Shape.TextFrame2.TextRange.Text = "ｲﾍﾞﾝﾄ名")
-                                japaneseResult.AddResult(tble.Cell(i, 3).Shape.TextFrame2.TextRange.Text = "定員")
+                                result.AddResult(tble.Cell(i, 3).Shape.TextFrame2.TextRange.Text = "定員")
                             Else
                                 '空欄が記述されているか
                                 For j = 1 To tble.Columns.Count
-                                    japaneseResult.AddResult(tble.Cell(i, j).Shape.TextFrame2.TextRange.Text = "")
+                                    result.AddResult(tble.Cell(i, j).Shape.TextFrame2.TextRange.Text = "")
                                 Next
                             End If
                         Next
@@ -662,16 +662,16 @@ Public Class Q5_18 : Inherits Q5Base
                 End If 'tbleIsNothing()
             End If
 
-            japaneseResult.AddResult(hasTable)
+            result.AddResult(hasTable)
 
 
         Catch ex As Exception
             logger.Warn("QE03")
-            japaneseResult.AddResult(False)
+            result.AddResult(False)
         End Try
 
         logger.Info("QE02")
-        Return japaneseResult.IsRight
+        Return result.IsRight
     End Function
 End Class
 
@@ -688,7 +688,7 @@ Public Class Q5_19 : Inherits Q5Base
     End Sub
     Protected Overrides Function Mark() As Boolean
         '名前空間関連
-        Dim japaneseResult As New clsResult()
+        Dim result As New clsResult()
         Dim pptmXmlDir As String = ""
 
         logger.Info("QE01")
@@ -710,24 +710,24 @@ Public Class Q5_19 : Inherits Q5Base
 
             ' The first child of p:bg must have idx "1003", and its first child must have val
             ' "bg2".
-            japaneseResult.AddResult(bgNodes(0).ChildNodes(0).Attributes("idx").Value = "1003")
-            japaneseResult.AddResult(bgNodes(0).ChildNodes(0).ChildNodes(0).Attributes("val").Value = "bg2")
+            result.AddResult(bgNodes(0).ChildNodes(0).Attributes("idx").Value = "1003")
+            result.AddResult(bgNodes(0).ChildNodes(0).ChildNodes(0).Attributes("val").Value = "bg2")
 
             '要素名：clrMap
-            japaneseResult.AddResult(clrmapNodes(0).Attributes("bg1").Value = "dk1")
-            japaneseResult.AddResult(clrmapNodes(0).Attributes("tx1").Value = "lt1")
-            japaneseResult.AddResult(clrmapNodes(0).Attributes("bg2").Value = "dk2")
-            japaneseResult.AddResult(clrmapNodes(0).Attributes("tx2").Value = "lt2")
+            result.AddResult(clrmapNodes(0).Attributes("bg1").Value = "dk1")
+            result.AddResult(clrmapNodes(0).Attributes("tx1").Value = "lt1")
+            result.AddResult(clrmapNodes(0).Attributes("bg2").Value = "dk2")
+            result.AddResult(clrmapNodes(0).Attributes("tx2").Value = "lt2")
 
         Catch ex As Exception
             logger.Warn("QE03")
-            japaneseResult.AddResult(False)
+            result.AddResult(False)
         Finally
             ' The written XML folder is removed even when a check raises.
             Call DeletePowerPointXML(pptmXmlDir)
         End Try
 
         logger.Info("QE02")
-        Return japaneseResult.IsRight
+        Return result.IsRight
     End Function
 End Class

@@ -328,15 +328,15 @@ Public Class Q5_01
 
     Protected Overrides Function Mark() As Boolean
         Dim retResult As New clsResult
-        Dim idSlide As Integer
+        Dim slideNo As Integer
         Dim mySld As PowerPoint.Slide
 
         logger.Info("QE01")
 
         Try
-            idSlide = findSlideNumber("コース内容")
-            If idSlide > 0 Then
-                mySld = _PowerPoint.App.ActivePresentation.Slides(idSlide)
+            slideNo = findSlideNumber("コース内容")
+            If slideNo > 0 Then
+                mySld = _PowerPoint.App.ActivePresentation.Slides(slideNo)
                 Dim obj As PowerPoint.Shape = Nothing
                 Dim flg As Boolean = False
                 Dim slideCount As Integer = mySld.Shapes.Count

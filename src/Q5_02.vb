@@ -4,18 +4,18 @@ Public Class Q5_02
     Private logger As log4net.ILog = log4net.LogManager.GetLogger("LQ502")
     Protected Overrides Function Mark() As Boolean
         Dim retResult As New clsResult
-        Dim idSlide As Integer
+        Dim slideNo As Integer
         Dim mySld As PowerPoint.Slide
         Dim myTable As PowerPoint.Table = Nothing
 
         logger.Info("QE01")
 
         Try
-            idSlide = findSlideNumber("コース別開講科目")
+            slideNo = findSlideNumber("コース別開講科目")
 
-            If idSlide > 0 Then
+            If slideNo > 0 Then
 
-                mySld = _PowerPoint.App.ActivePresentation.Slides(idSlide)
+                mySld = _PowerPoint.App.ActivePresentation.Slides(slideNo)
                 Dim slideCount As Integer = mySld.Shapes.Count
 
                 For n As Integer = 1 To slideCount

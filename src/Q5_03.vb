@@ -4,7 +4,7 @@ Public Class Q5_03
     Private logger As log4net.ILog = log4net.LogManager.GetLogger("LQ503")
     Protected Overrides Function Mark() As Boolean
         Dim retResult As New clsResult
-        Dim idSlide As Integer
+        Dim slideNo As Integer
         Dim mySld As PowerPoint.Slide
         Dim objAnim As PowerPoint.AnimationSettings
         Dim slideCount As Integer
@@ -14,11 +14,11 @@ Public Class Q5_03
         Try
             ' Index 1 is the second entry of Q5TitleList. A result of 0 or less means no slide has
             ' that title, and the question is marked wrong.
-            idSlide = findSlideNumber(Q5TitleList(1))
+            slideNo = findSlideNumber(Q5TitleList(1))
 
-            If idSlide > 0 Then
+            If slideNo > 0 Then
 
-                mySld = _PowerPoint.App.ActivePresentation.Slides(idSlide)
+                mySld = _PowerPoint.App.ActivePresentation.Slides(slideNo)
                 slideCount = mySld.Shapes.Count
 
                 For n As Integer = 1 To slideCount

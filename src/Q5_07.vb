@@ -63,8 +63,8 @@ Public Class Q5_07
             ' mode.
             Dim Start As Integer = 1
             Dim [End] As Integer = 1
-            Dim printOptionsPage As String = ""
-            Dim printOptionsList As Integer = 0
+            Dim printOptionsType As String = ""
+            Dim printPage As Integer = 0
             Dim printPageArray() As String
             Dim printOptionSection As String = ""
             Dim printOutputType As Integer = 0
@@ -91,7 +91,7 @@ Public Class Q5_07
                             Case "PrintOptions5_1_7_E"
                                 [End] = CInt(settingNode.InnerText)
                             Case "PrintOptions5_1_7_P"
-                                printOptionsPage = settingNode.InnerText
+                                printOptionsType = settingNode.InnerText
                             Case "PrintOutputType5_1_7"
                                 printOutputType = CInt(settingNode.InnerText)
                             Case "PrintOptions5_1_7_PList"
@@ -105,18 +105,18 @@ Public Class Q5_07
 
             ' A stored page mode wins over a stored section. AfterProject never writes both, since
             ' they come from different RangeType cases.
-            If printOptionsPage <> "" Then
-                If printOptionsPage = "hyphen" Then
+            If printOptionsType <> "" Then
+                If printOptionsType = "hyphen" Then
                     presen.PrintOptions.RangeType = PpPrintRangeType.ppPrintSlideRange
                     presen.PrintOptions.Ranges.Add(Start, [End])
-                ElseIf printOptionsPage = "comma" Then
+                ElseIf printOptionsType = "comma" Then
                     presen.PrintOptions.RangeType = PpPrintRangeType.ppPrintSlideRange
 
                     ' The loop counts from 1 but the array is 0-based, hence i - 1. Each entry
                     ' becomes a range from that slide to itself, so "2,3" gives 2-2 and 3-3.
                     For i As Integer = 1 To printPageArray.Length
-                        printOptionsList = CInt(printPageArray(i - 1))
-                        presen.PrintOptions.Ranges.Add(printOptionsList, printOptionsList)
+                        printPage = CInt(printPageArray(i - 1))
+                        presen.PrintOptions.Ranges.Add(printPage, printPage)
                     Next
                 End If
             ElseIf printOptionSection <> "" Then
@@ -135,23 +135,23 @@ Public Class Q5_07
         If isTask = True Then
             Dim StudyFolderPath As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
             Dim presen As Presentation = _PowerPoint.App.ActivePresentation
-            Dim sectionName As String = ""
+            Dim rangeTypeName As String = ""
             Dim s As String = ""
             Dim s2 As String = ""
 
             Dim printOptionsType As String = ""
             Dim printOutputType As Integer = 0
-            Dim printOptionsList As Integer = 0
+            Dim printPage As Integer = 0
             Dim printOptionsPages As New List(Of String)
-            Dim printOptionAccountant As String = ""
+            Dim printOptionsPageList As String = ""
             Dim printOptionSection As String = ""
 
-            sectionName = presen.PrintOptions.RangeType.ToString
+            rangeTypeName = presen.PrintOptions.RangeType.ToString
 
             printOutputType = presen.PrintOptions.OutputType
 
 
-            Select Case sectionName
+            Select Case rangeTypeName
                 Case "ppPrintSlideRange"
                     ' With no ranges nothing is recorded, so BeforeProject sets no range on
                     ' restore.
@@ -168,7 +168,7 @@ Public Class Q5_07
                             ' Only each range's Start is kept: ranges 2-2 and 3-3 become "2,3",
                             ' and BeforeProject adds each entry back as a one-slide range (2-2,
                             ' 3-3).
-                            printOptionAccountant = String.Join(",", printOptionsPages.ToArray)
+                            printOptionsPageList = String.Join(",", printOptionsPages.ToArray)
                             printOptionsType = "comma"
                         End If
                     End If
@@ -240,9 +240,9 @@ Public Class Q5_07
                     End If
 
 
-                    If printOptionAccountant <> "" Then
+                    If printOptionsPageList <> "" Then
                         settingNode = settingsXmlDocument.CreateElement("PrintOptions5_1_7_PList")
-                        valueText = settingsXmlDocument.CreateTextNode(printOptionAccountant)
+                        valueText = settingsXmlDocument.CreateTextNode(printOptionsPageList)
                         projectSettingNode.AppendChild(settingNode)
                         settingNode.AppendChild(valueText)
                     End If
@@ -317,9 +317,9 @@ Public Class Q5_07
                         settingNode.AppendChild(valueText)
                     End If
 
-                    If printOptionAccountant <> "" Then
+                    If printOptionsPageList <> "" Then
                         settingNode = settingsXmlDocument.CreateElement("PrintOptions5_1_7_PList")
-                        valueText = settingsXmlDocument.CreateTextNode(printOptionAccountant)
+                        valueText = settingsXmlDocument.CreateTextNode(printOptionsPageList)
                         projectSettingNode.AppendChild(settingNode)
                         settingNode.AppendChild(valueText)
                     End If
@@ -433,24 +433,24 @@ Public Class Q5_07
             ' as a full page.
             res.AddResult(presen.PrintOptions.OutputType = 1)
 
-            Dim sLastName As String = ""
+            Dim sRangeType As String = ""
             Dim s1 As String = ""
             Dim s2 As String = ""
 
             Dim s3 As String = ""
-            Dim session As Integer = 0
+            Dim outputType As Integer = 0
             Dim sPList As String = ""
             Dim sPAll As New List(Of String)
             Dim sPSec As String = ""
 
             ' Repeats the capture from AfterProject so the backup holds the state that was graded.
             ' It runs after both results are added.
-            sLastName = presen.PrintOptions.RangeType.ToString
+            sRangeType = presen.PrintOptions.RangeType.ToString
 
-            session = presen.PrintOptions.OutputType
+            outputType = presen.PrintOptions.OutputType
 
 
-            If sLastName = "ppPrintSlideRange" Then
+            If sRangeType = "ppPrintSlideRange" Then
                 If presen.PrintOptions.Ranges.Count >= 1 Then
                     If presen.PrintOptions.Ranges.Count = 1 Then
                         s1 = presen.PrintOptions.Ranges(1).Start.ToString
@@ -465,7 +465,7 @@ Public Class Q5_07
                         s3 = "comma"
                     End If
                 End If
-            ElseIf sLastName = "0" Then
+            ElseIf sRangeType = "0" Then
                 If presen.PrintOptions.SectionIndex <> 0 Then
                     sPSec = presen.PrintOptions.SectionIndex.ToString
                 End If
@@ -473,8 +473,8 @@ Public Class Q5_07
 
             Dim sName As String = "settingBackup.xml"
             Dim sFolder As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
-            Dim sHoliday As String = Path.Combine(clsMosBase.GetHistoryFolderPath, "backup")
-            Dim sHPath As String = Path.Combine(sHoliday, sName)
+            Dim sBackupFolder As String = Path.Combine(clsMosBase.GetHistoryFolderPath, "backup")
+            Dim sHPath As String = Path.Combine(sBackupFolder, sName)
             Dim xmlDoc As XmlDocument = New XmlDocument()
             Dim bSave As Boolean = False
 
@@ -519,9 +519,9 @@ Public Class Q5_07
                         childNode.AppendChild(valueText)
                     End If
 
-                    If session <> 0 Then
+                    If outputType <> 0 Then
                         childNode = xmlDoc.CreateElement("PrintOutputType5_1_7")
-                        valueText = xmlDoc.CreateTextNode(CStr(session))
+                        valueText = xmlDoc.CreateTextNode(CStr(outputType))
                         NodeProject.AppendChild(childNode)
                         childNode.AppendChild(valueText)
                     End If
@@ -589,9 +589,9 @@ Public Class Q5_07
                         childNode.AppendChild(valueText)
                     End If
 
-                    If session <> 0 Then
+                    If outputType <> 0 Then
                         childNode = xmlDoc.CreateElement("PrintOutputType5_1_7")
-                        valueText = xmlDoc.CreateTextNode(CStr(session))
+                        valueText = xmlDoc.CreateTextNode(CStr(outputType))
                         NodeProject.AppendChild(childNode)
                         childNode.AppendChild(valueText)
                     End If
@@ -613,8 +613,8 @@ Public Class Q5_07
                 End If
 
                 If bSave Then
-                    If Not Directory.Exists(sHoliday) Then
-                        Directory.CreateDirectory(sHoliday)
+                    If Not Directory.Exists(sBackupFolder) Then
+                        Directory.CreateDirectory(sBackupFolder)
                     End If
 
                     xmlDoc.Save(sHPath)

@@ -28,7 +28,7 @@ Public Class Q5_08
 
 
             'あらかじめ保存されている設定内容を読み込み
-            Dim bakSettingReadFolderPath As String = ""
+            Dim bakSettingReadFilePath As String = ""
             ' Used as the view mode when no saved value is found.
             Dim set_view_type = 9
 
@@ -55,16 +55,16 @@ Public Class Q5_08
 
                 ' After the exam ends, the desktop copy is read instead of the backup folder copy.
                 If .ExamEnd = True Then
-                    bakSettingReadFolderPath = desktopfilepath
+                    bakSettingReadFilePath = desktopfilepath
                 Else
-                    bakSettingReadFolderPath = savefilepath
+                    bakSettingReadFilePath = savefilepath
                 End If
 
-                Dim dicBackupFile = New System.Xml.XmlDocument
+                Dim bakXmlDoc = New System.Xml.XmlDocument
                 Dim bakSelectNode As System.Xml.XmlNode = Nothing
-                If System.IO.File.Exists(bakSettingReadFolderPath) = True Then
-                    dicBackupFile.LoadXml(My.Computer.FileSystem.ReadAllText(bakSettingReadFolderPath))
-                    bakSelectNode = dicBackupFile.SelectSingleNode("root").SelectSingleNode("Exam5_Project2")
+                If System.IO.File.Exists(bakSettingReadFilePath) = True Then
+                    bakXmlDoc.LoadXml(My.Computer.FileSystem.ReadAllText(bakSettingReadFilePath))
+                    bakSelectNode = bakXmlDoc.SelectSingleNode("root").SelectSingleNode("Exam5_Project2")
                     If IsNothing(bakSelectNode) = False Then
                         For Each node As System.Xml.XmlNode In bakSelectNode
                             Select Case node.LocalName
@@ -101,7 +101,7 @@ Public Class Q5_08
 
             Dim doc = New System.Xml.XmlDocument
             Dim bakRootNode As System.Xml.XmlNode
-            Dim isResult As Boolean = False
+            Dim needSave As Boolean = False
             Dim bakSelectNode As System.Xml.XmlNode = Nothing
 
             With My.Forms.fomExam
@@ -128,7 +128,7 @@ Public Class Q5_08
                         eleViewMode.AppendChild(txtViewMode)
                     End If
 
-                    isResult = True
+                    needSave = True
                 ElseIf .ExamEnd = False Then
                     doc.LoadXml(My.Computer.FileSystem.ReadAllText(bakFilePath))
                     bakRootNode = doc.SelectSingleNode("root")
@@ -161,11 +161,11 @@ Public Class Q5_08
                         bakSelectNode.AppendChild(eleViewMode)
                         eleViewMode.AppendChild(txtViewMode)
 
-                        isResult = True
+                        needSave = True
                     End If
                 End If
 
-                If isResult = True Then
+                If needSave = True Then
                     ' The first branch can run before the backup folder exists, and Save needs the
                     ' folder to be present.
                     If System.IO.Directory.Exists(bakFolder) = False Then
@@ -244,10 +244,10 @@ Public Class Q5_08
                     Dim GroupLeft1 As Single = 0
                     Dim GroupWidth1 As Single = 0
                     Dim GroupHeight1 As Single = 0
-                    Dim GroupTop2 As Single = 0
-                    Dim GroupLeft2 As Single = 0
-                    Dim GroupWidth2 As Single = 0
-                    Dim GroupHeight2 As Single = 0
+                    Dim TextBoxTop As Single = 0
+                    Dim TextBoxLeft As Single = 0
+                    Dim TextBoxWidth As Single = 0
+                    Dim TextBoxHeight As Single = 0
 
                     Dim centerX1 As Single = 0
                     Dim centerX2 As Single = 0
@@ -266,10 +266,10 @@ Public Class Q5_08
                                 count = count + 1
 
                             Case "テキスト ボックス 5"
-                                GroupTop2 = shpShape.Top
-                                GroupLeft2 = shpShape.Left
-                                GroupWidth2 = shpShape.Width
-                                GroupHeight2 = shpShape.Height
+                                TextBoxTop = shpShape.Top
+                                TextBoxLeft = shpShape.Left
+                                TextBoxWidth = shpShape.Width
+                                TextBoxHeight = shpShape.Height
 
                                 count = count + 1
 
@@ -281,8 +281,8 @@ Public Class Q5_08
                     If count = 2 Then
                         centerX1 = GroupLeft1 + (GroupWidth1 / 2)
                         centerY1 = GroupTop1 + (GroupHeight1 / 2)
-                        centerX2 = GroupLeft2 + (GroupWidth2 / 2)
-                        centerY2 = GroupTop2 + (GroupHeight2 / 2)
+                        centerX2 = TextBoxLeft + (TextBoxWidth / 2)
+                        centerY2 = TextBoxTop + (TextBoxHeight / 2)
 
                         ' Centres are scaled by 1000 and rounded, so they must agree to about
                         ' 0.001 pt. Example: left 100 and width 200 give a centre of 200. A centre

@@ -23,17 +23,17 @@ Public Class Q5_09
             slideIndex = findSlideNumber("マスター タイトルの書式設定")
 
             ' Only the slide master is checked. The slide index found above is not used.
-            Dim slide As PowerPoint.Master = pPre.SlideMaster
+            Dim slideMaster As PowerPoint.Master = pPre.SlideMaster
 
-            For s As Integer = 1 To slide.Shapes.Count
-                If slide.Shapes(s).Type = Office.MsoShapeType.msoPlaceholder AndAlso
-                        slide.Shapes(s).HasTextFrame Then
+            For s As Integer = 1 To slideMaster.Shapes.Count
+                If slideMaster.Shapes(s).Type = Office.MsoShapeType.msoPlaceholder AndAlso
+                        slideMaster.Shapes(s).HasTextFrame Then
                     ' Only a placeholder whose text is exactly this string is graded. If none
                     ' matches, no result is added.
-                    If slide.Shapes(s).TextFrame2.TextRange.Text = "マスター タイトルの書式設定" Then
-                        rtn.AddResult(slide.Shapes(s).TextFrame2.TextRange.Font.Name = "ＭＳ ゴシック")
+                    If slideMaster.Shapes(s).TextFrame2.TextRange.Text = "マスター タイトルの書式設定" Then
+                        rtn.AddResult(slideMaster.Shapes(s).TextFrame2.TextRange.Font.Name = "ＭＳ ゴシック")
                         ' RGB(88, 182, 192) gives 88 + 182×256 + 192×65536 = 12629592.
-                        rtn.AddResult(slide.Shapes(s).TextFrame2.TextRange.Font.Fill.ForeColor.RGB = RGB(88, 182, 192))
+                        rtn.AddResult(slideMaster.Shapes(s).TextFrame2.TextRange.Font.Fill.ForeColor.RGB = RGB(88, 182, 192))
 
                     End If
                 End If

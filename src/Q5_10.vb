@@ -26,10 +26,10 @@ Public Class Q5_10
 
             slideIndex = findSlideNumber("具体的施策①")
 
-            Dim shpLeft As Single = 390
-            Dim shpTop As Single = 559
-            Dim shpRight As Single = 406
-            Dim shpBottom As Single = 976
+            Dim minTop As Single = 390
+            Dim maxBottom As Single = 559
+            Dim minLeft As Single = 406
+            Dim maxRight As Single = 976
             Dim slide As PowerPoint.Slide
             ' The slide must hold exactly 5 shapes.
             If slideIndex > 0 AndAlso pPre.Slides(slideIndex).Shapes.Count = 5 Then
@@ -51,10 +51,10 @@ Public Class Q5_10
 
                             ' The box must lie within these bounds: top at least 390, bottom at
                             ' most 559, left at least 406, right at most 976.
-                            rtn.AddResult(shpLeft <= .Top)
-                            rtn.AddResult((.Top + .Height) <= shpTop)
-                            rtn.AddResult(shpRight <= .Left)
-                            rtn.AddResult((.Left + .Width) <= shpBottom)
+                            rtn.AddResult(minTop <= .Top)
+                            rtn.AddResult((.Top + .Height) <= maxBottom)
+                            rtn.AddResult(minLeft <= .Left)
+                            rtn.AddResult((.Left + .Width) <= maxRight)
                         End If
                     End With
                 Next

@@ -31,7 +31,7 @@ Public Class Q5_12
 
             Call clsXml.AddNamespace(ns) '名前空間を追加
 
-            Dim imgIndex As String = ""
+            Dim imgRelId As String = ""
             Dim imgName As String = ""
             baseFolder = clsPowerPointQuest.WritePowerPointXML(_PowerPoint.App)
 
@@ -50,7 +50,7 @@ Public Class Q5_12
                                 If n.FirstChild.Name = "a:blip" Then
                                     ' The first attribute of a:blip is taken as the relationship
                                     ' id. It is then looked up in the slide's .rels file.
-                                    imgIndex = n.FirstChild.Attributes(0).Value
+                                    imgRelId = n.FirstChild.Attributes(0).Value
                                 End If
                             Next
                         Else
@@ -59,7 +59,7 @@ Public Class Q5_12
 
                         Dim docR As New XmlDocument
                         docR.LoadXml(My.Computer.FileSystem.ReadAllText(System.IO.Path.Combine(baseFolder, "ppt\slides\_rels\slide" & s & ".xml.rels")))
-                        imgName = clsPowerPointQuest._GetXmlTargetValue(docR, imgIndex)
+                        imgName = clsPowerPointQuest._GetXmlTargetValue(docR, imgRelId)
 
                         If imgName.Length > 0 Then
                             ' The target is a relative path, so only the part after the last "/"

@@ -39,10 +39,10 @@ Public Class Q5_20
                         Dim defTitleTop As Single = 22.376062
                         Dim defTitleLeft As Single = 94.71803
                         Dim defTitleWidth As Single = 770.4
-                        Dim defTitleeight As Single = 118.8
+                        Dim defTitleHeight As Single = 118.8
                         Dim defFooterTop As Single = 505.73654
                         Dim defFooterLeft As Single = 440.66702
-                        Dim defFoterdWidth As Single = 397.2
+                        Dim defFooterWidth As Single = 397.2
                         Dim defFooterHeight As Single = 28.75
                         Dim defSlideNumberTop As Single = 505.73654
                         Dim defSlideNumberLeft As Single = 839.2856
@@ -60,9 +60,9 @@ Public Class Q5_20
                         'プレースホルダー数を確認する。
                         vRet.AddResult(shapeCount = 6)
                         'プレースホルダーたちが期待される位置とサイズと色であることを確認する。
-                        For Each sld As PowerPoint.Shape In presentation.SlideMaster.CustomLayouts(i).Shapes
+                        For Each shp As PowerPoint.Shape In presentation.SlideMaster.CustomLayouts(i).Shapes
                             Dim iPos As Integer = 0
-                            Dim shapeName As String = sld.Name
+                            Dim shapeName As String = shp.Name
                             ' Drops the trailing " n" suffix, so "Title 1" becomes "Title". A name
                             ' without a space gives -1 here, Substring throws, and the catch marks
                             ' the task as failed.
@@ -72,63 +72,63 @@ Public Class Q5_20
                             If shapeName = "Title" Then
                                 ' With defTitleTop = 22.376062, any Top from 16.376062 through
                                 ' 28.376062 is accepted.
-                                vRet.AddResult(sld.Top >= defTitleTop - 6 AndAlso
-                                   sld.Top <= defTitleTop + 6)
-                                vRet.AddResult(sld.Left >= defTitleLeft - 6 AndAlso
-                                   sld.Left <= defTitleLeft + 6)
+                                vRet.AddResult(shp.Top >= defTitleTop - 6 AndAlso
+                                   shp.Top <= defTitleTop + 6)
+                                vRet.AddResult(shp.Left >= defTitleLeft - 6 AndAlso
+                                   shp.Left <= defTitleLeft + 6)
                                 ' This is an exact Single comparison, so a width that is off by a
                                 ' fraction of a point fails.
-                                vRet.AddResult(sld.Width = defTitleWidth)
-                                vRet.AddResult(sld.Height = defTitleeight)
-                                vRet.AddResult(sld.Line.ForeColor.RGB = &HFFFFFF)
+                                vRet.AddResult(shp.Width = defTitleWidth)
+                                vRet.AddResult(shp.Height = defTitleHeight)
+                                vRet.AddResult(shp.Line.ForeColor.RGB = &HFFFFFF)
                             ElseIf shapeName = "Text Placeholder" Then
-                                vRet.AddResult(sld.Top >= defTextTop - 6 AndAlso
-                                   sld.Top <= defTextTop + 6)
-                                vRet.AddResult(sld.Left >= defTextLeft - 6 AndAlso
-                                   sld.Left <= defTextLeft + 6)
-                                vRet.AddResult(sld.Width = defTextWidth)
-                                vRet.AddResult(sld.Height = defTextHeight)
+                                vRet.AddResult(shp.Top >= defTextTop - 6 AndAlso
+                                   shp.Top <= defTextTop + 6)
+                                vRet.AddResult(shp.Left >= defTextLeft - 6 AndAlso
+                                   shp.Left <= defTextLeft + 6)
+                                vRet.AddResult(shp.Width = defTextWidth)
+                                vRet.AddResult(shp.Height = defTextHeight)
                                 ' The text placeholder is the only one whose line colour differs
                                 ' from white, and the only one whose line weight (4.5 pt) is
                                 ' checked.
-                                vRet.AddResult(sld.Line.ForeColor.RGB = &HC0FF)
-                                vRet.AddResult(sld.Line.Weight = 4.5)
+                                vRet.AddResult(shp.Line.ForeColor.RGB = &HC0FF)
+                                vRet.AddResult(shp.Line.Weight = 4.5)
                             ElseIf shapeName = "Content Placeholder" Then
-                                vRet.AddResult(sld.Top >= defTop - 6 AndAlso
-                                   sld.Top <= defTop + 6)
-                                vRet.AddResult(sld.Left >= defLeft - 6 AndAlso
-                                   sld.Left <= defLeft + 6)
-                                vRet.AddResult(sld.Width = defWidth)
-                                vRet.AddResult(sld.Height = defHeight)
-                                vRet.AddResult(sld.Line.ForeColor.RGB = &HFFFFFF)
+                                vRet.AddResult(shp.Top >= defTop - 6 AndAlso
+                                   shp.Top <= defTop + 6)
+                                vRet.AddResult(shp.Left >= defLeft - 6 AndAlso
+                                   shp.Left <= defLeft + 6)
+                                vRet.AddResult(shp.Width = defWidth)
+                                vRet.AddResult(shp.Height = defHeight)
+                                vRet.AddResult(shp.Line.ForeColor.RGB = &HFFFFFF)
                             ElseIf shapeName = "Date Placeholder" Then
-                                vRet.AddResult(sld.Top >= defDateTop - 6 AndAlso
-                                    sld.Top <= defDateTop + 6)
-                                vRet.AddResult(sld.Left >= defDateLeft - 6 AndAlso
-                                    sld.Left <= defDateLeft + 6)
-                                vRet.AddResult(sld.Width = defDateWidth)
-                                vRet.AddResult(sld.Height = defDateHeight)
-                                vRet.AddResult(sld.Line.ForeColor.RGB = &HFFFFFF)
+                                vRet.AddResult(shp.Top >= defDateTop - 6 AndAlso
+                                    shp.Top <= defDateTop + 6)
+                                vRet.AddResult(shp.Left >= defDateLeft - 6 AndAlso
+                                    shp.Left <= defDateLeft + 6)
+                                vRet.AddResult(shp.Width = defDateWidth)
+                                vRet.AddResult(shp.Height = defDateHeight)
+                                vRet.AddResult(shp.Line.ForeColor.RGB = &HFFFFFF)
                             ElseIf shapeName = "Slide Number Placeholder" Then
-                                vRet.AddResult(sld.Top >= defSlideNumberTop - 6 AndAlso
-                                         sld.Top <= defSlideNumberTop + 6)
-                                vRet.AddResult(sld.Left >= defSlideNumberLeft - 6 AndAlso
-                                         sld.Left <= defSlideNumberLeft + 6)
-                                vRet.AddResult(sld.Width = defSlideNumberWidth)
-                                vRet.AddResult(sld.Height = defSlideNumberHeight)
-                                vRet.AddResult(sld.Line.ForeColor.RGB = &HFFFFFF)
+                                vRet.AddResult(shp.Top >= defSlideNumberTop - 6 AndAlso
+                                         shp.Top <= defSlideNumberTop + 6)
+                                vRet.AddResult(shp.Left >= defSlideNumberLeft - 6 AndAlso
+                                         shp.Left <= defSlideNumberLeft + 6)
+                                vRet.AddResult(shp.Width = defSlideNumberWidth)
+                                vRet.AddResult(shp.Height = defSlideNumberHeight)
+                                vRet.AddResult(shp.Line.ForeColor.RGB = &HFFFFFF)
                             ElseIf shapeName = "Footer Placeholder" Then
-                                vRet.AddResult(sld.Top >= defFooterTop - 6 AndAlso
-                                         sld.Top <= defFooterTop + 6)
-                                vRet.AddResult(sld.Left >= defFooterLeft - 6 AndAlso
-                                         sld.Left <= defFooterLeft + 6)
-                                vRet.AddResult(sld.Width = defFoterdWidth)
-                                vRet.AddResult(sld.Height = defFooterHeight)
-                                vRet.AddResult(sld.Line.ForeColor.RGB = &HFFFFFF)
+                                vRet.AddResult(shp.Top >= defFooterTop - 6 AndAlso
+                                         shp.Top <= defFooterTop + 6)
+                                vRet.AddResult(shp.Left >= defFooterLeft - 6 AndAlso
+                                         shp.Left <= defFooterLeft + 6)
+                                vRet.AddResult(shp.Width = defFooterWidth)
+                                vRet.AddResult(shp.Height = defFooterHeight)
+                                vRet.AddResult(shp.Line.ForeColor.RGB = &HFFFFFF)
                             Else
                                 vRet.AddResult(False)
                             End If
-                        Next sld
+                        Next shp
                     End If
                 Next i
             Else

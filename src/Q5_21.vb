@@ -38,11 +38,11 @@ Public Class Q5_21
                     Dim xmlNodeList = xmlDoc.SelectNodes("//p:pic/p:nvPicPr/p:cNvPr", nsmManager)
                     If xmlNodeList.Count = 4 Then
 
-                        For Each nodes As XmlNode In xmlNodeList
-                            If nodes.FirstChild.Name = "a:hlinkClick" Then
+                        For Each node As XmlNode In xmlNodeList
+                            If node.FirstChild.Name = "a:hlinkClick" Then
                                 ' The first attribute of a:hlinkClick is taken as the relationship
                                 ' id to look up in the .rels file.
-                                id = nodes.FirstChild.Attributes.Item(0).Value
+                                id = node.FirstChild.Attributes.Item(0).Value
                                 Dim xmlRels As New XmlDocument
                                 Dim str1 As String = ""
                                 xmlRels.LoadXml(My.Computer.FileSystem.ReadAllText(IO.Path.Combine(str, "ppt\slides\_rels\" & "slide" & iSlideNumber & ".xml.rels")))

@@ -22,10 +22,10 @@ Public Class Q5_22
 
             boolShape = False
             If iSlideNumber > 0 Then
-                For Each sld As PowerPoint.Shape In slide.Shapes
-                    If sld.AutoShapeType = MsoAutoShapeType.msoShapeNotPrimitive Then
-                        If sld.Name = "図プレースホルダー 3" Then
-                            vRet.AddResult(sld.AlternativeText = "魔法のいるかの表紙")
+                For Each shp As PowerPoint.Shape In slide.Shapes
+                    If shp.AutoShapeType = MsoAutoShapeType.msoShapeNotPrimitive Then
+                        If shp.Name = "図プレースホルダー 3" Then
+                            vRet.AddResult(shp.AlternativeText = "魔法のいるかの表紙")
                             boolShape = True
                         End If
                     End If

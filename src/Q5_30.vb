@@ -22,7 +22,7 @@ Public Class Q5_30
             Dim fileName As String = "settingBackup.xml"
             Dim pptPres As Microsoft.Office.Interop.PowerPoint.Presentation
             pptPres = _PowerPoint.App.ActivePresentation
-            Dim resultFilePath As String = ""
+            Dim loadFilePath As String = ""
             Dim sPath As String = clsMosBase.GetResourcesFolderPath(5)
             Dim ds As String = System.IO.Path.Combine(docFolder, "torikeshi.mp4")
             ' Overwrite is on, so a copy left by an earlier run does not make this copy fail.
@@ -50,9 +50,9 @@ Public Class Q5_30
                 ' After the exam has ended, the settings are read from the study folder instead of
                 ' the backup.
                 If .ExamEnd = True Then
-                    resultFilePath = studyProjectFilePath
+                    loadFilePath = studyProjectFilePath
                 Else
-                    resultFilePath = backupProjectFilePath
+                    loadFilePath = backupProjectFilePath
                 End If
 
                 Dim doc As New System.Xml.XmlDocument()
@@ -61,9 +61,9 @@ Public Class Q5_30
                 Dim handoutOrder As Integer = 0
                 Dim colorType As Integer = 0
 
-                If System.IO.File.Exists(resultFilePath) Then
+                If System.IO.File.Exists(loadFilePath) Then
                     '第1の部屋 要素'root'を取得
-                    Dim str = My.Computer.FileSystem.ReadAllText(resultFilePath)
+                    Dim str = My.Computer.FileSystem.ReadAllText(loadFilePath)
                     doc.LoadXml(str)
                     ' The file must have a root element, or the chained call fails. A missing
                     ' Exam5_Project6 just leaves all three values at zero.
@@ -121,12 +121,12 @@ Public Class Q5_30
             Dim backupFilePath As String = System.IO.Path.Combine(backupFolderPath, fileName)
             Dim doc As New System.Xml.XmlDocument()
             Dim nd As System.Xml.XmlNode
-            Dim isFirst As Boolean = False
+            Dim needSave As Boolean = False
             Dim xNode As System.Xml.XmlNode = Nothing
             Dim stMenu As fomStartMenu = fomStartMenu
             Dim exam As fomExam = fomExam
 
-            ' When the exam has ended, neither branch runs, isFirst stays False and the backup
+            ' When the exam has ended, neither branch runs, needSave stays False and the backup
             ' file is not touched.
             If System.IO.File.Exists(backupFilePath) = False AndAlso exam.ExamEnd = False Then
                 Dim pi As System.Xml.XmlProcessingInstruction
@@ -160,7 +160,7 @@ Public Class Q5_30
                     xNode.AppendChild(ndElmnt)
                     ndElmnt.AppendChild(ndText)
                 End If
-                isFirst = True
+                needSave = True
             ElseIf exam.ExamEnd = False Then
                 Dim str = My.Computer.FileSystem.ReadAllText(backupFilePath)
                 doc.LoadXml(str)
@@ -188,26 +188,26 @@ Public Class Q5_30
                     ndText = doc.CreateTextNode(forOutputType)
                     xNode.AppendChild(ndElmnt)
                     ndElmnt.AppendChild(ndText)
-                    isFirst = True
+                    needSave = True
                 End If
                 If forHandoutOrder <> 0 Then
                     ndElmnt = doc.CreateElement("PrintHandoutOrder5_6_2")
                     ndText = doc.CreateTextNode(forHandoutOrder)
                     xNode.AppendChild(ndElmnt)
                     ndElmnt.AppendChild(ndText)
-                    isFirst = True
+                    needSave = True
                 End If
                 If forColorType <> 0 Then
                     ndElmnt = doc.CreateElement("PrintColorType5_6_2")
                     ndText = doc.CreateTextNode(forColorType)
                     xNode.AppendChild(ndElmnt)
                     ndElmnt.AppendChild(ndText)
-                    isFirst = True
+                    needSave = True
                 End If
-                isFirst = True
+                needSave = True
             End If
 
-            If isFirst = True Then
+            If needSave = True Then
                 ' Save throws if the folder is missing, so it is created first.
                 If System.IO.Directory.Exists(backupFolderPath) = False Then
                     System.IO.Directory.CreateDirectory(backupFolderPath)

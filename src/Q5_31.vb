@@ -21,7 +21,7 @@ Public Class Q5_31
             Dim fileName As String = "settingBackup.xml"
             Dim pptPres As Microsoft.Office.Interop.PowerPoint.Presentation
             pptPres = _PowerPoint.App.ActivePresentation
-            Dim resultFilePath As String = ""
+            Dim loadFilePath As String = ""
 
             With fomExam
                 If .ExamEnd = False AndAlso System.IO.Directory.Exists(backupFolderPath) = False Then
@@ -44,9 +44,9 @@ Public Class Q5_31
                 ' After the exam has ended, the settings are read from the study folder instead of
                 ' the backup.
                 If .ExamEnd = True Then
-                    resultFilePath = studyProjectFilePath
+                    loadFilePath = studyProjectFilePath
                 Else
-                    resultFilePath = backupProjectFilePath
+                    loadFilePath = backupProjectFilePath
                 End If
 
                 Dim doc As New System.Xml.XmlDocument()
@@ -55,9 +55,9 @@ Public Class Q5_31
                 Dim handoutOrder As Integer = 0
                 Dim colorType As Integer = 0
 
-                If System.IO.File.Exists(resultFilePath) Then
+                If System.IO.File.Exists(loadFilePath) Then
                     '第1の部屋 要素'root'を取得
-                    Dim str = My.Computer.FileSystem.ReadAllText(resultFilePath)
+                    Dim str = My.Computer.FileSystem.ReadAllText(loadFilePath)
                     doc.LoadXml(str)
                     ' The file must have a root element, or the chained call fails. A missing
                     ' Exam5_Project6 leaves all three values at zero.
@@ -115,10 +115,10 @@ Public Class Q5_31
             Dim backupFilePath As String = System.IO.Path.Combine(backupFolderPath, fileName)
             Dim doc As New System.Xml.XmlDocument()
             Dim nd As System.Xml.XmlNode
-            Dim isFirst As Boolean = False
+            Dim needSave As Boolean = False
             Dim xNode As System.Xml.XmlNode = Nothing
             Dim exam As fomExam = fomExam
-            ' When the exam has ended, neither branch runs, isFirst stays False and the backup
+            ' When the exam has ended, neither branch runs, needSave stays False and the backup
             ' file is not touched.
             If System.IO.File.Exists(backupFilePath) = False AndAlso exam.ExamEnd = False Then
                 Dim pi As System.Xml.XmlProcessingInstruction
@@ -154,7 +154,7 @@ Public Class Q5_31
                     xNode.AppendChild(ndElmnt)
                     ndElmnt.AppendChild(ndText)
                 End If
-                isFirst = True
+                needSave = True
             ElseIf exam.ExamEnd = False Then
                 Dim str = My.Computer.FileSystem.ReadAllText(backupFilePath)
                 doc.LoadXml(str)
@@ -176,32 +176,32 @@ Public Class Q5_31
                     nd.AppendChild(xNode)
                 End If
                 doc.Save(backupFilePath)
-                ' isFirst is set only when a non-zero value is added. If all three are zero, the
+                ' needSave is set only when a non-zero value is added. If all three are zero, the
                 ' file keeps the emptied element saved above.
                 If forOutputType <> 0 Then
                     ndElmnt = doc.CreateElement("PrintOutputType5_6_2")
                     ndText = doc.CreateTextNode(forOutputType)
                     xNode.AppendChild(ndElmnt)
                     ndElmnt.AppendChild(ndText)
-                    isFirst = True
+                    needSave = True
                 End If
                 If forHandoutOrder <> 0 Then
                     ndElmnt = doc.CreateElement("PrintHandoutOrder5_6_2")
                     ndText = doc.CreateTextNode(forHandoutOrder)
                     xNode.AppendChild(ndElmnt)
                     ndElmnt.AppendChild(ndText)
-                    isFirst = True
+                    needSave = True
                 End If
                 If forColorType <> 0 Then
                     ndElmnt = doc.CreateElement("PrintColorType5_6_2")
                     ndText = doc.CreateTextNode(forColorType)
                     xNode.AppendChild(ndElmnt)
                     ndElmnt.AppendChild(ndText)
-                    isFirst = True
+                    needSave = True
                 End If
             End If
 
-            If isFirst = True Then
+            If needSave = True Then
                 ' Save throws if the folder is missing, so it is created first.
                 If System.IO.Directory.Exists(backupFolderPath) = False Then
                     System.IO.Directory.CreateDirectory(backupFolderPath)
@@ -265,7 +265,7 @@ Public Class Q5_31
             Dim backupFilePath As String = System.IO.Path.Combine(backupFolderPath, fileName)
             Dim doc As New System.Xml.XmlDocument()
             Dim nd As System.Xml.XmlNode
-            Dim isFirst As Boolean = False
+            Dim needSave As Boolean = False
             Dim xNode As System.Xml.XmlNode = Nothing
             Dim stMenu As fomStartMenu = fomStartMenu
             Dim exam As fomExam = fomExam
@@ -300,7 +300,7 @@ Public Class Q5_31
                     xNode.AppendChild(ndElmnt)
                     ndElmnt.AppendChild(ndText)
                 End If
-                isFirst = True
+                needSave = True
             ElseIf exam.ExamEnd = False Then
                 Dim str = My.Computer.FileSystem.ReadAllText(backupFilePath)
                 doc.LoadXml(str)
@@ -340,10 +340,10 @@ Public Class Q5_31
                     ndElmnt.AppendChild(ndText)
                 End If
                 ' In this branch the file is saved again even when no value was added.
-                isFirst = True
+                needSave = True
             End If
 
-            If isFirst = True Then
+            If needSave = True Then
                 If System.IO.Directory.Exists(backupFolderPath) = False Then
                     System.IO.Directory.CreateDirectory(backupFolderPath)
                 End If

@@ -14,7 +14,7 @@ Public Class Q5_32
     ''' </summary>
     Protected Overrides Function Mark() As Boolean
         Dim result As New clsResult()
-        Dim fileName As String = ""
+        Dim xmlFolder As String = ""
         logger.Info("QE01")
         Try
             Dim slideNumber As Integer = findSlideNumber("②新規申請")
@@ -36,11 +36,11 @@ Public Class Q5_32
                             Dim objXmlNSManager As New XmlNamespaceManager(objNameTable)
                             clsXml.AddNamespace(objXmlNSManager)
 
-                            fileName = clsPowerPointQuest.WritePowerPointXML(_PowerPoint.App)
-                            If fileName.Length > 0 Then
+                            xmlFolder = clsPowerPointQuest.WritePowerPointXML(_PowerPoint.App)
+                            If xmlFolder.Length > 0 Then
                                 ' The slide XML part is chosen by the slide's position, giving
                                 ' slide<N>.xml for slide N.
-                                doc.LoadXml(My.Computer.FileSystem.ReadAllText(System.IO.Path.Combine(fileName, "ppt\slides\slide" & slideNumber & ".xml")))
+                                doc.LoadXml(My.Computer.FileSystem.ReadAllText(System.IO.Path.Combine(xmlFolder, "ppt\slides\slide" & slideNumber & ".xml")))
                                 Dim nodeVideo As XmlNode = doc.SelectSingleNode("/p:sld/p:timing/p:tnLst/p:par/p:cTn/p:childTnLst/p:video", objXmlNSManager)
                                 Dim nodeVideoMedia As XmlNode = doc.SelectSingleNode("/p:sld/p:timing/p:tnLst/p:par/p:cTn/p:childTnLst/p:video/p:cMediaNode", objXmlNSManager)
                                 If nodeVideo IsNot Nothing Then
@@ -72,8 +72,8 @@ Public Class Q5_32
             logger.Warn("QE03")
             result.AddResult(False)
         Finally
-            ' Runs even after an exception. If the export never ran, fileName is still "".
-            clsPowerPointQuest.DeletePowerPointXML(fileName)
+            ' Runs even after an exception. If the export never ran, xmlFolder is still "".
+            clsPowerPointQuest.DeletePowerPointXML(xmlFolder)
         End Try
         logger.Info("QE02")
         Return result.IsRight

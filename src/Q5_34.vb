@@ -8,7 +8,7 @@ Public Class Q5_34
 
     Protected Overrides Function Mark() As Boolean
         Dim result As New clsResult()
-        Dim fileName As String = ""
+        Dim xmlFolder As String = ""
         logger.Info("QE01")
         Try
             Dim pre As PowerPoint.Presentation = _PowerPoint.App.ActivePresentation
@@ -20,9 +20,9 @@ Public Class Q5_34
                 Dim objXmlNSManager As New XmlNamespaceManager(objNameTable)
                 clsXml.AddNamespace(objXmlNSManager)
 
-                fileName = clsPowerPointQuest.WritePowerPointXML(_PowerPoint.App)
-                If fileName.Length > 0 Then
-                    doc.LoadXml(My.Computer.FileSystem.ReadAllText(System.IO.Path.Combine(fileName, "ppt\slides\slide12.xml")))
+                xmlFolder = clsPowerPointQuest.WritePowerPointXML(_PowerPoint.App)
+                If xmlFolder.Length > 0 Then
+                    doc.LoadXml(My.Computer.FileSystem.ReadAllText(System.IO.Path.Combine(xmlFolder, "ppt\slides\slide12.xml")))
                     Dim nodes As XmlNodeList = doc.SelectNodes("//p:bg", objXmlNSManager)
 
                     ' The descendant search counts every p:bg in slide 12, so exactly one is
@@ -56,7 +56,7 @@ Public Class Q5_34
             logger.Warn("QE03")
             result.AddResult(False)
         Finally
-            clsPowerPointQuest.DeletePowerPointXML(fileName)
+            clsPowerPointQuest.DeletePowerPointXML(xmlFolder)
         End Try
         logger.Info("QE02")
         Return result.IsRight

@@ -8,7 +8,7 @@ Public Class Q5_35
 
     Protected Overrides Function Mark() As Boolean
         Dim result As New clsResult()
-        Dim fileName As String = ""
+        Dim xmlFolder As String = ""
         logger.Info("QE01")
         Try
             Dim doc As New XmlDocument()
@@ -16,10 +16,10 @@ Public Class Q5_35
             Dim objXmlNSManager As New XmlNamespaceManager(objNameTable)
             clsXml.AddNamespace(objXmlNSManager)
 
-            fileName = clsPowerPointQuest.WritePowerPointXML(_PowerPoint.App)
-            If fileName.Length > 0 Then
+            xmlFolder = clsPowerPointQuest.WritePowerPointXML(_PowerPoint.App)
+            If xmlFolder.Length > 0 Then
                 ' Font embedding options are stored as attributes on the root of presentation.xml.
-                doc.LoadXml(My.Computer.FileSystem.ReadAllText(System.IO.Path.Combine(fileName, "ppt\presentation.xml")))
+                doc.LoadXml(My.Computer.FileSystem.ReadAllText(System.IO.Path.Combine(xmlFolder, "ppt\presentation.xml")))
                 Dim rootPresentationNode As XmlNode = doc.SelectSingleNode("/p:presentation", objXmlNSManager)
 
                 ' Both attributes must be present and equal to "1". AndAlso keeps a missing
@@ -34,7 +34,7 @@ Public Class Q5_35
             logger.Warn("QE03")
             result.AddResult(False)
         Finally
-            clsPowerPointQuest.DeletePowerPointXML(fileName)
+            clsPowerPointQuest.DeletePowerPointXML(xmlFolder)
         End Try
         logger.Info("QE02")
         Return result.IsRight
