@@ -166,8 +166,7 @@ Public Class Q5_13 : Inherits Q5Base
             '保存先のバックアップXMLファイルを削除する
             Dim desktopPathRst = Path.Combine(
             Environment.GetFolderPath(System.Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, "Result")
-            Dim bkNameRst = "settingBackup.xml"
-            Dim desktopFileRst = Path.Combine(desktopPathRst, bkNameRst)
+            Dim desktopFileRst = Path.Combine(desktopPathRst, "settingBackup.xml")
             With MOS365.fomExam
                 ' After the exam ends, the settingBackup.xml in the Result folder is removed.
                 If .ExamEnd AndAlso IO.File.Exists(desktopFileRst) Then
@@ -697,8 +696,7 @@ Public Class Q5_19 : Inherits Q5Base
             Dim prs = _PowerPoint.App.ActivePresentation
             Dim sldNo = findSlideNumber("図書館からのお知らせ")
             Dim pptXMl As New XmlDocument
-            Dim nt As XmlNameTable = pptXMl.NameTable
-            Dim nsmgr As XmlNamespaceManager = New XmlNamespaceManager(nt)
+            Dim nsmgr As XmlNamespaceManager = New XmlNamespaceManager(pptXMl.NameTable)
 
             ' This registers the "p" prefix used in the XPath queries below.
             Call clsXml.AddNamespace(nsmgr)

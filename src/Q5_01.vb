@@ -287,8 +287,7 @@ Public Class Q5_01
             End If
 
             strResultFolder = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, "Result")
-            Dim strResultName As String = "settingBackup.xml"
-            strResultPath = IO.Path.Combine(strResultFolder, strResultName)
+            strResultPath = IO.Path.Combine(strResultFolder, "settingBackup.xml")
             ' After the exam only the copy in the Result folder is removed. The backup file is
             ' left as it is.
             If frmExam.ExamEnd AndAlso IO.File.Exists(strResultPath) Then
@@ -339,8 +338,7 @@ Public Class Q5_01
                 mySld = _PowerPoint.App.ActivePresentation.Slides(slideNo)
                 Dim obj As PowerPoint.Shape = Nothing
                 Dim flg As Boolean = False
-                Dim slideCount As Integer = mySld.Shapes.Count
-                For n As Integer = 1 To slideCount
+                For n As Integer = 1 To mySld.Shapes.Count
                     obj = mySld.Shapes(n)
                     ' The placeholder is matched by its Japanese or its English name. If neither
                     ' is found, flg stays False and the slide is marked wrong.

@@ -16,9 +16,8 @@ Public Class Q5_02
             If slideNo > 0 Then
 
                 mySld = _PowerPoint.App.ActivePresentation.Slides(slideNo)
-                Dim slideCount As Integer = mySld.Shapes.Count
 
-                For n As Integer = 1 To slideCount
+                For n As Integer = 1 To mySld.Shapes.Count
                     ' Only the first table on the slide is graded. Exit For stops there even if a
                     ' later table would match.
                     If mySld.Shapes(n).HasTable Then

@@ -7,7 +7,6 @@ Public Class Q5_03
         Dim slideNo As Integer
         Dim mySld As PowerPoint.Slide
         Dim objAnim As PowerPoint.AnimationSettings
-        Dim slideCount As Integer
 
         logger.Info("QE01")
 
@@ -19,9 +18,8 @@ Public Class Q5_03
             If slideNo > 0 Then
 
                 mySld = _PowerPoint.App.ActivePresentation.Slides(slideNo)
-                slideCount = mySld.Shapes.Count
 
-                For n As Integer = 1 To slideCount
+                For n As Integer = 1 To mySld.Shapes.Count
                     ' Only a picture with exactly this name is graded. Each match adds one result,
                     ' so when no shape matches, no result is added.
                     If mySld.Shapes(n).Type = Microsoft.Office.Core.MsoShapeType.msoPicture Then

@@ -18,8 +18,7 @@ Public Class Q5_05
                 ' A slide with no comments fails without unpacking the file.
                 If _PowerPoint.App.ActivePresentation.Slides(i).Comments.Count <> 0 Then
                     Dim xmlDoc As New Xml.XmlDocument
-                    Dim nt As Xml.XmlNameTable = xmlDoc.NameTable
-                    Dim nsmgr As New Xml.XmlNamespaceManager(nt)
+                    Dim nsmgr As New Xml.XmlNamespaceManager(xmlDoc.NameTable)
                     clsXml.AddNamespace(nsmgr)
                     xml = WritePowerPointXML(_PowerPoint.App)
                     If xml.Length > 0 Then

@@ -81,9 +81,7 @@ Public Class Q5_07
                 If Not IsNothing(projectSettingNode) Then
                     ' 設定保存。
                     For Each settingNode As XmlNode In projectSettingNode
-                        Dim name As String = settingNode.LocalName
-
-                        Select Case name
+                        Select Case settingNode.LocalName
                             Case "PrintOptions5_1_7_S"
                                 ' CInt throws on text that is not numeric, and nothing in this
                                 ' method catches it.
@@ -177,7 +175,7 @@ Public Class Q5_07
                 ' PpPrintRangeType member name. Mark accepts this state when SectionIndex is 2.
                 Case "0"
                     ' Section index 0 is not recorded.
-                    If CInt(presen.PrintOptions.SectionIndex) <> 0 Then
+                    If presen.PrintOptions.SectionIndex <> 0 Then
                         printOptionSection = presen.PrintOptions.SectionIndex.ToString
                     End If
             End Select
@@ -345,8 +343,7 @@ Public Class Q5_07
                 End If
 
                 Dim resultFolder As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, "Result")
-                Dim resultFileName As String = "settingBackup.xml"
-                Dim resultXml As String = Path.Combine(resultFolder, resultFileName)
+                Dim resultXml As String = Path.Combine(resultFolder, "settingBackup.xml")
 
                 ' After the exam ends, the settings file in the Result folder is deleted. During
                 ' the exam it is left alone.

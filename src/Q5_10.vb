@@ -21,7 +21,6 @@ Public Class Q5_10
             Dim slideIndex As Integer
             Dim pPre = _PowerPoint.App.ActivePresentation
 
-            Dim buf As Integer
             Dim count As Integer = 0
 
             slideIndex = findSlideNumber("具体的施策①")
@@ -38,8 +37,7 @@ Public Class Q5_10
                     With slide.Shapes(s)
                         ' If a shape name has no space, LastIndexOf returns -1. Substring then
                         ' throws, and the catch fails the whole check.
-                        buf = .Name.LastIndexOf(" ")
-                        If .Name.Substring(0, buf) = "TextBox" Then
+                        If .Name.Substring(0, .Name.LastIndexOf(" ")) = "TextBox" Then
                             ' The text is widened first, so half-width and full-width forms of the
                             ' same characters both match.
                             rtn.AddResult(StrConv(.TextFrame.TextRange.Text, VbStrConv.Wide) = "無駄にしない！")

@@ -26,8 +26,7 @@ Public Class Q5_12
             Dim slideIndex3 As Integer = findSlideNumber("具体的施策③")
 
             Dim doc As New XmlDocument
-            Dim ntb As XmlNameTable = doc.NameTable
-            Dim ns As New XmlNamespaceManager(ntb)
+            Dim ns As New XmlNamespaceManager(doc.NameTable)
 
             Call clsXml.AddNamespace(ns) '名前空間を追加
 

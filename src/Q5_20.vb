@@ -25,7 +25,6 @@ Public Class Q5_20
                 For i As Integer = 1 To iCustomCount
                     'スライドレイアウト13があることを確認する。
                     If presentation.SlideMaster.CustomLayouts(i).Name = "映画紹介" Then
-                        Dim shapeCount As Integer = 0
                         ' These numbers are in points. Top and Left accept ±6 of them, while Width
                         ' and Height must match exactly.
                         Dim defTop As Single = 155
@@ -55,19 +54,15 @@ Public Class Q5_20
 
                         ' The count is checked on its own, so extra or missing shapes fail even
                         ' when every remaining shape matches.
-                        shapeCount = presentation.SlideMaster.CustomLayouts(i).Shapes.Count
-
                         'プレースホルダー数を確認する。
-                        vRet.AddResult(shapeCount = 6)
+                        vRet.AddResult(presentation.SlideMaster.CustomLayouts(i).Shapes.Count = 6)
                         'プレースホルダーたちが期待される位置とサイズと色であることを確認する。
                         For Each shp As PowerPoint.Shape In presentation.SlideMaster.CustomLayouts(i).Shapes
-                            Dim iPos As Integer = 0
                             Dim shapeName As String = shp.Name
                             ' Drops the trailing " n" suffix, so "Title 1" becomes "Title". A name
                             ' without a space gives -1 here, Substring throws, and the catch marks
                             ' the task as failed.
-                            iPos = shapeName.LastIndexOf(" ")
-                            shapeName = shapeName.Substring(0, iPos)
+                            shapeName = shapeName.Substring(0, shapeName.LastIndexOf(" "))
 
                             If shapeName = "Title" Then
                                 ' With defTitleTop = 22.376062, any Top from 16.376062 through

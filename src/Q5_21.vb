@@ -24,8 +24,7 @@ Public Class Q5_21
                 Dim presentation As PowerPoint.Presentation = App.ActivePresentation
                 Dim slide As PowerPoint.Slide = presentation.Slides(iSlideNumber)
                 Dim xmlDoc As New XmlDocument
-                Dim xmlTable As XmlNameTable = xmlDoc.NameTable
-                Dim nsmManager As New XmlNamespaceManager(xmlTable)
+                Dim nsmManager As New XmlNamespaceManager(xmlDoc.NameTable)
                 clsXml.AddNamespace(nsmManager)
                 Dim id As String = ""
                 Dim cnt As Integer = 0

@@ -57,8 +57,7 @@ Public Class Q5_31
 
                 If System.IO.File.Exists(loadFilePath) Then
                     '第1の部屋 要素'root'を取得
-                    Dim str = My.Computer.FileSystem.ReadAllText(loadFilePath)
-                    doc.LoadXml(str)
+                    doc.LoadXml(My.Computer.FileSystem.ReadAllText(loadFilePath))
                     ' The file must have a root element, or the chained call fails. A missing
                     ' Exam5_Project6 leaves all three values at zero.
                     nd = doc.SelectSingleNode("root").SelectSingleNode("Exam5_Project6")
@@ -121,12 +120,9 @@ Public Class Q5_31
             ' When the exam has ended, neither branch runs, needSave stays False and the backup
             ' file is not touched.
             If System.IO.File.Exists(backupFilePath) = False AndAlso exam.ExamEnd = False Then
-                Dim pi As System.Xml.XmlProcessingInstruction
-                Dim encoding As String = "Shift_JIS"
                 ' The declaration node is appended before root, so it is the first node in the
                 ' saved file.
-                pi = doc.CreateProcessingInstruction("xml", "version=""1.0"" encoding=""" & encoding & """")
-                doc.AppendChild(pi)
+                doc.AppendChild(doc.CreateProcessingInstruction("xml", "version=""1.0"" encoding=""Shift_JIS"""))
                 nd = doc.CreateElement("root")
                 doc.AppendChild(nd)
                 xNode = doc.CreateElement("Exam5_Project6")
@@ -156,8 +152,7 @@ Public Class Q5_31
                 End If
                 needSave = True
             ElseIf exam.ExamEnd = False Then
-                Dim str = My.Computer.FileSystem.ReadAllText(backupFilePath)
-                doc.LoadXml(str)
+                doc.LoadXml(My.Computer.FileSystem.ReadAllText(backupFilePath))
                 nd = doc.SelectSingleNode("root")
                 xNode = nd.SelectSingleNode("Exam5_Project6")
                 Dim xnList As System.Xml.XmlNodeList = nd.ChildNodes
@@ -220,8 +215,7 @@ Public Class Q5_31
         Dim doc As New System.Xml.XmlDocument()
         Dim xNode As System.Xml.XmlNode = Nothing
         If IO.File.Exists(backupFilePath) Then
-            Dim str = My.Computer.FileSystem.ReadAllText(backupFilePath)
-            doc.LoadXml(str)
+            doc.LoadXml(My.Computer.FileSystem.ReadAllText(backupFilePath))
             xNode = doc.SelectSingleNode("root").SelectSingleNode("Exam5_Project6")
             ' The element is emptied rather than removed. The reader then finds no children and keeps
             ' PowerPoint's current settings next session.
@@ -272,10 +266,7 @@ Public Class Q5_31
             ' The same two branches as in AfterProject: a new file is built when none exists, and
             ' an existing one has only its Exam5_Project6 element replaced.
             If System.IO.File.Exists(backupFilePath) = False AndAlso exam.ExamEnd = False Then
-                Dim pi As System.Xml.XmlProcessingInstruction
-                Dim encoding As String = "Shift_JIS"
-                pi = doc.CreateProcessingInstruction("xml", "version=""1.0"" encoding=""" & encoding & """")
-                doc.AppendChild(pi)
+                doc.AppendChild(doc.CreateProcessingInstruction("xml", "version=""1.0"" encoding=""Shift_JIS"""))
                 nd = doc.CreateElement("root")
                 doc.AppendChild(nd)
                 xNode = doc.CreateElement("Exam5_Project6")
@@ -302,8 +293,7 @@ Public Class Q5_31
                 End If
                 needSave = True
             ElseIf exam.ExamEnd = False Then
-                Dim str = My.Computer.FileSystem.ReadAllText(backupFilePath)
-                doc.LoadXml(str)
+                doc.LoadXml(My.Computer.FileSystem.ReadAllText(backupFilePath))
                 nd = doc.SelectSingleNode("root")
                 xNode = nd.SelectSingleNode("Exam5_Project6")
                 Dim xnList As System.Xml.XmlNodeList = nd.ChildNodes

@@ -32,8 +32,7 @@ Public Class Q5_32
                         ' results so far are right.
                         If result.IsRight Then
                             Dim doc As New XmlDocument()
-                            Dim objNameTable As XmlNameTable = doc.NameTable
-                            Dim objXmlNSManager As New XmlNamespaceManager(objNameTable)
+                            Dim objXmlNSManager As New XmlNamespaceManager(doc.NameTable)
                             clsXml.AddNamespace(objXmlNSManager)
 
                             xmlFolder = clsPowerPointQuest.WritePowerPointXML(_PowerPoint.App)

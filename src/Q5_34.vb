@@ -16,8 +16,7 @@ Public Class Q5_34
             ' rules below depend on that count.
             If pre.Slides.Count = 12 Then
                 Dim doc As New XmlDocument()
-                Dim objNameTable As XmlNameTable = doc.NameTable
-                Dim objXmlNSManager As New XmlNamespaceManager(objNameTable)
+                Dim objXmlNSManager As New XmlNamespaceManager(doc.NameTable)
                 clsXml.AddNamespace(objXmlNSManager)
 
                 xmlFolder = clsPowerPointQuest.WritePowerPointXML(_PowerPoint.App)

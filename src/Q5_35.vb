@@ -12,8 +12,7 @@ Public Class Q5_35
         logger.Info("QE01")
         Try
             Dim doc As New XmlDocument()
-            Dim objNameTable As XmlNameTable = doc.NameTable
-            Dim objXmlNSManager As New XmlNamespaceManager(objNameTable)
+            Dim objXmlNSManager As New XmlNamespaceManager(doc.NameTable)
             clsXml.AddNamespace(objXmlNSManager)
 
             xmlFolder = clsPowerPointQuest.WritePowerPointXML(_PowerPoint.App)
