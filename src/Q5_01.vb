@@ -297,12 +297,12 @@ Public Class Q5_01
     End Sub
 
     ''' <summary>
-    ''' Runs only for review mode 0 or Project. It empties the saved print settings, so the next
+    ''' Runs only for review mode None or Project. It empties the saved print settings, so the next
     ''' BeforeProject finds no values and applies none. A missing backup file leaves nothing to
     ''' clear.
     ''' </summary>
     Public Overrides Sub AfterClose()
-        If My.Forms.fomExam.ReviewMode = 0 OrElse My.Forms.fomExam.ReviewMode = fomExam.ReviewModes.Project Then
+        If My.Forms.fomExam.ReviewMode = fomExam.ReviewModes.None OrElse My.Forms.fomExam.ReviewMode = fomExam.ReviewModes.Project Then
             Dim strFolderPath As String = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
             _App.CloseOffice(False)
 

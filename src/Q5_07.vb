@@ -386,7 +386,7 @@ Public Class Q5_07
     ''' <summary>
     ''' Adds two results. The first checks whether slides 2 and 3 are the print range, as one range,
     ''' two one-slide ranges, or section 2 with RangeType 0. The second checks whether OutputType is
-    ''' 1.
+    ''' ppPrintOutputSlides.
     ''' </summary>
     Protected Overrides Function Mark() As Boolean
         Dim res As New clsResult
@@ -426,9 +426,9 @@ Public Class Q5_07
             Else
                 res.AddResult(False)
             End If
-            ' This is a second, separate result. 1 is ppPrintOutputSlides, which prints each slide
-            ' as a full page.
-            res.AddResult(presen.PrintOptions.OutputType = 1)
+            ' This is a second, separate result. ppPrintOutputSlides prints each slide as a full
+            ' page.
+            res.AddResult(presen.PrintOptions.OutputType = PpPrintOutputType.ppPrintOutputSlides)
 
             Dim sRangeType As String = ""
             Dim s1 As String = ""

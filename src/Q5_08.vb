@@ -30,7 +30,7 @@ Public Class Q5_08
             'あらかじめ保存されている設定内容を読み込み
             Dim bakSettingReadFilePath As String = ""
             ' Used as the view mode when no saved value is found.
-            Dim set_view_type = 9
+            Dim set_view_type As Integer = PowerPoint.PpViewType.ppViewNormal
 
             With My.Forms.fomExam
 
@@ -78,8 +78,8 @@ Public Class Q5_08
                 End If
             End With
 
-            ' 9 is applied when no saved ViewMode exists. An empty or missing Exam5_Project2
-            ' section, for example after AfterClose clears it, therefore always gives 9.
+            ' ppViewNormal applies when no ViewMode is saved. An empty or missing Exam5_Project2
+            ' section, for example after AfterClose clears it, therefore always gives ppViewNormal.
             _PowerPoint.App.ActiveWindow.ViewType = set_view_type
         End If
     End Sub

@@ -266,9 +266,9 @@ Public Class Q5_30
                         'サイズが28で、フォントスタイルが斜体で、太字じゃない
                         result.AddResult(shp.TextFrame2.TextRange.Font.Size = 28)
                         result.AddResult(shp.TextFrame2.TextRange.Font.Italic)
-                        ' TextFrame2 fonts report MsoTriState, where 0 means not bold, so a mixed
-                        ' run fails this check.
-                        result.AddResult(shp.TextFrame2.TextRange.Font.Bold = 0)
+                        ' TextFrame2 fonts report MsoTriState, where msoFalse means not bold, so a
+                        ' mixed run fails this check.
+                        result.AddResult(shp.TextFrame2.TextRange.Font.Bold = Microsoft.Office.Core.MsoTriState.msoFalse)
                         ' A partly italic range reads as mixed (-2), and any non-zero value passed
                         ' to AddResult counts as True, so each character is also checked on its
                         ' own.

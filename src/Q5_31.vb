@@ -236,10 +236,10 @@ Public Class Q5_31
 #Region "問題1"
             Dim pptPres As Microsoft.Office.Interop.PowerPoint.Presentation
             pptPres = _PowerPoint.App.ActivePresentation
-            ' The three settings are compared as raw numbers. OutputType must be 8, HandoutOrder 2
-            ' and PrintColorType 3, and all three must hold.
+            ' OutputType must be 8 and PrintColorType 3, compared as raw numbers, and HandoutOrder
+            ' must be ppPrintHandoutHorizontalFirst. All three must hold.
             result.AddResult(pptPres.PrintOptions.OutputType = 8)
-            result.AddResult(pptPres.PrintOptions.HandoutOrder = 2)
+            result.AddResult(pptPres.PrintOptions.HandoutOrder = Microsoft.Office.Interop.PowerPoint.PpPrintHandoutOrder.ppPrintHandoutHorizontalFirst)
             result.AddResult(pptPres.PrintOptions.PrintColorType = 3)
 
             Dim forOutputType As Integer = 0
