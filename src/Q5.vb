@@ -476,14 +476,14 @@ Public Class Q5_15 : Inherits Q5Base
                         ' AllNodes is in document order, so each level-1 node is directly followed
                         ' by its level-2 child.
                         result.AddResult(SmartArtNodes(1).Level = 1)
-                        'レベル２は利用できる人の下に、能県内在住・在勤・在学の者」
+                        'レベル２は利用できる人の下に、「県内在住・在勤・在学の方」
                         result.AddResult(SmartArtNodes(2).TextFrame2.TextRange.Text = "県内在住・在勤・在学の方")
                         result.AddResult(SmartArtNodes(2).Level = 2)
 
                         result.AddResult(SmartArtNodes(3).TextFrame2.TextRange.Text = "利用申込")
                         result.AddResult(SmartArtNodes(3).Level = 1)
 
-                        'レベル２は利息申込の下に、「利用月の6か月前から」
+                        'レベル２は利用申込の下に、「利用月の6か月前から」
                         result.AddResult(SmartArtNodes(4).TextFrame2.TextRange.Text = "利用月の6か月前から")
                         result.AddResult(SmartArtNodes(4).Level = 2)
                     Else
@@ -680,7 +680,6 @@ End Class
 ''' </summary>
 Public Class Q5_19 : Inherits Q5Base
     Private logger As ILog = LogManager.GetLogger("LQ519")
-    'テスト用に再設計50405
     Public Overrides Sub BeforeProject(isTask As Boolean)
         ' The window is put back to normal view before the task starts.
         _PowerPoint.App.ActiveWindow.ViewType = PowerPoint.PpViewType.ppViewNormal

@@ -9,7 +9,7 @@ Public Class Q5_01
     ''' <summary>
     ''' Restores the print settings that AfterProject saved for this task. This does not call
     ''' MyBase.BeforeProject, so the wait and the guide and command-bar steps of Q5Base are not run
-    ''' for this question. Nothing happens when isTask is True.
+    ''' for this question. When isTask is True only the view is switched to normal.
     ''' </summary>
     Public Overrides Sub BeforeProject(isTask As Boolean)
         _PowerPoint.App.ActiveWindow.ViewType = PowerPoint.PpViewType.ppViewNormal

@@ -266,7 +266,7 @@ Public Class Q5_07
                     Dim valueText As XmlText = Nothing
 
                     If Not IsNothing(projectSettingNode) Then
-                        ' Projectを削除した場合は、プロジェクト設定を削除する。
+                        ' 既存の設定をいったん空にしてから書き直す。
                         projectSettingNode.RemoveAll()
                         settingsXmlDocument.Save(settingHistory)
 
@@ -552,7 +552,7 @@ Public Class Q5_07
                     Dim valueText As XmlText = Nothing
 
                     If Not IsNothing(NodeProject) Then
-                        ' Projectを削除した場合は、プロジェクト設定を削除する。
+                        ' 既存の設定をいったん空にしてから書き直す。
                         NodeProject.RemoveAll()
                         xmlDoc.Save(sHPath)
 

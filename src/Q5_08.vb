@@ -36,7 +36,7 @@ Public Class Q5_08
 
                 '表示モード
 
-                'Xmlファイルが存在しない かつ 試験中
+                'バックアップフォルダが存在しない かつ 試験中
                 If .ExamEnd = False AndAlso System.IO.Directory.Exists(bakFolder) = False Then
                     System.IO.Directory.CreateDirectory(bakFolder)
                 End If
@@ -84,7 +84,7 @@ Public Class Q5_08
         End If
     End Sub
 
-    '作成処理　標準モードの時にデスクトップに保存ファイルを作成する
+    '作成処理　標準モードの時に履歴のbackupフォルダに保存ファイルを作成する
     Public Overrides Sub AfterProject(isTask As Boolean)
         If isTask = True Then
         Else

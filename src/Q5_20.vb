@@ -23,7 +23,7 @@ Public Class Q5_20
             ' Any other layout count fails at once, and no layout is inspected.
             If iCustomCount = 13 Then
                 For i As Integer = 1 To iCustomCount
-                    'スライドレイアウト13があることを確認する。
+                    'レイアウト「映画紹介」があることを確認する。
                     If presentation.SlideMaster.CustomLayouts(i).Name = "映画紹介" Then
                         ' These numbers are in points. Top and Left accept ±6 of them, while Width
                         ' and Height must match exactly.
