@@ -28,7 +28,7 @@ Public Class Q4_01
         Dim sourceFolder As String = System.IO.Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.DesktopDirectory),
             clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
 
-        Dim HistoyFolder As String = System.IO.Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
+        Dim HistoryFolder As String = System.IO.Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
         Dim ExamFileName As String = "settingBackup.xml"
         Dim presentation As Microsoft.Office.Interop.PowerPoint.Presentation =
             App.ActivePresentation
@@ -42,13 +42,13 @@ Public Class Q4_01
 
             If .ExamEnd = False Then
                 ' File.Copy below throws when the target folder does not exist.
-                If Not System.IO.Directory.Exists(HistoyFolder) Then
-                    System.IO.Directory.CreateDirectory(HistoyFolder)
+                If Not System.IO.Directory.Exists(HistoryFolder) Then
+                    System.IO.Directory.CreateDirectory(HistoryFolder)
                 End If
             End If
 
             Dim filePath As String = System.IO.Path.Combine(sourceFolder, ExamFileName)
-            Dim HistoryPath As String = System.IO.Path.Combine(HistoyFolder, ExamFileName)
+            Dim HistoryPath As String = System.IO.Path.Combine(HistoryFolder, ExamFileName)
 
             If .ExamEnd = False AndAlso System.IO.File.Exists(filePath) Then
                 ' File.Copy without overwrite throws if the target exists, so the old backup is
@@ -149,10 +149,10 @@ Public Class Q4_01
         'すでにresultフォルダにファイルがあれば上書き可能かもしれない
         'チェックをかけないとならない
         'インストールと異なりresultにファイルが存在する場合前のファイルが残っている可能性あり
-        Dim sourceFolder2 As String = System.IO.Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.DesktopDirectory),
+        Dim resultFolder As String = System.IO.Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.DesktopDirectory),
 clsMos._StudyDocumentsFolderName, "Result")
-        Dim HistoyFolder2 As String = "settingBackup.xml"
-        Dim filePath2 As String = System.IO.Path.Combine(sourceFolder2, HistoyFolder2)
+        Dim resultFileName As String = "settingBackup.xml"
+        Dim filePath2 As String = System.IO.Path.Combine(resultFolder, resultFileName)
         ' At marking, a settingBackup.xml left in the Result folder is removed.
         If MOS365.fomExam.ExamEnd = True AndAlso System.IO.File.Exists(filePath2) = True Then
             System.IO.File.Delete(filePath2)
@@ -174,9 +174,9 @@ clsMos._StudyDocumentsFolderName, "Result")
 
 
         Dim ExamFileName As String = "settingBackup.xml"
-        Dim HistoyFolder As String = System.IO.Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
+        Dim HistoryFolder As String = System.IO.Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
 
-        Dim filePath As String = System.IO.Path.Combine(HistoyFolder, ExamFileName)
+        Dim filePath As String = System.IO.Path.Combine(HistoryFolder, ExamFileName)
         'fileが存在しなければ作成   あれば  
         '１問目終了時に作る、２問目終了時に上書き
         'あった場合
@@ -222,8 +222,8 @@ clsMos._StudyDocumentsFolderName, "Result")
             Next
 
             ' Save throws if the folder does not exist.
-            If Not System.IO.Directory.Exists(HistoyFolder) Then
-                System.IO.Directory.CreateDirectory(HistoyFolder)
+            If Not System.IO.Directory.Exists(HistoryFolder) Then
+                System.IO.Directory.CreateDirectory(HistoryFolder)
             End If
 
             rdoc.Save(filePath)
@@ -272,8 +272,8 @@ clsMos._StudyDocumentsFolderName, "Result")
                     objNode.AppendChild(objText)
                 Next
 
-                If Not System.IO.Directory.Exists(HistoyFolder) Then
-                    System.IO.Directory.CreateDirectory(HistoyFolder)
+                If Not System.IO.Directory.Exists(HistoryFolder) Then
+                    System.IO.Directory.CreateDirectory(HistoryFolder)
                 End If
 
                 rdoc.Save(filePath)
@@ -313,10 +313,10 @@ clsMos._StudyDocumentsFolderName, "Result")
         Dim sourceFolder _
             As String = System.IO.Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.DesktopDirectory),
             clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
-        Dim HistoyFolder As String = System.IO.Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
+        Dim HistoryFolder As String = System.IO.Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
 
         Dim ExamFileName As String = "settingBackup.xml"
-        Dim HistoryPath As String = System.IO.Path.Combine(HistoyFolder, ExamFileName)
+        Dim HistoryPath As String = System.IO.Path.Combine(HistoryFolder, ExamFileName)
         Dim Xdoc As New Xml.XmlDocument
         Dim nodeRoot As Xml.XmlNode = Nothing
 
@@ -352,38 +352,38 @@ clsMos._StudyDocumentsFolderName, "Result")
                 presentation.Slides(slideNumber).Shapes(3), Microsoft.Office.Interop.PowerPoint.Shape)
 
             'DisplayGuidesがfalse
-            Dim countVerticalNo As Integer = 0
+            Dim matchedGuideCount As Integer = 0
             result.AddResult(App.DisplayGuides = Microsoft.Office.Core.MsoTriState.msoFalse)
             ' Only horizontal and vertical guides are tested. Exactly two matches are required.
             For i = 1 To presentation.Guides.Count
                 Select Case presentation.Guides(i).Orientation
                     Case Is = Microsoft.Office.Interop.PowerPoint.PpGuideOrientation.ppHorizontalGuide
                         If presentation.Guides(i).Position = 469 Then
-                            countVerticalNo += 1
+                            matchedGuideCount += 1
                         End If
                     Case Is = Microsoft.Office.Interop.PowerPoint.PpGuideOrientation.ppVerticalGuide
                         If presentation.Guides(i).Position = 849 Then
-                            countVerticalNo += 1
+                            matchedGuideCount += 1
                         End If
                     Case Else
                         Continue For
                 End Select
             Next
-            result.AddResult(countVerticalNo = 2)
+            result.AddResult(matchedGuideCount = 2)
 
             '図１について
             'バウンディングボックスが両方のガイド線（位置）に一致す
-            Dim Top As Double = TableShape.Top + TableShape.Height
-            Dim Left As Double = TableShape.Left + TableShape.Width
-            result.AddResult(453.5 < Top AndAlso Top < 482.0)
-            result.AddResult(836.1 < Left AndAlso Left < 864.6)
+            Dim shapeBottom As Double = TableShape.Top + TableShape.Height
+            Dim shapeRight As Double = TableShape.Left + TableShape.Width
+            result.AddResult(453.5 < shapeBottom AndAlso shapeBottom < 482.0)
+            result.AddResult(836.1 < shapeRight AndAlso shapeRight < 864.6)
 
             ' Saves the current guide state with the same layout and rules as AfterProject.
             ' Because this is inside the Try, a write error adds a failed check.
             Dim ExamFileName As String = "settingBackup.xml"
-            Dim HistoyFolder As String = System.IO.Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
+            Dim HistoryFolder As String = System.IO.Path.Combine(clsMosBase.GetHistoryFolderPath(), "backup")
 
-            Dim filePath As String = System.IO.Path.Combine(HistoyFolder, ExamFileName)
+            Dim filePath As String = System.IO.Path.Combine(HistoryFolder, ExamFileName)
             'fileが存在しなければ作成   あれば  
             '１問目終了時に作る、２問目終了時に上書き
             'あった場合
@@ -422,8 +422,8 @@ clsMos._StudyDocumentsFolderName, "Result")
                         objNode.AppendChild(objText)
                     Next
 
-                    If Not System.IO.Directory.Exists(HistoyFolder) Then
-                        System.IO.Directory.CreateDirectory(HistoyFolder)
+                    If Not System.IO.Directory.Exists(HistoryFolder) Then
+                        System.IO.Directory.CreateDirectory(HistoryFolder)
                     End If
 
                     rdoc.Save(filePath)
@@ -470,8 +470,8 @@ clsMos._StudyDocumentsFolderName, "Result")
                             objNode.AppendChild(objText)
                         Next
 
-                        If Not System.IO.Directory.Exists(HistoyFolder) Then
-                            System.IO.Directory.CreateDirectory(HistoyFolder)
+                        If Not System.IO.Directory.Exists(HistoryFolder) Then
+                            System.IO.Directory.CreateDirectory(HistoryFolder)
                         End If
 
                         rdoc.Save(filePath)

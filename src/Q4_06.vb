@@ -17,9 +17,9 @@ Public Class Q4_06
     Public Overrides Sub BeforeProject(isTask As Boolean)
         If isTask Then
             _PowerPoint.App.ActiveWindow.ViewType = PowerPoint.PpViewType.ppViewNormal
-            Dim Mos01 As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
+            Dim studyPath As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
             Dim Resources As String = clsMosBase.GetResourcesFolderPath(4)
-            Dim tmpStr As String = Path.Combine(Mos01, "tea.mp4")
+            Dim tmpStr As String = Path.Combine(studyPath, "tea.mp4")
             System.IO.File.Copy(Path.Combine(Resources, "tea.mp4"), tmpStr, True)
         End If
     End Sub
@@ -29,8 +29,8 @@ Public Class Q4_06
     ''' </summary>
     Public Overrides Sub AfterProject(isTask As Boolean)
         If isTask Then
-            Dim Mos01 As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
-            System.IO.File.Delete(Path.Combine(Mos01, "tea.mp4"))
+            Dim studyPath As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
+            System.IO.File.Delete(Path.Combine(studyPath, "tea.mp4"))
         End If
     End Sub
 
@@ -49,37 +49,37 @@ Public Class Q4_06
 
                 Dim count As Integer = 0
 
-                Dim SlideRight As Single = 0 '全図形の最大右位置
-                Dim SlideLeft As Single = 0
+                Dim SlideTop As Single = 0 '全図形の最大右位置
+                Dim placeholderRight As Single = 0
                 Dim SlideHeight As Single = objPres.PageSetup.SlideHeight
                 Dim SlideWidth As Single = objPres.PageSetup.SlideWidth
-                Dim TextTop As Single = 0
+                Dim videoTop As Single = 0
                 ' Bottom edge of the third shape on the slide. It is checked against a fixed lower
                 ' limit further down.
                 Dim TextBottom As Single = Def.Top + Def.Height
-                Dim TextLeft As Single = 0
-                Dim TextHeight As Single = 0
-                Dim TextWidth As Single = 0
+                Dim videoLeft As Single = 0
+                Dim videoHeight As Single = 0
+                Dim videoWidth As Single = 0
 
                 For Each objShape As PowerPoint.Shape In objSlide.Shapes
                     If objShape.Name = "コンテンツ プレースホルダー 2" Then
                         ' This is the right edge of the content placeholder. The picture must
                         ' start at or to the right of it.
-                        SlideLeft = objShape.Left + objShape.Width
+                        placeholderRight = objShape.Left + objShape.Width
                         count += 1
                     End If
                     'テキストボックスチェック
                     Select Case objShape.Type
                         Case 16  'msoPicture
                             If objShape.Name = "tea" Then
-                                TextTop = objShape.Top
-                                TextLeft = objShape.Left
-                                TextHeight = objShape.Height
-                                TextWidth = objShape.Width
+                                videoTop = objShape.Top
+                                videoLeft = objShape.Left
+                                videoHeight = objShape.Height
+                                videoWidth = objShape.Width
                                 ' Height is taken in thousandths of a point, rounded by CInt, and
                                 ' must fall in 170078..170200. For example, 170.1 pt gives 170100
                                 ' and passes.
-                                result.AddResult((CInt(TextHeight * 1000) >= 170078 AndAlso CInt(TextHeight * 1000) <= 170200))
+                                result.AddResult((CInt(videoHeight * 1000) >= 170078 AndAlso CInt(videoHeight * 1000) <= 170200))
                                 count += 1
                             End If
                     End Select
@@ -88,12 +88,12 @@ Public Class Q4_06
                 ' Position checks run only once both the placeholder and the picture have been
                 ' counted. Otherwise DefFlg stays False and the check fails.
                 If count = 2 Then
-                    result.AddResult(SlideLeft <= TextLeft)
-                    result.AddResult(SlideRight < TextTop)
+                    result.AddResult(placeholderRight <= videoLeft)
+                    result.AddResult(SlideTop < videoTop)
                     ' Right and bottom edges are compared in thousandths, so the picture must stay
                     ' inside the slide.
-                    result.AddResult(CInt((TextLeft + TextWidth) * 1000) <= SlideWidth * 1000)
-                    result.AddResult(CInt((TextTop + TextHeight) * 1000) <= SlideHeight * 1000)
+                    result.AddResult(CInt((videoLeft + videoWidth) * 1000) <= SlideWidth * 1000)
+                    result.AddResult(CInt((videoTop + videoHeight) * 1000) <= SlideHeight * 1000)
                     result.AddResult(260.948883 <= TextBottom)
                     DefFlg = True
                 End If

@@ -28,18 +28,18 @@ Public Class Q4_10
             Dim objSlide As PowerPoint.Slide = objPres.Slides(pageSlideNumber)
             Dim smartArt As Boolean = False
             '図形名の末尾位置
-            Dim indexCount As Integer = 0
+            Dim lastSpaceIndex As Integer = 0
             Dim name As String = ""
             'スライドのタイトルチェック
             If objSlide.Shapes.Title.TextFrame2.TextRange.Text = "情報資産のライフサイクル" Then
                 For Each shape As PowerPoint.Shape In objSlide.Shapes
                     If shape.HasSmartArt = MsoTriState.msoTrue Then
-                        indexCount = 0
+                        lastSpaceIndex = 0
                         name = shape.Name
                         '末尾のインデックスを抜く
 
-                        indexCount = name.LastIndexOf(" ")
-                        name = name.Substring(0, indexCount)
+                        lastSpaceIndex = name.LastIndexOf(" ")
+                        name = name.Substring(0, lastSpaceIndex)
                         objResult.AddResult(name = "Content Placeholder")
                         smartArt = True
                     End If

@@ -22,7 +22,7 @@ Public Class Q4_12
             Dim pageSlideNumber As Integer = findSlideNumber("生涯学習講座")
             Dim objPres As PowerPoint.Presentation = _PowerPoint.App.ActivePresentation
             Dim objSlide As PowerPoint.Slide = Nothing
-            Dim objSlideCheck As Boolean = False
+            Dim pictureFound As Boolean = False
 
             Dim Def_Top As Single = 0   '図の上
             Dim Def_Left As Single = 0
@@ -41,7 +41,7 @@ Public Class Q4_12
                 objSlide = objPres.Slides(pageSlideNumber)
                 'スライドに図形が6個ある
                 Dim maxNo = objSlide.Shapes.Count
-                objSlideCheck = False
+                pictureFound = False
                 ' Exactly six shapes are required. An extra or a deleted shape fails the check.
                 If maxNo = 6 Then
                     For No = 1 To objSlide.Shapes.Count
@@ -62,14 +62,14 @@ Public Class Q4_12
                                 ' means the picture is not shifted vertically inside its crop.
                                 objResult.AddResult(184.2519 <= Def_Height AndAlso Def_Height <= 184.252)
                                 objResult.AddResult(shape.PictureFormat.Crop.PictureOffsetY = 0)
-                                objSlideCheck = True
+                                pictureFound = True
                         End Select
                     Next
-                    objResult.AddResult(objSlideCheck)
+                    objResult.AddResult(pictureFound)
 
                     ' Position checks run only when the picture was found and the text box
                     ' reference has been set.
-                    If objSlideCheck _
+                    If pictureFound _
                             AndAlso (Text_Top >= 0 AndAlso Text_Left > 0) Then
                         objResult.AddResult(Def_Top >= Text_Top)
                         objResult.AddResult(Def_Left >= Text_Left)

@@ -45,9 +45,9 @@ Public Class Q4_14
                         ' データ系列のプロパティで「組み合わせオプション」の「線」→「系列線」、
                         ' 「Y 誤差範囲」のチェックがオフかどうか。
                         Dim ser As Microsoft.Office.Interop.PowerPoint.Series = shp.Chart.SeriesCollection(1)
-                        Dim dataseries As Microsoft.Office.Interop.PowerPoint.ChartGroup = shp.Chart.ChartGroups(1)
+                        Dim chartGroup As Microsoft.Office.Interop.PowerPoint.ChartGroup = shp.Chart.ChartGroups(1)
                         result.AddResult(Not ser.HasErrorBars)
-                        result.AddResult(Not dataseries.HasSeriesLines)
+                        result.AddResult(Not chartGroup.HasSeriesLines)
 
                         Return result.IsRight
                     End If

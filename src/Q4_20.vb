@@ -55,10 +55,10 @@ Public Class Q4_20
                                         ' Uses the fourth child of am3d:trans. With fewer children
                                         ' ChildNodes(3) is Nothing, the attribute access throws,
                                         ' and the Catch records a failure.
-                                        Dim rotateX As Xml.XmlNode = trans.ChildNodes(3)
+                                        Dim rotNode As Xml.XmlNode = trans.ChildNodes(3)
                                         ' The node must carry exactly one attribute, "ay", with
                                         ' value "16200000".
-                                        If rotateX.Attributes.Count = 1 AndAlso rotateX.Attributes("ay").Value = "16200000" Then
+                                        If rotNode.Attributes.Count = 1 AndAlso rotNode.Attributes("ay").Value = "16200000" Then
                                             rotateok = True
                                             effectcnt += 1
                                         End If

@@ -27,33 +27,33 @@ Public Class Q4_22
                 Const c_CONST_NAME_Pic1 As String = "図 3"
                 Const c_CONST_NAME_Pic2 As String = "図 4"
 
-                Dim oszList(1) As Integer '//0:picture 1 , 1:picture 2
+                Dim zOrderList(1) As Integer '//0:picture 1 , 1:picture 2
                 Dim shape As Microsoft.Office.Interop.PowerPoint.Shape
 
                 ' -1 means the picture was not found. ZOrderPosition starts at 1, so it can never
                 ' be -1.
-                oszList(0) = -1
-                oszList(1) = -1
+                zOrderList(0) = -1
+                zOrderList(1) = -1
 
                 For Each shape In slide.Shapes
                     If shape.Type = Microsoft.Office.Core.MsoShapeType.msoPicture Then
                         If shape.Name = c_CONST_NAME_Pic1 Then
-                            oszList(0) = shape.ZOrderPosition
+                            zOrderList(0) = shape.ZOrderPosition
                         End If
                         If shape.Name = c_CONST_NAME_Pic2 Then
-                            oszList(1) = shape.ZOrderPosition
+                            zOrderList(1) = shape.ZOrderPosition
                         End If
                     End If
                 Next
 
                 ' If either picture is missing, the task fails at once.
-                If oszList(0) = -1 Or oszList(1) = -1 Then
+                If zOrderList(0) = -1 Or zOrderList(1) = -1 Then
                     Return False
                 End If
 
                 ' A lower z-order position lies further back, so 図 4 must sit behind 図 3. For
                 ' example, 2 < 5 passes.
-                result.AddResult(oszList(1) < oszList(0))
+                result.AddResult(zOrderList(1) < zOrderList(0))
             Else
                 result.AddResult(False)
             End If

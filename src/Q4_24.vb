@@ -103,14 +103,14 @@ Public Class Q4_24
 
         _App.CloseOffice(False)
 
-        Dim fileMyPpt, filePpt As String
-        fileMyPpt = IO.Path.Combine(desktopPath, "イベント案内.pdf")
-        filePpt = IO.Path.Combine(backupFolder, "イベント案内.pdf")
-        If IO.File.Exists(fileMyPpt) Then
-            IO.File.Delete(fileMyPpt)
+        Dim fileMyPdf, fileBackup As String
+        fileMyPdf = IO.Path.Combine(desktopPath, "イベント案内.pdf")
+        fileBackup = IO.Path.Combine(backupFolder, "イベント案内.pdf")
+        If IO.File.Exists(fileMyPdf) Then
+            IO.File.Delete(fileMyPdf)
         End If
-        If IO.File.Exists(filePpt) Then
-            IO.File.Delete(filePpt)
+        If IO.File.Exists(fileBackup) Then
+            IO.File.Delete(fileBackup)
         End If
 
         MyBase.AfterClose()

@@ -83,18 +83,18 @@ Public Class Q4_27
                             ' szTitle and val, and the caught exception records a failure.
                             For i As Integer = 1 To serieses.Count
                                 result.AddResult(serieses.Item(i).Name.ToString = szTitle(i - 1))
-                                Dim vSays As Array
+                                Dim seriesValues As Array
                                 ' Values are read from index 1 to Length, and j-1 maps each one
                                 ' onto the 0-based expected arrays.
-                                vSays = CType(serieses.Item(i).Values, Array)
-                                For j As Integer = 1 To vSays.Length
-                                    result.AddResult(CInt(vSays.GetValue(j)) = val(i - 1, j - 1))
+                                seriesValues = CType(serieses.Item(i).Values, Array)
+                                For j As Integer = 1 To seriesValues.Length
+                                    result.AddResult(CInt(seriesValues.GetValue(j)) = val(i - 1, j - 1))
                                 Next
 
-                                Dim vSays2 As Array
-                                vSays2 = CType(serieses.Item(i).XValues, Array)
-                                For j As Integer = 1 To vSays2.Length
-                                    result.AddResult(vSays2.GetValue(j).ToString = szRow(j - 1))
+                                Dim seriesXValues As Array
+                                seriesXValues = CType(serieses.Item(i).XValues, Array)
+                                For j As Integer = 1 To seriesXValues.Length
+                                    result.AddResult(seriesXValues.GetValue(j).ToString = szRow(j - 1))
                                 Next
                             Next
                             ' Without isFind, a slide with no matching chart would add no failure

@@ -13,7 +13,7 @@ Public Class Q4_31
     ''' placed inside its own box.
     ''' </summary>
     Protected Overrides Function Mark() As Boolean
-        Dim xml As String = ""
+        Dim exportFolder As String = ""
         Dim result As New clsResult
 
         logger.Info("QE01")
@@ -26,7 +26,7 @@ Public Class Q4_31
                 For Each shp As Shape In sld.Shapes
                     ' Exactly two shapes whose Type reads msoShapeTypeMixed are required.
                     ' Otherwise Exit Try skips the XML checks with no result added, and Finally
-                    ' still runs with xml empty.
+                    ' still runs with exportFolder empty.
                     If shp.Type = MsoShapeType.msoShapeTypeMixed Then
                         ct += 1
                     End If
@@ -42,16 +42,16 @@ Public Class Q4_31
                 clsXml.AddNamespace(nsmgr)
                 ' The returned string is a folder holding the unpacked package parts. An empty
                 ' string means nothing was written.
-                xml = WritePowerPointXML(_PowerPoint.App)
+                exportFolder = WritePowerPointXML(_PowerPoint.App)
                 ' Returning here still runs Finally, which deletes the folder.
-                If xml.Length <= 0 Then Return False
-                xmlDoc.LoadXml(My.Computer.FileSystem.ReadAllText(Path.Combine(xml, "ppt\slides\slide" & iPageNo & ".xml")))
+                If exportFolder.Length <= 0 Then Return False
+                xmlDoc.LoadXml(My.Computer.FileSystem.ReadAllText(Path.Combine(exportFolder, "ppt\slides\slide" & iPageNo & ".xml")))
 
                 ' Both pictures must carry a name containing セクション ズーム in their second attribute,
                 ' taken by position. A single picture without it returns False.
                 Dim n9 As Xml.XmlNodeList = xmlDoc.SelectNodes("//p:pic/p:nvPicPr/p:cNvPr", nsmgr)
                 Dim targetdata As String = ""
-                Dim picct As Integer = 0
+                Dim linkFlags As Integer = 0
                 If n9.Count = 2 Then
                     For Each ND As Xml.XmlNode In n9
                         If ND.Attributes.Item(1).Value.IndexOf("セクション ズーム") = -1 Then
@@ -65,39 +65,39 @@ Public Class Q4_31
                             'check slide2.xml.rels
                             Dim xmlDoc2 As New Xml.XmlDocument
                             Dim linkSlideName As String = ""
-                            xmlDoc2.LoadXml(My.Computer.FileSystem.ReadAllText(Path.Combine(xml, "ppt\slides\_rels\slide" & iPageNo & ".xml.rels")))
+                            xmlDoc2.LoadXml(My.Computer.FileSystem.ReadAllText(Path.Combine(exportFolder, "ppt\slides\_rels\slide" & iPageNo & ".xml.rels")))
                             linkSlideName = clsPowerPointQuest._GetXmlTargetValue(xmlDoc2, targetdata)
                             If linkSlideName = "slide4.xml" Then
-                                picct = picct Or 1
+                                linkFlags = linkFlags Or 1
                             ElseIf linkSlideName = "slide8.xml" Then
-                                picct = picct Or 2
+                                linkFlags = linkFlags Or 2
                             End If
                         End If
                     Next
                 End If
                 ' A link to slide4.xml sets bit 1 and one to slide8.xml bit 2, and both are needed.
-                result.AddResult(picct = 3)
+                result.AddResult(linkFlags = 3)
 
                 ' These are limits in points. The first zoom must have top > 41, bottom < 355,
                 ' left > 35 and right < 365. The second zoom must have top > 41, bottom < 355,
                 ' left > 335 and right < 650. For example, a zoom at Left 40, Top 50, Width 300,
                 ' Height 200 has right 340 and bottom 250, so it passes the first box.
-                Dim T1 As Single = 355
-                Dim T2 As Single = 355
-                Dim T3 As Single = 365
-                Dim T4 As Single = 650
-                Dim L1 As Single = 35
-                Dim L2 As Single = 335
-                Dim L3 As Single = 41
-                Dim L4 As Single = 41
-                Dim T11 As Single = 0.0
-                Dim T12 As Single = 0.0
-                Dim T21 As Single = 0.0
-                Dim T22 As Single = 0.0
-                Dim L11 As Single = 0.0
-                Dim L12 As Single = 0.0
-                Dim L21 As Single = 0.0
-                Dim L22 As Single = 0.0
+                Dim maxBottom1 As Single = 355
+                Dim maxBottom2 As Single = 355
+                Dim maxRight1 As Single = 365
+                Dim maxRight2 As Single = 650
+                Dim minLeft1 As Single = 35
+                Dim minLeft2 As Single = 335
+                Dim minTop1 As Single = 41
+                Dim minTop2 As Single = 41
+                Dim top1 As Single = 0.0
+                Dim bottom1 As Single = 0.0
+                Dim top2 As Single = 0.0
+                Dim bottom2 As Single = 0.0
+                Dim left1 As Single = 0.0
+                Dim right1 As Single = 0.0
+                Dim left2 As Single = 0.0
+                Dim right2 As Single = 0.0
                 For Each n As Xml.XmlNode In xmlDoc.SelectNodes("//p:graphicFrame", nsmgr)
                     Dim test As Xml.XmlNode = n.FirstChild
                     Dim childnodes As Xml.XmlNodeList = test.ChildNodes
@@ -118,14 +118,14 @@ Public Class Q4_31
                                         ' read the live position.
                                         If sp.Id = CInt(n1.Attributes("id").Value) Then
                                             'picshapes
-                                            T11 = sp.Top
-                                            T12 = sp.Top + sp.Height
-                                            L11 = sp.Left
-                                            L12 = sp.Left + sp.Width
-                                            result.AddResult(L3 < T11)
-                                            result.AddResult(T1 > T12)
-                                            result.AddResult(L1 < L11)
-                                            result.AddResult(T3 > L12)
+                                            top1 = sp.Top
+                                            bottom1 = sp.Top + sp.Height
+                                            left1 = sp.Left
+                                            right1 = sp.Left + sp.Width
+                                            result.AddResult(minTop1 < top1)
+                                            result.AddResult(maxBottom1 > bottom1)
+                                            result.AddResult(minLeft1 < left1)
+                                            result.AddResult(maxRight1 > right1)
                                         End If
 
                                     Next
@@ -134,14 +134,14 @@ Public Class Q4_31
                                     For Each sp As Shape In sld.Shapes
                                         If sp.Id = CInt(n1.Attributes("id").Value) Then
                                             'picshapes
-                                            T21 = sp.Top
-                                            T22 = sp.Top + sp.Height
-                                            L21 = sp.Left
-                                            L22 = sp.Left + sp.Width
-                                            result.AddResult(L4 < T21)
-                                            result.AddResult(T2 > T22)
-                                            result.AddResult(L2 < L21)
-                                            result.AddResult(T4 > L22)
+                                            top2 = sp.Top
+                                            bottom2 = sp.Top + sp.Height
+                                            left2 = sp.Left
+                                            right2 = sp.Left + sp.Width
+                                            result.AddResult(minTop2 < top2)
+                                            result.AddResult(maxBottom2 > bottom2)
+                                            result.AddResult(minLeft2 < left2)
+                                            result.AddResult(maxRight2 > right2)
                                         End If
 
                                     Next
@@ -162,9 +162,9 @@ Public Class Q4_31
             logger.Warn("QE03")
             result.AddResult(False)
         Finally
-            ' Runs on early return and on exceptions. xml is still empty when extraction never
+            ' Runs on early return and on exceptions. exportFolder is still empty when extraction never
             ' happened.
-            DeletePowerPointXML(xml)
+            DeletePowerPointXML(exportFolder)
         End Try
         logger.Info("QE02")
         Return result.IsRight
