@@ -108,9 +108,7 @@ Public Class Q4_01
                 With App
                     If .DisplayGuides = Microsoft.Office.Core.MsoTriState.msoTrue Then
                         .DisplayGuides = Microsoft.Office.Core.MsoTriState.msoFalse
-                        Dim cbs As Microsoft.Office.Core.CommandBars =
-                CType(.CommandBars, Microsoft.Office.Core.CommandBars)
-                        cbs.ExecuteMso("GuidesShowHide")
+                        .CommandBars.ExecuteMso("GuidesShowHide")
 
                     End If
                 End With
@@ -294,9 +292,7 @@ clsMos._StudyDocumentsFolderName, "Result")
             ' Acts only when guides are shown. The ribbon command runs in that same case.
             If .DisplayGuides = Microsoft.Office.Core.MsoTriState.msoTrue Then
                 .DisplayGuides = Microsoft.Office.Core.MsoTriState.msoFalse
-                Dim cbs As Microsoft.Office.Core.CommandBars =
-                CType(.CommandBars, Microsoft.Office.Core.CommandBars)
-                cbs.ExecuteMso("GuidesShowHide")
+                .CommandBars.ExecuteMso("GuidesShowHide")
             End If
         End With
 
@@ -348,8 +344,8 @@ clsMos._StudyDocumentsFolderName, "Result")
             Dim slideNumber As Integer = findSlideNumber("中国茶の種類と入れ方")
             ' This is the third shape on the slide found by its title. Any failure here lands in
             ' the Catch.
-            Dim TableShape As Microsoft.Office.Interop.PowerPoint.Shape = CType(
-                presentation.Slides(slideNumber).Shapes(3), Microsoft.Office.Interop.PowerPoint.Shape)
+            Dim TableShape As Microsoft.Office.Interop.PowerPoint.Shape =
+                presentation.Slides(slideNumber).Shapes(3)
 
             'DisplayGuidesがfalse
             Dim matchedGuideCount As Integer = 0

@@ -17,7 +17,7 @@ Public Class Q4_05
             Dim presentation As Microsoft.Office.Interop.PowerPoint.Presentation =
                App.ActivePresentation
             Dim showSetting As Microsoft.Office.Interop.PowerPoint.SlideShowSettings =
-            CType(App.ActivePresentation, Microsoft.Office.Interop.PowerPoint.Presentation).SlideShowSettings
+            App.ActivePresentation.SlideShowSettings
             'カスタムスライドショー数は１つであること
             Dim findFlg As Boolean = False
             ' Zero or several custom shows leave findFlg False and fail.

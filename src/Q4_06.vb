@@ -19,8 +19,7 @@ Public Class Q4_06
             _PowerPoint.App.ActiveWindow.ViewType = PowerPoint.PpViewType.ppViewNormal
             Dim studyPath As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), clsMos._StudyDocumentsFolderName, clsMos._StudyFolderName)
             Dim Resources As String = clsMosBase.GetResourcesFolderPath(4)
-            Dim tmpStr As String = Path.Combine(studyPath, "tea.mp4")
-            System.IO.File.Copy(Path.Combine(Resources, "tea.mp4"), tmpStr, True)
+            System.IO.File.Copy(Path.Combine(Resources, "tea.mp4"), Path.Combine(studyPath, "tea.mp4"), True)
         End If
     End Sub
     ''' <summary>

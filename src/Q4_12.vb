@@ -40,10 +40,9 @@ Public Class Q4_12
             If 0 < pageSlideNumber Then
                 objSlide = objPres.Slides(pageSlideNumber)
                 'スライドに図形が6個ある
-                Dim maxNo = objSlide.Shapes.Count
                 pictureFound = False
                 ' Exactly six shapes are required. An extra or a deleted shape fails the check.
-                If maxNo = 6 Then
+                If objSlide.Shapes.Count = 6 Then
                     For No = 1 To objSlide.Shapes.Count
 
                         Dim shape = objSlide.Shapes(No)

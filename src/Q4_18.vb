@@ -22,8 +22,7 @@ Public Class Q4_18
 
         Try
             Dim xmlDoc As New Xml.XmlDocument
-            Dim xmlNt As Xml.XmlNameTable = xmlDoc.NameTable
-            Dim xmlns As New Xml.XmlNamespaceManager(xmlNt)
+            Dim xmlns As New Xml.XmlNamespaceManager(xmlDoc.NameTable)
             clsXml.AddNamespace(xmlns)
 
             ' Exports the open presentation as XML files into a folder. Finally deletes that
@@ -36,8 +35,7 @@ Public Class Q4_18
             ' match exactly.
             result.AddResult(clsPowerPointQuest.IsInnerInputStr(theme.Attributes("name").Value, "イオン"))
 
-            Dim clrScheme As XmlNode = theme.SelectSingleNode("./a:themeElements/a:clrScheme", xmlns)
-            result.AddResult(clrScheme.Attributes("name").Value = "イオン")
+            result.AddResult(theme.SelectSingleNode("./a:themeElements/a:clrScheme", xmlns).Attributes("name").Value = "イオン")
 
             With _PowerPoint.App.ActivePresentation
                 result.AddResult(.PageSetup.SlideSize = Microsoft.Office.Interop.PowerPoint.PpSlideSizeType.ppSlideSizeOnScreen16x10)

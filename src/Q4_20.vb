@@ -34,8 +34,7 @@ Public Class Q4_20
                     Next
                     Dim rotateok As Boolean = False
                     Dim xmlDoc As New Xml.XmlDocument
-                    Dim nt As Xml.XmlNameTable = xmlDoc.NameTable
-                    Dim xmlns As New Xml.XmlNamespaceManager(nt)
+                    Dim xmlns As New Xml.XmlNamespaceManager(xmlDoc.NameTable)
                     clsXml.AddNamespace(xmlns)
 
                     dir = clsPowerPointQuest.WritePowerPointXML(_PowerPoint.App)
@@ -49,9 +48,8 @@ Public Class Q4_20
                     For Each graphicData As Xml.XmlNode In xmlDoc.SelectNodes("//a:graphic/a:graphicData", xmlns)
                         For Each child3d As Xml.XmlNode In graphicData
                             If child3d.Name = "am3d:model3d" Then
-                                Dim trans_child3d As XmlNodeList = child3d.ChildNodes
-                                For Each trans As Xml.XmlNode In trans_child3d
-                                    If trans.Name.ToString = "am3d:trans" Then
+                                For Each trans As Xml.XmlNode In child3d.ChildNodes
+                                    If trans.Name = "am3d:trans" Then
                                         ' Uses the fourth child of am3d:trans. With fewer children
                                         ' ChildNodes(3) is Nothing, the attribute access throws,
                                         ' and the Catch records a failure.

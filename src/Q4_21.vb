@@ -14,7 +14,6 @@ Public Class Q4_21
     ''' Every recorded check must pass.
     ''' </summary>
     Protected Overrides Function Mark() As Boolean
-        Dim ret As Boolean
         Dim result As New clsResult
         Dim exportFolder As String = ""
 
@@ -140,9 +139,7 @@ Public Class Q4_21
 
 
         logger.Info("QE02")
-        ret = result.IsRight
-
-        Return ret
+        Return result.IsRight
     End Function
 
 End Class

@@ -10,7 +10,6 @@ Public Class Q4_22
     End Sub
 
     Protected Overrides Function Mark() As Boolean
-        Dim ret As Boolean
         Dim result As New clsResult
 
         logger.Info("QE01")
@@ -64,9 +63,7 @@ Public Class Q4_22
         End Try
 
         logger.Info("QE02")
-        ret = result.IsRight
-
-        Return ret
+        Return result.IsRight
     End Function
 
 End Class

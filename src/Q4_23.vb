@@ -10,7 +10,6 @@ Public Class Q4_23
     End Sub
 
     Protected Overrides Function Mark() As Boolean
-        Dim ret As Boolean
         Dim result As New clsResult
 
         logger.Info("QE01")
@@ -63,9 +62,7 @@ Public Class Q4_23
         End Try
 
         logger.Info("QE02")
-        ret = result.IsRight
-
-        Return ret
+        Return result.IsRight
     End Function
 
 End Class

@@ -22,7 +22,6 @@ Public Class Q4_26
     '採点
     Protected Overrides Function Mark() As Boolean
         Dim result As New clsResult
-        Dim ret As Boolean
 
         logger.Info("QE01")
 
@@ -72,9 +71,7 @@ Public Class Q4_26
 
 
         logger.Info("QE02")
-        ret = result.IsRight
-
-        Return ret
+        Return result.IsRight
 
     End Function
 

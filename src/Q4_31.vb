@@ -37,8 +37,7 @@ Public Class Q4_31
 
                 'CheckPPTXFile
                 Dim xmlDoc As New Xml.XmlDocument
-                Dim nt As Xml.XmlNameTable = xmlDoc.NameTable
-                Dim nsmgr As New Xml.XmlNamespaceManager(nt)
+                Dim nsmgr As New Xml.XmlNamespaceManager(xmlDoc.NameTable)
                 clsXml.AddNamespace(nsmgr)
                 ' The returned string is a folder holding the unpacked package parts. An empty
                 ' string means nothing was written.
@@ -107,9 +106,8 @@ Public Class Q4_31
 
 
                     If n0.FirstChild.Name = "psez:sectionZm" Then
-                        Dim n2 As Xml.XmlNodeList = n0.FirstChild.ChildNodes
-                        For Each nd As Xml.XmlNode In n2
-                            If nd.Name.ToString = "psez:sectionZmObj" Then
+                        For Each nd As Xml.XmlNode In n0.FirstChild.ChildNodes
+                            If nd.Name = "psez:sectionZmObj" Then
                                 ' The two zoom objects are told apart by this attribute value. Any
                                 ' other value adds a failure.
                                 If nd.Attributes(0).Value = "{C3466BC4-36DD-4E39-8F1C-BF786719C3EE}" Then

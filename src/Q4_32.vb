@@ -14,8 +14,7 @@ Public Class Q4_32
         Try
             With _PowerPoint.App.ActivePresentation
                 ' The SmartArt is looked for on slide 3 by position, not by title.
-                Dim i As Integer = 3
-                With .Slides(i)
+                With .Slides(3)
                     'シェイプの走査
                     For Each shape As Shape In .Shapes
                         If shape.HasSmartArt = MsoTriState.msoTrue Then

@@ -17,8 +17,7 @@ Public Class Q4_34
             Dim titles() As String = {"グループ概要", "事業紹介", "グループコンセプト", "グループ会社一覧" & Chr(11) & "-Food-", "レストラン", "カフェ", "ケータリング"}
             ' The titles must be on slides 1 to 7 in exactly this order, one result per title.
             For i As Integer = 1 To 7
-                Dim pageNo As Integer = findSlideNumber(titles(i - 1))
-                result.AddResult(pageNo = i)
+                result.AddResult(findSlideNumber(titles(i - 1)) = i)
             Next
         Catch ex As Exception
             logger.Warn("QE03")
