@@ -29,7 +29,7 @@ Public Class Q4_02
 
                 If item.SlideNumber = slideNumber Then
                     ' msoTrue is -1. Every other slide must be msoFalse.
-                    result.AddResult(CInt(item.SlideShowTransition.Hidden) = -1)
+                    result.AddResult(item.SlideShowTransition.Hidden = Microsoft.Office.Core.MsoTriState.msoTrue)
                 Else
                     result.AddResult(item.SlideShowTransition.Hidden = Microsoft.Office.Core.MsoTriState.msoFalse)
                 End If

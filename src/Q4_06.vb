@@ -69,7 +69,7 @@ Public Class Q4_06
                     End If
                     'テキストボックスチェック
                     Select Case objShape.Type
-                        Case 16  'msoPicture
+                        Case MsoShapeType.msoMedia
                             If objShape.Name = "tea" Then
                                 videoTop = objShape.Top
                                 videoLeft = objShape.Left

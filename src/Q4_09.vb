@@ -41,11 +41,11 @@ Public Class Q4_09
                 For Each objShape As PowerPoint.Shape In objSlide.Shapes
 
                     Select Case objShape.Type '図形の種類
-                        Case 1  'msoAutoShape 
+                        Case MsoShapeType.msoAutoShape
                             Select Case objShape.AutoShapeType
                                 ' Every pentagon on the slide is checked. Each one must pass the
                                 ' text, style, size and position checks.
-                                Case 5  'msoShapePentagon
+                                Case MsoAutoShapeType.msoShapeRoundedRectangle
                                     '図形のテキスト チェック
                                     objResult.AddResult(objShape.TextFrame2.TextRange.Text = "常に最新の状態にすることが重要")
 

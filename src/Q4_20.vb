@@ -26,9 +26,9 @@ Public Class Q4_20
                     Dim effectcnt As Integer = 0
                     For Each effect As Microsoft.Office.Interop.PowerPoint.Effect In oSlide.TimeLine.MainSequence
                         If effect.Shape.Name = "3D モデル 4" Then
-                            ' Exit = 0 means the effect must not be an exit effect.
+                            ' Exit = msoFalse means the effect must not be an exit effect.
                             result.AddResult(effect.EffectType = 151)
-                            result.AddResult(effect.Exit = 0)
+                            result.AddResult(effect.Exit = Microsoft.Office.Core.MsoTriState.msoFalse)
                             effectcnt += 1
                         End If
                     Next

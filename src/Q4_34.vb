@@ -12,9 +12,9 @@ Public Class Q4_34
 
         logger.Info("QE01")
         Try
-            ' Chr(11) is the vertical tab that PowerPoint stores for a line break inside a
+            ' vbVerticalTab is the vertical tab that PowerPoint stores for a line break inside a
             ' paragraph.
-            Dim titles() As String = {"グループ概要", "事業紹介", "グループコンセプト", "グループ会社一覧" & Chr(11) & "-Food-", "レストラン", "カフェ", "ケータリング"}
+            Dim titles() As String = {"グループ概要", "事業紹介", "グループコンセプト", "グループ会社一覧" & vbVerticalTab & "-Food-", "レストラン", "カフェ", "ケータリング"}
             ' The titles must be on slides 1 to 7 in exactly this order, one result per title.
             For i As Integer = 1 To 7
                 result.AddResult(findSlideNumber(titles(i - 1)) = i)
