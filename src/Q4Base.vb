@@ -20,8 +20,8 @@ Public Class Q4Base
 
 
     ''' <summary>
-    ''' Only switches to normal view. Unlike Q5Base, there is no wait, no guide or command-bar
-    ''' change, and no call to MyBase.BeforeProject.
+    ''' Only switches to normal view, without calling MyBase.BeforeProject. Unlike Q5Base, there is
+    ''' no wait and no guide or command-bar change.
     ''' </summary>
     Public Overrides Sub BeforeProject(isTask As Boolean)
         _PowerPoint.App.ActiveWindow.ViewType = PowerPoint.PpViewType.ppViewNormal

@@ -303,7 +303,7 @@ clsMos._StudyDocumentsFolderName, "Result")
     ''' BeforeProject finds no values and uses the defaults.
     ''' </summary>
     Public Overrides Sub AfterClose()
-        'sldの復元ファイルを削除
+        'バックアップの Exam4_Project1 を空にする
 
         'データ保存場所
         Dim sourceFolder _
@@ -329,9 +329,9 @@ clsMos._StudyDocumentsFolderName, "Result")
     End Sub
 
     ''' <summary>
-    ''' Checks that guides are hidden, that one horizontal guide is at 469 and one vertical guide at
-    ''' 849, and that the third shape's bottom and right edges lie near them. It also saves the
-    ''' guide state, as AfterProject does.
+    ''' Checks that guides are hidden, that exactly two guides match (a horizontal one at 469 or a
+    ''' vertical one at 849), and that the third shape's bottom and right edges lie near them. It
+    ''' also saves the guide state, as AfterProject does.
     ''' </summary>
     Protected Overrides Function Mark() As Boolean
 

@@ -16,7 +16,6 @@ Public Class Q4_02
 
         Try
             'アイテムの未選択
-            'Nothingの時は該当スライドは既に削除されている　可能性あり
             Dim slideNumber As Integer =
                 findSlideNumber("中国茶の産地")
             ' Returns False before any check when the slide is not found.

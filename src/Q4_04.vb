@@ -13,7 +13,6 @@ Public Class Q4_04
         logger.Info("QE01")
         Try
             'アイテムの未選択
-            'Nothingの時は該当スライドは既に削除されている　可能性あり
             Dim presentation As Microsoft.Office.Interop.PowerPoint.Presentation =
                 App.ActivePresentation
             Dim slideNumber As Integer =

@@ -26,7 +26,6 @@ Public Class Q4_05
                 Dim ShowItem As Microsoft.Office.Interop.PowerPoint.NamedSlideShow =
                     showSetting.NamedSlideShows(1)
                 'カスタムスライドショーに設定しているスライド数は５枚であること
-                '設定しているスライドが「1,3,5,7,8」もしくは「8,5,3,7,1」以外はバツ
                 If ShowItem.Count = 5 Then
                     result.AddResult(ShowItem.Name = "短時間用")
                     Dim slideIDs As Array = ShowItem.SlideIDs

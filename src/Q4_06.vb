@@ -42,13 +42,13 @@ Public Class Q4_06
             If 0 < pageSlideNumber Then
                 Dim objPres As PowerPoint.Presentation = _PowerPoint.App.ActivePresentation
                 Dim objSlide As PowerPoint.Slide = objPres.Slides(pageSlideNumber)
-                'スライド番号3の図形
+                'このスライドの3番目の図形
                 Dim Def As PowerPoint.Shape = objSlide.Shapes(3)
                 Dim DefFlg As Boolean = False
 
                 Dim count As Integer = 0
 
-                Dim SlideTop As Single = 0 '全図形の最大右位置
+                Dim SlideTop As Single = 0
                 Dim placeholderRight As Single = 0
                 Dim SlideHeight As Single = objPres.PageSetup.SlideHeight
                 Dim SlideWidth As Single = objPres.PageSetup.SlideWidth
@@ -67,7 +67,7 @@ Public Class Q4_06
                         placeholderRight = objShape.Left + objShape.Width
                         count += 1
                     End If
-                    'テキストボックスチェック
+                    '動画 "tea" のチェック
                     Select Case objShape.Type
                         Case MsoShapeType.msoMedia
                             If objShape.Name = "tea" Then

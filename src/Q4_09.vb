@@ -26,7 +26,8 @@ Public Class Q4_09
                 Dim objSlide As PowerPoint.Slide = objPres.Slides(pageSlideNumber)
 
 
-                ' Fixed upper limit for the shape's top. The pentagon must not start above it.
+                ' Fixed upper limit for the shape's top. The rounded rectangle (角丸四角形) must not
+                ' start above it.
                 Dim SlideTop As Single = 344.2352F ' 図形の上（スライド上部余白+矢印まで　配置された図形の一番上の位置）
                 Dim SlideBottom As Single = objPres.PageSetup.SlideHeight '全図形の一番下（下の余白あり）
                 Dim SlideLeft As Single = 0 '全図形の最大左位置
@@ -43,8 +44,8 @@ Public Class Q4_09
                     Select Case objShape.Type '図形の種類
                         Case MsoShapeType.msoAutoShape
                             Select Case objShape.AutoShapeType
-                                ' Every pentagon on the slide is checked. Each one must pass the
-                                ' text, style, size and position checks.
+                                ' Every rounded rectangle (角丸四角形) on the slide is checked. Each
+                                ' one must pass the text, style, size and position checks.
                                 Case MsoAutoShapeType.msoShapeRoundedRectangle
                                     '図形のテキスト チェック
                                     objResult.AddResult(objShape.TextFrame2.TextRange.Text = "常に最新の状態にすることが重要")
